@@ -1,0 +1,45 @@
+Imports Microsoft.Win32
+
+Partial Public Class Form8
+    Inherits System.Windows.Forms.Form
+
+    Private Sub Form8_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+        Dim original3 As Image = My.Resources.Resources.zatvori
+        Button3.Image = ResizeImageForButton(original3, Button3, 30)
+        Button3.ImageAlign = ContentAlignment.MiddleCenter
+        Button3.TextImageRelation = TextImageRelation.ImageBeforeText
+
+        Dim original As Image = My.Resources.Resources.potvrdi
+        Button2.Image = ResizeImageForButton(original, Button2, 30)
+        Button2.ImageAlign = ContentAlignment.MiddleCenter
+        Button2.TextImageRelation = TextImageRelation.ImageBeforeText
+
+
+        Dim DesiredScreen As Screen
+        ' If the registry value is absent, no screen matches this, so the form keeps its current
+        ' position.
+        Dim NadjiLiciDisplay = "0"
+
+        If Registry.GetValue("HKEY_CURRENT_USER\Software\ESSmonitor", "ESSmonitor", Nothing) IsNot Nothing Then
+            NadjiLiciDisplay = CType(Registry.GetValue("HKEY_CURRENT_USER\Software\ESSmonitor", "ESSmonitor", Nothing), String)
+        End If
+
+        ' Only the first screen whose device name equals the stored value is used. If that monitor
+        ' is disconnected, nothing moves.
+        For Each DesiredScreen In Screen.AllScreens
+
+            If DesiredScreen.DeviceName.ToString = NadjiLiciDisplay Then
+                Me.StartPosition = FormStartPosition.Manual
+                Dim xPos = CInt((DesiredScreen.WorkingArea.Height / 2) - (Me.Height / 2))
+                Dim yPos = CInt((DesiredScreen.WorkingArea.Width / 2) - (Me.Width / 2))
+                ' xPos holds the vertical offset and yPos the horizontal one, which is why they go
+                ' into the Point in reverse order. For example, a working height of 1040 and a
+                ' form height of 300 give xPos = 370.
+                Me.Location = DesiredScreen.Bounds.Location + New Point(yPos, xPos)
+                Exit For
+
+            End If
+
+        Next
+    End Sub
+End Class
