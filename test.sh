@@ -1,0 +1,23 @@
+#!/usr/bin/env bash
+# Builds every part and runs all test projects under Xvfb. Closes with "N passed, N failed".
+set -e
+cd "$(dirname "$0")"
+projects="stubs/acad/acad.csproj 003_FancyWinFormApp/src/ISScad_v25.csproj"
+tests="001_CalvoTor/tests/CalvoTor.Tests.vbproj"
+for p in $projects $tests; do
+  [ -f "$p" ] && dotnet build "$p" -nologo -v q -clp:ErrorsOnly
+done
+runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
+export MONO_IOMAP=all
+passed=0; failed=0
+for p in $tests; do
+  name=$(basename "$p" .vbproj); name=${name%.csproj}
+  out=$(xvfb-run -a mono "$runner" "$(dirname "$p")/bin/Debug/net48/$name.dll" -noshadow 2>&1 | tee /dev/stderr) || true
+  line=$(echo "$out" | grep -E "^ +$name +Total:" | tail -1)
+  total=$(echo "$line" | sed -E 's/.*Total: ([0-9]+).*/\1/'); errs=$(echo "$line" | sed -E 's/.*Errors: ([0-9]+).*/\1/')
+  fail=$(echo "$line" | sed -E 's/.*Failed: ([0-9]+).*/\1/'); skip=$(echo "$line" | sed -E 's/.*Skipped: ([0-9]+).*/\1/')
+  if [ -z "$line" ]; then failed=$((failed+1)); continue; fi
+  passed=$((passed+total-fail-skip)); failed=$((failed+fail+errs))
+done
+echo "$passed passed, $failed failed"
+[ "$failed" = 0 ]
