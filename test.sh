@@ -3,7 +3,7 @@
 set -e
 cd "$(dirname "$0")"
 projects="stubs/acad/acad.csproj 003_FancyWinFormApp/src/ISScad_v25.csproj"
-tests="001_CalvoTor/tests/CalvoTor.Tests.vbproj"
+tests=$(ls */tests/*.Tests.*proj)
 for p in $projects $tests; do
   [ -f "$p" ] && dotnet build "$p" -nologo -v q -clp:ErrorsOnly
 done
