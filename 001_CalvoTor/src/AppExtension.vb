@@ -1,6 +1,6 @@
-Imports ZwSoft.ZwCAD.EditorInput
-Imports ZwSoft.ZwCAD.DatabaseServices
-Imports ZwSoft.ZwCAD.ApplicationServices
+Imports Autodesk.AutoCAD.EditorInput
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.ApplicationServices
 
 Public Class AppExtension
 

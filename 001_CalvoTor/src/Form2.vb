@@ -1,7 +1,7 @@
-Imports ZwSoft.ZwCAD
+Imports Autodesk.AutoCAD
 Imports System.Windows.Forms
 Imports Microsoft.Win32
-Imports ZwcadApp = ZwSoft.ZwCAD.ApplicationServices.Application
+Imports ZwcadApp = Autodesk.AutoCAD.ApplicationServices.Application
 
 Public Class Form2
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
@@ -24,7 +24,7 @@ Public Class Form2
 
         ' The fitting comes from strObjekat, and the branches test distinct literals. If the value
         ' matches none of them, nothing is drawn and the dialog stays open, but frm is still
-        ' re-enabled and focus still goes to the ZWCAD window.
+        ' re-enabled and focus still goes to the AutoCAD window.
         If strObjekat = "elbow45" Then
 
             ' The dialog is disposed and frm hidden before drawing starts, so neither window is on
@@ -32,11 +32,11 @@ Public Class Form2
             Me.Dispose()
             frm.Hide()
 
-            ' Only the elbow45 call catches ZWCAD runtime exceptions. An exception from any other
+            ' Only the elbow45 call catches AutoCAD runtime exceptions. An exception from any other
             ' routine leaves this handler, and then the SetFocus at the end does not run.
             Try
                 Elbow45(lon, decRazlika, rotacija, strTocka, strLejer)
-            Catch ex As ZwSoft.ZwCAD.Runtime.Exception
+            Catch ex As Autodesk.AutoCAD.Runtime.Exception
 
             End Try
         End If
@@ -100,7 +100,7 @@ Public Class Form2
             frm.Hide()
             Kapa(lon, decRazlika, rotacija, strTocka, strLejer)
         End If
-        ' This runs after the chosen routine returns and hands keyboard focus back to the ZWCAD
+        ' This runs after the chosen routine returns and hands keyboard focus back to the AutoCAD
         ' main window.
         SetFocus(ZwcadApp.MainWindow.Handle)
 
@@ -123,7 +123,7 @@ Public Class Form2
 
             Try
                 Elbow45(lon, decRazlika, rotacija, strTocka, strLejer)
-            Catch ex As ZwSoft.ZwCAD.Runtime.Exception
+            Catch ex As Autodesk.AutoCAD.Runtime.Exception
 
             End Try
 
@@ -203,7 +203,7 @@ Public Class Form2
 
             Try
                 Elbow45(lon, decRazlika, rotacija, strTocka, strLejer)
-            Catch ex As ZwSoft.ZwCAD.Runtime.Exception
+            Catch ex As Autodesk.AutoCAD.Runtime.Exception
 
             End Try
 
@@ -282,7 +282,7 @@ Public Class Form2
 
             Try
                 Elbow45(lon, decRazlika, rotacija, strTocka, strLejer)
-            Catch ex As ZwSoft.ZwCAD.Runtime.Exception
+            Catch ex As Autodesk.AutoCAD.Runtime.Exception
 
             End Try
 
@@ -359,7 +359,7 @@ Public Class Form2
 
             Try
                 Elbow45(lon, decRazlika, rotacija, strTocka, strLejer)
-            Catch ex As ZwSoft.ZwCAD.Runtime.Exception
+            Catch ex As Autodesk.AutoCAD.Runtime.Exception
 
             End Try
 
@@ -435,7 +435,7 @@ Public Class Form2
 
             Try
                 Elbow45(lon, decRazlika, rotacija, strTocka, strLejer)
-            Catch ex As ZwSoft.ZwCAD.Runtime.Exception
+            Catch ex As Autodesk.AutoCAD.Runtime.Exception
 
             End Try
 
@@ -511,7 +511,7 @@ Public Class Form2
 
             Try
                 Elbow45(lon, decRazlika, rotacija, strTocka, strLejer)
-            Catch ex As ZwSoft.ZwCAD.Runtime.Exception
+            Catch ex As Autodesk.AutoCAD.Runtime.Exception
 
             End Try
 
@@ -587,7 +587,7 @@ Public Class Form2
 
             Try
                 Elbow45(lon, decRazlika, rotacija, strTocka, strLejer)
-            Catch ex As ZwSoft.ZwCAD.Runtime.Exception
+            Catch ex As Autodesk.AutoCAD.Runtime.Exception
 
             End Try
 

@@ -122,7 +122,7 @@ Public Class Form3
 
         ' Runs after the drawing routine returns, and also when no branch matched. Focus goes to
         ' the CAD main window whichever way the handler ends.
-        SetFocus(ZwSoft.ZwCAD.ApplicationServices.Application.MainWindow.Handle)
+        SetFocus(Autodesk.AutoCAD.ApplicationServices.Application.MainWindow.Handle)
 
     End Sub
 
@@ -216,7 +216,7 @@ Public Class Form3
             Call DoubleBranche45(strDN, pre_DN, zd_DN, rotacija, strTocka, strLejer)
         End If
 
-        SetFocus(ZwSoft.ZwCAD.ApplicationServices.Application.MainWindow.Handle)
+        SetFocus(Autodesk.AutoCAD.ApplicationServices.Application.MainWindow.Handle)
 
 
     End Sub
@@ -312,7 +312,7 @@ Public Class Form3
             Call DoubleBranche45(strDN, pre_DN, zd_DN, rotacija, strTocka, strLejer)
         End If
 
-        SetFocus(ZwSoft.ZwCAD.ApplicationServices.Application.MainWindow.Handle)
+        SetFocus(Autodesk.AutoCAD.ApplicationServices.Application.MainWindow.Handle)
 
 
     End Sub
@@ -407,7 +407,7 @@ Public Class Form3
             Call DoubleBranche45(strDN, pre_DN, zd_DN, rotacija, strTocka, strLejer)
         End If
 
-        SetFocus(ZwSoft.ZwCAD.ApplicationServices.Application.MainWindow.Handle)
+        SetFocus(Autodesk.AutoCAD.ApplicationServices.Application.MainWindow.Handle)
 
 
     End Sub
@@ -502,7 +502,7 @@ Public Class Form3
             Call DoubleBranche45(strDN, pre_DN, zd_DN, rotacija, strTocka, strLejer)
         End If
 
-        SetFocus(ZwSoft.ZwCAD.ApplicationServices.Application.MainWindow.Handle)
+        SetFocus(Autodesk.AutoCAD.ApplicationServices.Application.MainWindow.Handle)
 
     End Sub
 
@@ -596,7 +596,7 @@ Public Class Form3
             Call DoubleBranche45(strDN, pre_DN, zd_DN, rotacija, strTocka, strLejer)
         End If
 
-        SetFocus(ZwSoft.ZwCAD.ApplicationServices.Application.MainWindow.Handle)
+        SetFocus(Autodesk.AutoCAD.ApplicationServices.Application.MainWindow.Handle)
 
 
     End Sub
@@ -691,7 +691,7 @@ Public Class Form3
             Call DoubleBranche45(strDN, pre_DN, zd_DN, rotacija, strTocka, strLejer)
         End If
 
-        SetFocus(ZwSoft.ZwCAD.ApplicationServices.Application.MainWindow.Handle)
+        SetFocus(Autodesk.AutoCAD.ApplicationServices.Application.MainWindow.Handle)
 
     End Sub
 
@@ -785,7 +785,7 @@ Public Class Form3
             Call DoubleBranche45(strDN, pre_DN, zd_DN, rotacija, strTocka, strLejer)
         End If
 
-        SetFocus(ZwSoft.ZwCAD.ApplicationServices.Application.MainWindow.Handle)
+        SetFocus(Autodesk.AutoCAD.ApplicationServices.Application.MainWindow.Handle)
 
     End Sub
 
@@ -887,7 +887,7 @@ Public Class Form3
             Call DoubleBranche45(strDN, pre_DN, zd_DN, rotacija, strTocka, strLejer)
         End If
 
-        SetFocus(ZwSoft.ZwCAD.ApplicationServices.Application.MainWindow.Handle)
+        SetFocus(Autodesk.AutoCAD.ApplicationServices.Application.MainWindow.Handle)
 
 
     End Sub
@@ -984,7 +984,7 @@ Public Class Form3
             Call DoubleBranche45(strDN, pre_DN, zd_DN, rotacija, strTocka, strLejer)
         End If
 
-        SetFocus(ZwSoft.ZwCAD.ApplicationServices.Application.MainWindow.Handle)
+        SetFocus(Autodesk.AutoCAD.ApplicationServices.Application.MainWindow.Handle)
 
 
     End Sub
@@ -1080,7 +1080,7 @@ Public Class Form3
             Call DoubleBranche45(strDN, pre_DN, zd_DN, rotacija, strTocka, strLejer)
         End If
 
-        SetFocus(ZwSoft.ZwCAD.ApplicationServices.Application.MainWindow.Handle)
+        SetFocus(Autodesk.AutoCAD.ApplicationServices.Application.MainWindow.Handle)
 
     End Sub
 
@@ -1175,7 +1175,7 @@ Public Class Form3
             Call DoubleBranche45(strDN, pre_DN, zd_DN, rotacija, strTocka, strLejer)
         End If
 
-        SetFocus(ZwSoft.ZwCAD.ApplicationServices.Application.MainWindow.Handle)
+        SetFocus(Autodesk.AutoCAD.ApplicationServices.Application.MainWindow.Handle)
 
     End Sub
 
@@ -1268,7 +1268,7 @@ Public Class Form3
             Call DoubleBranche45(strDN, pre_DN, zd_DN, rotacija, strTocka, strLejer)
         End If
 
-        SetFocus(ZwSoft.ZwCAD.ApplicationServices.Application.MainWindow.Handle)
+        SetFocus(Autodesk.AutoCAD.ApplicationServices.Application.MainWindow.Handle)
 
 
     End Sub
@@ -1361,7 +1361,7 @@ Public Class Form3
             Call DoubleBranche45(strDN, pre_DN, zd_DN, rotacija, strTocka, strLejer)
         End If
 
-        SetFocus(ZwSoft.ZwCAD.ApplicationServices.Application.MainWindow.Handle)
+        SetFocus(Autodesk.AutoCAD.ApplicationServices.Application.MainWindow.Handle)
 
 
     End Sub
@@ -1454,7 +1454,7 @@ Public Class Form3
             Call DoubleBranche45(strDN, pre_DN, zd_DN, rotacija, strTocka, strLejer)
         End If
 
-        SetFocus(ZwSoft.ZwCAD.ApplicationServices.Application.MainWindow.Handle)
+        SetFocus(Autodesk.AutoCAD.ApplicationServices.Application.MainWindow.Handle)
 
     End Sub
 
@@ -1546,7 +1546,7 @@ Public Class Form3
             Call DoubleBranche45(strDN, pre_DN, zd_DN, rotacija, strTocka, strLejer)
         End If
 
-        SetFocus(ZwSoft.ZwCAD.ApplicationServices.Application.MainWindow.Handle)
+        SetFocus(Autodesk.AutoCAD.ApplicationServices.Application.MainWindow.Handle)
 
     End Sub
 
@@ -1638,7 +1638,7 @@ Public Class Form3
             Call DoubleBranche45(strDN, pre_DN, zd_DN, rotacija, strTocka, strLejer)
         End If
 
-        SetFocus(ZwSoft.ZwCAD.ApplicationServices.Application.MainWindow.Handle)
+        SetFocus(Autodesk.AutoCAD.ApplicationServices.Application.MainWindow.Handle)
 
     End Sub
 
@@ -1730,7 +1730,7 @@ Public Class Form3
             Call DoubleBranche45(strDN, pre_DN, zd_DN, rotacija, strTocka, strLejer)
         End If
 
-        SetFocus(ZwSoft.ZwCAD.ApplicationServices.Application.MainWindow.Handle)
+        SetFocus(Autodesk.AutoCAD.ApplicationServices.Application.MainWindow.Handle)
 
 
     End Sub
@@ -1745,7 +1745,7 @@ Public Class Form3
 
         'Storno button
 
-        SetFocus(ZwSoft.ZwCAD.ApplicationServices.Application.MainWindow.Handle)
+        SetFocus(Autodesk.AutoCAD.ApplicationServices.Application.MainWindow.Handle)
         ' frm is enabled before Dispose, so the re-enable still happens even though nothing else
         ' runs after the dialog goes.
         frm.Enabled = True

@@ -1,5 +1,5 @@
 Imports Microsoft.Win32
-Imports AcApp = ZwSoft.ZwCAD.ApplicationServices.Application
+Imports AcApp = Autodesk.AutoCAD.ApplicationServices.Application
 
 ''' <summary>
 ''' Size picker for reducers. Each size handler sets the shared coefficients and, only when

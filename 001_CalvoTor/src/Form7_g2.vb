@@ -1,8 +1,8 @@
-Imports ZwSoft.ZwCAD.EditorInput
-Imports ZwSoft.ZwCAD.Runtime
-Imports ZwSoft.ZwCAD.ApplicationServices
-Imports ZwSoft.ZwCAD.DatabaseServices
-Imports ZwSoft.ZwCAD.Geometry
+Imports Autodesk.AutoCAD.EditorInput
+Imports Autodesk.AutoCAD.Runtime
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
 Imports Microsoft.Win32
 
 ''' <summary>

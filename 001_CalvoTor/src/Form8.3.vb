@@ -1,15 +1,15 @@
 Imports System.Data.SqlClient
 Imports Newtonsoft.Json
 Imports System.IO.File
-Imports ZwSoft.ZwCAD.ApplicationServices
-Imports ZwSoft.ZwCAD.Colors
-Imports ZwSoft.ZwCAD.DatabaseServices
-Imports ZwSoft.ZwCAD.EditorInput
-Imports ZwSoft.ZwCAD.Geometry
-Imports ZwSoft.ZwCAD.Runtime
-Imports ZwSoft.ZwCAD.GraphicsInterface
-Imports ZwSoft.ZwCAD.Windows.Data
-Imports ZwSoft.ZwCAD.Interop.Common
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.Colors
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.EditorInput
+Imports Autodesk.AutoCAD.Geometry
+Imports Autodesk.AutoCAD.Runtime
+Imports Autodesk.AutoCAD.GraphicsInterface
+Imports Autodesk.AutoCAD.Windows.Data
+Imports Autodesk.AutoCAD.Interop.Common
 
 
 Partial Public Class Form8

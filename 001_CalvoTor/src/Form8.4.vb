@@ -1,4 +1,4 @@
-Imports ZwSoft.ZwCAD.ApplicationServices
+Imports Autodesk.AutoCAD.ApplicationServices
 Partial Public Class Form8
     Inherits System.Windows.Forms.Form
 

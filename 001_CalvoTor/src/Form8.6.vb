@@ -1,9 +1,9 @@
-Imports ZwSoft.ZwCAD.Geometry
-Imports ZwSoft.ZwCAD.Runtime
-Imports ZwSoft.ZwCAD.ApplicationServices
-Imports ZwSoft.ZwCAD.DatabaseServices
-Imports ZwSoft.ZwCAD.EditorInput
-Imports ZwSoft.ZwCAD.Colors
+Imports Autodesk.AutoCAD.Geometry
+Imports Autodesk.AutoCAD.Runtime
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.EditorInput
+Imports Autodesk.AutoCAD.Colors
 Imports System.Drawing.Imaging
 
 Partial Public Class Form8
@@ -64,7 +64,7 @@ Partial Public Class Form8
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
 
-        Dim objekti As ZwSoft.ZwCAD.DatabaseServices.Database = ZwSoft.ZwCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+        Dim objekti As Autodesk.AutoCAD.DatabaseServices.Database = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
         Dim i As Integer
 
         ' If neither branch below runs, the previously stored value is written back unchanged.
@@ -118,17 +118,17 @@ Partial Public Class Form8
         podatak14_form6_c = prvi2
         podatak7_form6_c = DataGridView1.Rows(5).Cells(1).Value
 
-        Using tr As ZwSoft.ZwCAD.DatabaseServices.Transaction = objekti.TransactionManager.StartTransaction()
+        Using tr As Autodesk.AutoCAD.DatabaseServices.Transaction = objekti.TransactionManager.StartTransaction()
 
-            Dim myBlocks As ZwSoft.ZwCAD.DatabaseServices.BlockTable = tr.GetObject(objekti.BlockTableId, OpenMode.ForRead)
+            Dim myBlocks As Autodesk.AutoCAD.DatabaseServices.BlockTable = tr.GetObject(objekti.BlockTableId, OpenMode.ForRead)
 
             ' Opened for write because its XData is replaced below.
             Dim grupe As DBObject = tr.GetObject(grupa1_id, OpenMode.ForWrite)
 
-            Dim regApps As ZwSoft.ZwCAD.DatabaseServices.RegAppTable =
+            Dim regApps As Autodesk.AutoCAD.DatabaseServices.RegAppTable =
             DirectCast(tr.GetObject(objekti.RegAppTableId,
             OpenMode.ForRead),
-            ZwSoft.ZwCAD.DatabaseServices.RegAppTable)
+            Autodesk.AutoCAD.DatabaseServices.RegAppTable)
 
             'Add the new appname
             If regApps.Has("ISSObjekt") = False Then
@@ -176,7 +176,7 @@ Partial Public Class Form8
         End Using
 
         ' Hands keyboard focus back to the main CAD window.
-        SetFocus(ZwSoft.ZwCAD.ApplicationServices.Application.MainWindow.Handle)
+        SetFocus(Autodesk.AutoCAD.ApplicationServices.Application.MainWindow.Handle)
 
 
     End Sub
