@@ -10,22 +10,6 @@ Imports ZwSoft.ZwCAD.Geometry
 Imports ZwSoft.ZwCAD.Runtime
 
 Public Class Class1
-    <CommandMethod("ISSPROLL")>
-    Public Shared Sub ISScadISSPROLL()
-        On Error Resume Next
-        SetFocus(Application.MainWindow.Handle)
-        If Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\ESSmonitor", "ROLLOVER_ISS", Nothing) Is Nothing Then
-            ROLLOVER_ = "1"
-        Else
-            ROLLOVER_ = Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\ESSmonitor", "ROLLOVER_ISS", Nothing)
-        End If
-
-        If ROLLOVER_ = "1" Then
-            UKLJUCI_ROLLOVER()
-            AddHandler Application.DocumentManager.DocumentBecameCurrent, (Sub(o, e) UKLJUCI_ROLLOVER())
-        End If
-
-    End Sub
     <CommandMethod("ISSobjektO")>
     Public Shared Sub CalvoTorBJEKTO()
         On Error Resume Next

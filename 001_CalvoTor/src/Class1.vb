@@ -1,6 +1,22 @@
 Imports System.Net
 
 Public Class Class1
+    <Autodesk.AutoCAD.Runtime.CommandMethod("ISSPROLL")>
+    Public Shared Sub ISScadISSPROLL()
+        On Error Resume Next
+        SetFocus(Autodesk.AutoCAD.ApplicationServices.Application.MainWindow.Handle)
+        If Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\ESSmonitor", "ROLLOVER_ISS", Nothing) Is Nothing Then
+            ROLLOVER_ = "1"
+        Else
+            ROLLOVER_ = Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\ESSmonitor", "ROLLOVER_ISS", Nothing)
+        End If
+
+        If ROLLOVER_ = "1" Then
+            UKLJUCI_ROLLOVER()
+            AddHandler Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.DocumentBecameCurrent, (Sub(o, e) UKLJUCI_ROLLOVER())
+        End If
+
+    End Sub
     <Autodesk.AutoCAD.Runtime.CommandMethod("ISS_O_ISSobjekti")>
     Public Shared Sub CalvoTorBJEKTO()
         On Error Resume Next

@@ -246,4 +246,372 @@ Partial Public Class Form1
     End Sub
 
 
+    ''' <summary>
+    ''' Fitting buttons, in ImageList2's order: each sets strObjekat, turns its preview into the
+    ''' direction boxes and shows only the insertion points (M, G, B, O) that insertBlock has for it.
+    ''' </summary>
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+        strObjekat = "elbow45"
+        rotacija_bokseva(ImageList2.Images(0))
+        RadioButton2.Visible = True : RadioButton3.Visible = True : RadioButton4.Visible = False : RadioButton5.Visible = False
+        provjera_rb_a()
+    End Sub
+
+    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
+        strObjekat = "relbow45"
+        rotacija_bokseva(ImageList2.Images(1))
+        RadioButton2.Visible = True : RadioButton3.Visible = True : RadioButton4.Visible = False : RadioButton5.Visible = False
+        provjera_rb_a()
+    End Sub
+
+    Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
+        strObjekat = "elbow90"
+        rotacija_bokseva(ImageList2.Images(2))
+        RadioButton2.Visible = True : RadioButton3.Visible = True : RadioButton4.Visible = False : RadioButton5.Visible = False
+        provjera_rb_a()
+    End Sub
+
+    Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
+        strObjekat = "relbow90"
+        rotacija_bokseva(ImageList2.Images(3))
+        RadioButton2.Visible = True : RadioButton3.Visible = True : RadioButton4.Visible = False : RadioButton5.Visible = False
+        provjera_rb_a()
+    End Sub
+
+    Private Sub Button5_Click(sender As Object, e As EventArgs) Handles Button5.Click
+        strObjekat = "branche45"
+        rotacija_bokseva(ImageList2.Images(4))
+        RadioButton2.Visible = True : RadioButton3.Visible = True : RadioButton4.Visible = True : RadioButton5.Visible = False
+        provjera_rb_a()
+    End Sub
+
+    Private Sub Button6_Click(sender As Object, e As EventArgs) Handles Button6.Click
+        strObjekat = "rbranche45"
+        rotacija_bokseva(ImageList2.Images(5))
+        RadioButton2.Visible = True : RadioButton3.Visible = True : RadioButton4.Visible = True : RadioButton5.Visible = False
+        provjera_rb_a()
+    End Sub
+
+    Private Sub Button7_Click(sender As Object, e As EventArgs) Handles Button7.Click
+        strObjekat = "branche90"
+        rotacija_bokseva(ImageList2.Images(6))
+        RadioButton2.Visible = True : RadioButton3.Visible = True : RadioButton4.Visible = True : RadioButton5.Visible = False
+        provjera_rb_a()
+    End Sub
+
+    Private Sub Button8_Click(sender As Object, e As EventArgs) Handles Button8.Click
+        strObjekat = "rbranche90"
+        rotacija_bokseva(ImageList2.Images(7))
+        RadioButton2.Visible = True : RadioButton3.Visible = True : RadioButton4.Visible = True : RadioButton5.Visible = False
+        provjera_rb_a()
+    End Sub
+
+    Private Sub Button9_Click(sender As Object, e As EventArgs) Handles Button9.Click
+        strObjekat = "rc1"
+        rotacija_bokseva(ImageList2.Images(8))
+        RadioButton2.Visible = True : RadioButton3.Visible = False : RadioButton4.Visible = False : RadioButton5.Visible = False
+        provjera_rb_a()
+    End Sub
+
+    Private Sub Button10_Click(sender As Object, e As EventArgs) Handles Button10.Click
+        strObjekat = "rc2"
+        rotacija_bokseva(ImageList2.Images(9))
+        RadioButton2.Visible = True : RadioButton3.Visible = False : RadioButton4.Visible = False : RadioButton5.Visible = False
+        provjera_rb_a()
+    End Sub
+
+    Private Sub Button11_Click(sender As Object, e As EventArgs) Handles Button11.Click
+        strObjekat = "sifon"
+        rotacija_bokseva(ImageList2.Images(10))
+        RadioButton2.Visible = True : RadioButton3.Visible = False : RadioButton4.Visible = False : RadioButton5.Visible = False
+        provjera_rb_a()
+    End Sub
+
+    Private Sub Button12_Click(sender As Object, e As EventArgs) Handles Button12.Click
+        strObjekat = "sifon1"
+        rotacija_bokseva(ImageList2.Images(11))
+        RadioButton2.Visible = True : RadioButton3.Visible = True : RadioButton4.Visible = False : RadioButton5.Visible = False
+        provjera_rb_a()
+    End Sub
+
+    Private Sub Button13_Click(sender As Object, e As EventArgs) Handles Button13.Click
+        strObjekat = "sifon2"
+        rotacija_bokseva(ImageList2.Images(12))
+        RadioButton2.Visible = True : RadioButton3.Visible = True : RadioButton4.Visible = False : RadioButton5.Visible = False
+        provjera_rb_a()
+    End Sub
+
+    Private Sub Button14_Click(sender As Object, e As EventArgs) Handles Button14.Click
+        strObjekat = "sifon3"
+        rotacija_bokseva(ImageList2.Images(13))
+        RadioButton2.Visible = True : RadioButton3.Visible = True : RadioButton4.Visible = False : RadioButton5.Visible = False
+        provjera_rb_a()
+    End Sub
+
+    Private Sub Button15_Click(sender As Object, e As EventArgs) Handles Button15.Click
+        strObjekat = "sifon4"
+        rotacija_bokseva(ImageList2.Images(14))
+        RadioButton2.Visible = True : RadioButton3.Visible = True : RadioButton4.Visible = True : RadioButton5.Visible = False
+        provjera_rb_a()
+    End Sub
+
+    Private Sub Button16_Click(sender As Object, e As EventArgs) Handles Button16.Click
+        strObjekat = "reduction"
+        rotacija_bokseva(ImageList2.Images(15))
+        RadioButton2.Visible = True : RadioButton3.Visible = True : RadioButton4.Visible = False : RadioButton5.Visible = False
+        provjera_rb_a()
+    End Sub
+
+    Private Sub Button17_Click(sender As Object, e As EventArgs) Handles Button17.Click
+        strObjekat = "dxelbow45"
+        rotacija_bokseva(ImageList2.Images(16))
+        RadioButton2.Visible = True : RadioButton3.Visible = True : RadioButton4.Visible = False : RadioButton5.Visible = False
+        provjera_rb_a()
+    End Sub
+
+    Private Sub Button18_Click(sender As Object, e As EventArgs) Handles Button18.Click
+        strObjekat = "dxelbow451"
+        rotacija_bokseva(ImageList2.Images(17))
+        RadioButton2.Visible = True : RadioButton3.Visible = True : RadioButton4.Visible = False : RadioButton5.Visible = False
+        provjera_rb_a()
+    End Sub
+
+    Private Sub Button19_Click(sender As Object, e As EventArgs) Handles Button19.Click
+        strObjekat = "brancheelbow"
+        rotacija_bokseva(ImageList2.Images(18))
+        RadioButton2.Visible = True : RadioButton3.Visible = True : RadioButton4.Visible = True : RadioButton5.Visible = False
+        provjera_rb_a()
+    End Sub
+
+    Private Sub Button20_Click(sender As Object, e As EventArgs) Handles Button20.Click
+        strObjekat = "brancheelbow_1"
+        rotacija_bokseva(ImageList2.Images(19))
+        RadioButton2.Visible = True : RadioButton3.Visible = True : RadioButton4.Visible = True : RadioButton5.Visible = False
+        provjera_rb_a()
+    End Sub
+
+    Private Sub Button21_Click(sender As Object, e As EventArgs) Handles Button21.Click
+        strObjekat = "dbranche45"
+        rotacija_bokseva(ImageList2.Images(20))
+        RadioButton2.Visible = True : RadioButton3.Visible = True : RadioButton4.Visible = True : RadioButton5.Visible = True
+        provjera_rb_a()
+    End Sub
+
+    Private Sub Button22_Click(sender As Object, e As EventArgs) Handles Button22.Click
+        strObjekat = "dbranche90"
+        rotacija_bokseva(ImageList2.Images(21))
+        RadioButton2.Visible = True : RadioButton3.Visible = True : RadioButton4.Visible = True : RadioButton5.Visible = True
+        provjera_rb_a()
+    End Sub
+
+    Private Sub Button25_Click(sender As Object, e As EventArgs) Handles Button25.Click
+        strObjekat = "rotb"
+        rotacija_bokseva(ImageList2.Images(22))
+        RadioButton2.Visible = True : RadioButton3.Visible = True : RadioButton4.Visible = False : RadioButton5.Visible = False
+        provjera_rb_a()
+    End Sub
+
+    Private Sub Button26_Click(sender As Object, e As EventArgs) Handles Button26.Click
+        strObjekat = "revizija"
+        rotacija_bokseva(ImageList2.Images(23))
+        RadioButton2.Visible = True : RadioButton3.Visible = True : RadioButton4.Visible = False : RadioButton5.Visible = False
+        provjera_rb_a()
+    End Sub
+
+    Private Sub Button30_Click(sender As Object, e As EventArgs) Handles Button30.Click
+        strObjekat = "vc"
+        rotacija_bokseva1(ImageList2.Images(24))
+        RadioButton2.Visible = False : RadioButton3.Visible = False : RadioButton4.Visible = False : RadioButton5.Visible = False
+        provjera_rb_a()
+    End Sub
+
+    ''' <summary>
+    ''' Takes the rotation from a picked line.
+    ''' </summary>
+    Private Sub Button28_Click(sender As Object, e As EventArgs) Handles Button28.Click
+        stari_select()
+    End Sub
+
+    Private Sub Button24_Click(sender As Object, e As EventArgs) Handles Button24.Click
+        SetFocus(Autodesk.AutoCAD.ApplicationServices.Application.MainWindow.Handle)
+        Me.Hide()
+    End Sub
+
+    ''' <summary>
+    ''' Same flow as PictureBox3_Click, with a base angle of 0°.
+    ''' </summary>
+    Private Sub PictureBox1_Click(sender As Object, e As EventArgs) Handles PictureBox1.Click
+        rotacija = 0 + kut_zaokreta
+        strTocka = "R"
+        frm.Enabled = False
+        If RadioButton1.Checked = True Then strTocka = "R"
+        If RadioButton2.Checked = True Then strTocka = "M"
+        If RadioButton3.Checked = True Then strTocka = "G"
+        If RadioButton4.Checked = True Then strTocka = "B"
+        If RadioButton5.Checked = True Then strTocka = "O"
+
+        If strObjekat = "sifon" Then
+            frm.Enabled = True
+            Me.Hide()
+            kf1 = 1.08
+            Sifon("DN 50", 90, 90, rotacija, strTocka, strLejer)
+        End If
+        If strObjekat = "sifon1" Then
+            frm.Enabled = True
+            Me.Hide()
+            kf1 = 1.08
+            Sifon1("DN 50", 90, 90, rotacija, strTocka, strLejer)
+        End If
+        If strObjekat = "sifon2" Then
+            frm.Enabled = True
+            Me.Hide()
+            kf1 = 1.08
+            Sifon2("DN 50", 90, 90, rotacija, strTocka, strLejer)
+        End If
+        If strObjekat = "sifon3" Then
+            frm.Enabled = True
+            Me.Hide()
+            kf1 = 1.08
+            Sifon3("DN 50", 90, 90, rotacija, strTocka, strLejer)
+        End If
+        If strObjekat = "sifon4" Then
+            frm.Enabled = True
+            Me.Hide()
+            kf1 = 1.08
+            Sifon4("DN 50", 90, 90, rotacija, strTocka, strLejer)
+        End If
+
+        If strObjekat = "dxelbow45" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
+        If strObjekat = "dxelbow451" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
+        If strObjekat = "kapa" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
+        If strObjekat = "elbow45" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
+        If strObjekat = "relbow45" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
+        If strObjekat = "elbow90" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
+        If strObjekat = "relbow90" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
+        If strObjekat = "rc1" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
+        If strObjekat = "vc" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
+        If strObjekat = "rc2" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
+
+        If strObjekat = "branche45" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
+        If strObjekat = "rbranche45" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
+        If strObjekat = "branche90" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
+        If strObjekat = "rbranche90" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
+        If strObjekat = "dbranche90" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
+        If strObjekat = "dbranche45" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
+        If strObjekat = "reduction" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form4)
+        If strObjekat = "brancheelbow" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
+        If strObjekat = "brancheelbow_1" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
+        If strObjekat = "rt" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
+        If strObjekat = "rg" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
+        If strObjekat = "rotb" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
+
+        If strObjekat = "revizija" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
+    End Sub
+
+    ''' <summary>
+    ''' Same flow as PictureBox3_Click, with a base angle of 45°.
+    ''' </summary>
+    Private Sub PictureBox2_Click(sender As Object, e As EventArgs) Handles PictureBox2.Click
+        rotacija = 0.78539816# + kut_zaokreta
+        strTocka = "R"
+        frm.Enabled = False
+        If RadioButton1.Checked = True Then strTocka = "R"
+        If RadioButton2.Checked = True Then strTocka = "M"
+        If RadioButton3.Checked = True Then strTocka = "G"
+        If RadioButton4.Checked = True Then strTocka = "B"
+        If RadioButton5.Checked = True Then strTocka = "O"
+
+        If strObjekat = "sifon" Then
+            frm.Enabled = True
+            Me.Hide()
+            kf1 = 1.08
+            Sifon("DN 50", 90, 90, rotacija, strTocka, strLejer)
+        End If
+        If strObjekat = "sifon1" Then
+            frm.Enabled = True
+            Me.Hide()
+            kf1 = 1.08
+            Sifon1("DN 50", 90, 90, rotacija, strTocka, strLejer)
+        End If
+        If strObjekat = "sifon2" Then
+            frm.Enabled = True
+            Me.Hide()
+            kf1 = 1.08
+            Sifon2("DN 50", 90, 90, rotacija, strTocka, strLejer)
+        End If
+        If strObjekat = "sifon3" Then
+            frm.Enabled = True
+            Me.Hide()
+            kf1 = 1.08
+            Sifon3("DN 50", 90, 90, rotacija, strTocka, strLejer)
+        End If
+        If strObjekat = "sifon4" Then
+            frm.Enabled = True
+            Me.Hide()
+            kf1 = 1.08
+            Sifon4("DN 50", 90, 90, rotacija, strTocka, strLejer)
+        End If
+
+        If strObjekat = "dxelbow45" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
+        If strObjekat = "dxelbow451" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
+        If strObjekat = "kapa" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
+        If strObjekat = "elbow45" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
+        If strObjekat = "relbow45" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
+        If strObjekat = "elbow90" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
+        If strObjekat = "relbow90" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
+        If strObjekat = "rc1" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
+        If strObjekat = "vc" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
+        If strObjekat = "rc2" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
+
+        If strObjekat = "branche45" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
+        If strObjekat = "rbranche45" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
+        If strObjekat = "branche90" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
+        If strObjekat = "rbranche90" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
+        If strObjekat = "dbranche90" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
+        If strObjekat = "dbranche45" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
+        If strObjekat = "reduction" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form4)
+        If strObjekat = "brancheelbow" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
+        If strObjekat = "brancheelbow_1" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
+        If strObjekat = "rt" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
+        If strObjekat = "rg" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
+        If strObjekat = "rotb" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
+
+        If strObjekat = "revizija" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
+    End Sub
+
+    ''' <summary>
+    ''' Hints with the direction each box draws in, the turn from Button23/stari_select included.
+    ''' </summary>
+    Private Sub PictureBox1_MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox1.MouseMove
+        tooltip1.SetToolTip(PictureBox1, "Smjer: " & (0 + kut_stupnjevi) & "°")
+    End Sub
+
+    Private Sub PictureBox2_MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox2.MouseMove
+        tooltip1.SetToolTip(PictureBox2, "Smjer: " & (45 + kut_stupnjevi) & "°")
+    End Sub
+
+    Private Sub PictureBox3_MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox3.MouseMove
+        tooltip1.SetToolTip(PictureBox3, "Smjer: " & (90 + kut_stupnjevi) & "°")
+    End Sub
+
+    Private Sub PictureBox4_MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox4.MouseMove
+        tooltip1.SetToolTip(PictureBox4, "Smjer: " & (135 + kut_stupnjevi) & "°")
+    End Sub
+
+    Private Sub PictureBox5_MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox5.MouseMove
+        tooltip1.SetToolTip(PictureBox5, "Smjer: " & (180 + kut_stupnjevi) & "°")
+    End Sub
+
+    Private Sub PictureBox6_MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox6.MouseMove
+        tooltip1.SetToolTip(PictureBox6, "Smjer: " & (225 + kut_stupnjevi) & "°")
+    End Sub
+
+    Private Sub PictureBox7_MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox7.MouseMove
+        tooltip1.SetToolTip(PictureBox7, "Smjer: " & (270 + kut_stupnjevi) & "°")
+    End Sub
+
+    Private Sub PictureBox8_MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox8.MouseMove
+        tooltip1.SetToolTip(PictureBox8, "Smjer: " & (315 + kut_stupnjevi) & "°")
+    End Sub
+
 End Class

@@ -151,4 +151,24 @@ Line:
         Me.ControlBox = False
     End Sub
 
+    ''' <summary>
+    ''' Shows the fitting in each direction box, PictureBox1 to PictureBox8 at 0° to 315° in steps of
+    ''' 45°, turned further by kut_stupnjevi. The angles count anticlockwise as in the drawing.
+    ''' </summary>
+    Public Sub rotacija_bokseva(ByVal slika As Image)
+        Dim boksevi() As PictureBox = {PictureBox1, PictureBox2, PictureBox3, PictureBox4, PictureBox5, PictureBox6, PictureBox7, PictureBox8}
+        For i As Integer = 0 To 7
+            boksevi(i).Image = frm_P.RotateImageByA(slika, -(i * 45 + kut_stupnjevi))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' For vc and kapa, which look the same from every side: each box shows the picture unturned.
+    ''' </summary>
+    Public Sub rotacija_bokseva1(ByVal slika As Image)
+        For Each boks As PictureBox In {PictureBox1, PictureBox2, PictureBox3, PictureBox4, PictureBox5, PictureBox6, PictureBox7, PictureBox8}
+            boks.Image = slika
+        Next
+    End Sub
+
 End Class

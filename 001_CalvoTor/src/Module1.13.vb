@@ -490,7 +490,7 @@ Partial Public Module Module1
                 Dim acDocEd As Editor = acDoc.Editor
 
                 Dim acDragStatus As PromptStatus
-                acDragStatus = acDocEd.Drag(acJig)
+                acDragStatus = acDocEd.Drag(acJig).Status
 
                 ' The reference is added and the transaction committed only when identifikator is
                 ' 1 after the drag. For any other value the Using block ends without Commit, and
@@ -618,7 +618,7 @@ Partial Public Module Module1
                 Dim acDocEd As Editor = acDoc.Editor
 
                 Dim acDragStatus As PromptStatus
-                acDragStatus = acDocEd.Drag(acJig)
+                acDragStatus = acDocEd.Drag(acJig).Status
 
                 If identifikator = 1 Then
                     Dim acRegAppTbl As RegAppTable

@@ -1,4 +1,5 @@
 Imports Microsoft.VisualBasic
+Imports OpenMode = Autodesk.AutoCAD.DatabaseServices.OpenMode
 Imports System
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry

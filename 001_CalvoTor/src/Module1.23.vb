@@ -12,6 +12,7 @@ Imports System.Runtime.InteropServices
 Imports System.Windows.Forms
 Imports System.Runtime
 Imports Microsoft.VisualBasic
+Imports OpenMode = Autodesk.AutoCAD.DatabaseServices.OpenMode
 Imports Newtonsoft.Json
 
 Partial Public Module Module1

@@ -64,7 +64,7 @@ Partial Public Module Module1
         ' after the block is placed.
         Dim kfdn As Double = oznakamanji
 
-        Dim acDocMgr As DocumentManager = Core.Application.DocumentManager
+        Dim acDocMgr As DocumentCollection = Core.Application.DocumentManager
         Dim acCurDb As Database
         Dim acDoc As Document = acDocMgr.MdiActiveDocument
         acCurDb = acDoc.Database

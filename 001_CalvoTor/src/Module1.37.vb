@@ -1641,4 +1641,39 @@ Partial Public Module Module1
         End If
     End Sub
 
+    Public Declare Auto Function SetFocus Lib "user32.dll" (ByVal hWnd As IntPtr) As IntPtr
+    Public ROLLOVER_ As String
+    ''' <summary>
+    ''' ISS_O_PROVODNICI draws the schematic with Prastara_shema; after an error it runs it once more.
+    ''' </summary>
+    Public Sub ISshema()
+        Prastara_shema()
+    End Sub
+    Public Sub ISshema1()
+        Prastara_shema()
+    End Sub
+
+    Public Function UKLJUCI_ROLLOVER()
+        ' Only the exact string "1" turns the hover display on. Any other value, including
+        ' Nothing, skips it, and True is returned either way.
+        If ROLLOVER_ = "1" Then
+            SetFocus(Application.MainWindow.Handle)
+            ' Each call with ROLLOVER_ = "1" adds the handler again, so repeated calls give
+            ' repeated hover events until matched by as many removals.
+            AddHandler Application.DocumentManager.MdiActiveDocument.Editor.PointMonitor, AddressOf AppExtension.Editor_PointMonitorXData
+
+        End If
+        Return True
+
+    End Function
+    Public Function GASI_ROLLOVER()
+
+        SetFocus(Application.MainWindow.Handle)
+        ' This detaches from the editor of whichever document is active now, so it only undoes the
+        ' attach made while that same document was active. Each call removes one attachment.
+        RemoveHandler Application.DocumentManager.MdiActiveDocument.Editor.PointMonitor, AddressOf AppExtension.Editor_PointMonitorXData
+        Return True
+
+
+    End Function
 End Module

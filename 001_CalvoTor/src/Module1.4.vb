@@ -9,6 +9,7 @@ Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Colors
 Imports Microsoft.VisualBasic
+Imports OpenMode = Autodesk.AutoCAD.DatabaseServices.OpenMode
 Imports System.Drawing.Drawing2D
 
 Partial Public Module Module1

@@ -10,8 +10,6 @@ Imports ZwSoft.ZwCAD.Colors
 Imports Control = System.Windows.Forms.Control
 
 Partial Public Module Module1
-    Public Declare Auto Function SetFocus Lib "user32.dll" (ByVal hWnd As IntPtr) As IntPtr
-    Public ROLLOVER_ As String
     Public POM_SERVER_TEKST As String = "https://licenses.vendor.example/api/licenses/"
 
 
@@ -51,27 +49,4 @@ Partial Public Module Module1
     End Function
 
 
-    Public Function UKLJUCI_ROLLOVER()
-        ' Only the exact string "1" turns the hover display on. Any other value, including
-        ' Nothing, skips it, and True is returned either way.
-        If ROLLOVER_ = "1" Then
-            SetFocus(Application.MainWindow.Handle)
-            ' Each call with ROLLOVER_ = "1" adds the handler again, so repeated calls give
-            ' repeated hover events until matched by as many removals.
-            AddHandler Application.DocumentManager.MdiActiveDocument.Editor.PointMonitor, AddressOf AppExtension.Editor_PointMonitorXData
-
-        End If
-        Return True
-
-    End Function
-    Public Function GASI_ROLLOVER()
-
-        SetFocus(Application.MainWindow.Handle)
-        ' This detaches from the editor of whichever document is active now, so it only undoes the
-        ' attach made while that same document was active. Each call removes one attachment.
-        RemoveHandler Application.DocumentManager.MdiActiveDocument.Editor.PointMonitor, AddressOf AppExtension.Editor_PointMonitorXData
-        Return True
-
-
-    End Function
 End Module

@@ -99,7 +99,7 @@ Partial Module Module1_n
                             acObjIdColl = New ObjectIdCollection(aCoreSelSet.GetObjectIds)
 
                             For Each acObjId In acObjIdColl
-                                Dim circleEnt As Entity = Tra.GetObject(acObjId, OpenMode.ForRead)
+                                Dim circleEnt As Entity = Tra.GetObject(acObjId, ADb.OpenMode.ForRead)
 
 
                                 Dim COUNT As Integer = 0
@@ -176,14 +176,14 @@ Partial Module Module1_n
 
                                 ' The same circle is opened again for write, because extended data
                                 ' can only be assigned to an object that is open for write.
-                                Dim CIRle1 As DBObject = Tra.GetObject(circleEnt.ObjectId, OpenMode.ForWrite)
+                                Dim CIRle1 As DBObject = Tra.GetObject(circleEnt.ObjectId, ADb.OpenMode.ForWrite)
 
 
                                 ' Extended data under an application name is only accepted once
                                 ' that name is registered in the RegAppTable. The table is opened
                                 ' for write only when the name is missing. After the first
                                 ' addition, Has returns True, so later circles skip this block.
-                                Dim regAppTbl As RegAppTable = Tra.GetObject(acdb.RegAppTableId, OpenMode.ForRead)
+                                Dim regAppTbl As RegAppTable = Tra.GetObject(acdb.RegAppTableId, ADb.OpenMode.ForRead)
                                 If Not regAppTbl.Has("ISScad_INFO") Then
                                     regAppTbl.UpgradeOpen()
                                     Dim regAppTableRcd As RegAppTableRecord = New RegAppTableRecord()
@@ -400,7 +400,7 @@ Partial Module Module1_n
                             acObjIdColl = New ObjectIdCollection(aCoreSelSet.GetObjectIds)
 
                             For Each acObjId In acObjIdColl
-                                Dim circleEnt As Entity = Tra.GetObject(acObjId, OpenMode.ForRead)
+                                Dim circleEnt As Entity = Tra.GetObject(acObjId, ADb.OpenMode.ForRead)
 
 
                                 Dim COUNT As Integer = 0
@@ -472,13 +472,13 @@ Partial Module Module1_n
 
                                 ' The circle has to be open for write before XData can be
                                 ' assigned.
-                                Dim CIRle1 As DBObject = Tra.GetObject(circleEnt.ObjectId, OpenMode.ForWrite)
+                                Dim CIRle1 As DBObject = Tra.GetObject(circleEnt.ObjectId, ADb.OpenMode.ForWrite)
 
 
                                 ' The application name must be registered before extended data can
                                 ' be stored under it. Only the first circle in a drawing without
                                 ' the registration adds it.
-                                Dim regAppTbl As RegAppTable = Tra.GetObject(acdb.RegAppTableId, OpenMode.ForRead)
+                                Dim regAppTbl As RegAppTable = Tra.GetObject(acdb.RegAppTableId, ADb.OpenMode.ForRead)
                                 If Not regAppTbl.Has("ISScad_INFO") Then
                                     regAppTbl.UpgradeOpen()
                                     Dim regAppTableRcd As RegAppTableRecord = New RegAppTableRecord()

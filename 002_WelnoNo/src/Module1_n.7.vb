@@ -533,7 +533,7 @@ Partial Module Module1_n
                             Dim blockTable_sp As BlockTable =
                                  tr.GetObject(doc1.Database.BlockTableId,
                                                 OpenMode.ForRead)
-                            tr.GetObject(blockTable_sp(BlockTableRecord.ModelSpace), OpenMode.ForWrite).AppendEntity(sol)
+                            CType(tr.GetObject(blockTable_sp(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord).AppendEntity(sol)
 
                             tr.AddNewlyCreatedDBObject(sol, True)
 

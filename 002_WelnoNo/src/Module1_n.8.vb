@@ -24,7 +24,7 @@ Partial Module Module1_n
         ' entries are orange, the last one wins. mypalleteWD must already be set, because no error
         ' trap is active yet at this point.
         For icl = 0 To mypalleteWD.ListView2.Items.Count - 1
-            If mypalleteWD.ListView2.Items(icl).SubItems(0).BackColor = Color.Orange Then sel_profil = mypalleteWD.ListView2.Items(icl).SubItems(0).Text
+            If mypalleteWD.ListView2.Items(icl).SubItems(0).BackColor = System.Drawing.Color.Orange Then sel_profil = mypalleteWD.ListView2.Items(icl).SubItems(0).Text
         Next
 
         Mat_kan = "PVC"
@@ -211,13 +211,13 @@ Partial Module Module1_n
             If mypalleteWD.ListView2.Items(ip).SubItems(0).Text = sel_profil Then
                 ' Entries added after Clear start with the default colour, so only matching
                 ' entries end up orange.
-                mypalleteWD.ListView2.Items(ip).SubItems(0).BackColor = Color.Orange
+                mypalleteWD.ListView2.Items(ip).SubItems(0).BackColor = System.Drawing.Color.Orange
                 sel_profilprov = 1
             End If
         Next
         ' This fallback keeps exactly one entry highlighted whenever the list has items and the
         ' old size is no longer offered.
-        If sel_profilprov = 0 Then mypalleteWD.ListView2.Items(0).SubItems(0).BackColor = Color.Orange
+        If sel_profilprov = 0 Then mypalleteWD.ListView2.Items(0).SubItems(0).BackColor = System.Drawing.Color.Orange
 
     End Sub
 

@@ -11,7 +11,7 @@ Imports acRtm = Autodesk.AutoCAD.Runtime
 Imports acGe = Autodesk.AutoCAD.Geometry
 Imports acEd = Autodesk.AutoCAD.EditorInput
 
-Imports CalvoTor = CalvoTor.CadObjects
+Imports CalvoTor
 
 Imports Autodesk.AutoCAD.Windows
 Imports System.Windows.Forms
@@ -268,6 +268,33 @@ Partial Module Module1_n
 
         Return True
     End Function
+
+
+    ''' <summary>
+    ''' Layers the commands draw on: the floor data circle and the calculation table.
+    ''' </summary>
+    Public Sub KREIRAJ_POTREBNE_LEJERE()
+
+        On Error Resume Next
+        kreiraj_lejer("ISScad_INFO", 111)
+        kreiraj_lejer("ISScad_PRORACUN", 7)
+
+    End Sub
+
+
+    ''' <summary>
+    ''' Loads the saved settings that the commands read: material, sewer type and make, and the
+    ''' program folder written by the launcher.
+    ''' </summary>
+    Public Sub PROVJERI_POSTAVKE()
+
+        On Error Resume Next
+        Mat_kan = CalvoTor.ISSdllv17.ocitaj_materijal()
+        Tip_kan = CalvoTor.ISSdllv17.ocitaj_tip_kan()
+        Pro_kan = CalvoTor.ISSdllv17.ocitaj_pro_kan()
+        Putanja_Glavnog_Foldera = Trim(Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\CADProgrami", "Putanja", Nothing))
+
+    End Sub
 
 
     ''' <summary>

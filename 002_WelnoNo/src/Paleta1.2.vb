@@ -148,6 +148,237 @@ Partial Public Class Paleta1
         Doc.SendStringToExecute("ISSBROJACSANO ", True, False, False)
     End Sub
 
+    Private Sub Button1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button1.Click
+        ' Form_n1 adds a floor when Novi_nivo_int is 1. It hides itself while points are picked,
+        ' so it is shown modeless.
+        Novi_nivo_int = 1
+        frm_nivo.TextBox1.Text = ""
+        frm_nivo.TextBox2.Text = ""
+        frm_nivo.TextBox3.Text = ""
+        frm_nivo.TextBox4.Text = ""
+        frm_nivo.TextBox5.Text = ""
+        frm_nivo.TextBox6.Text = ""
+        frm_nivo.TextBox7.Text = ""
+        frm_nivo.TextBox8.Text = ""
+        frm_nivo.TextBox9.Text = ""
+        frm_nivo.TextBox10.Text = ""
+        Application.ShowModelessDialog(frm_nivo)
+    End Sub
+
+    Private Sub Button2_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button2.Click
+        On Error Resume Next
+        Err.Number = 0
+        ind_public = ListView1.SelectedItems(0).Index
+        If Err.Number <> 0 Then
+            MsgBox("Označite etazu u izborniku prije pritiska na alat!", , Naziv_aplikacije)
+            Exit Sub
+        End If
+        ' Form_n1 edits the floor at ind_public when Novi_nivo_int is 0. Its fields are filled
+        ' from the palette row and from position ind_public of the ISScad_INFO lists.
+        Novi_nivo_int = 0
+        frm_nivo.TextBox1.Text = ListView1.Items(ind_public).SubItems(1).Text
+        frm_nivo.NumericUpDown1.Value = CDec(ListView1.Items(ind_public).SubItems(2).Text)
+
+        Dim docum As Document = Application.DocumentManager.MdiActiveDocument
+        Using docum.LockDocument()
+            Using tr As Transaction = docum.Database.TransactionManager.StartTransaction()
+                Dim oTValue(1) As TypedValue
+                oTValue.SetValue(New TypedValue(DxfCode.Start, "Circle,"), 0)
+                oTValue.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ISScad_INFO"), 1)
+                Dim oPSR As EditorInput.PromptSelectionResult = docum.Editor.SelectAll(New EditorInput.SelectionFilter(oTValue))
+                If oPSR.Status = EditorInput.PromptStatus.OK Then
+                    Dim oEnt As Entity = tr.GetObject(oPSR.Value.GetObjectIds()(0), OpenMode.ForRead)
+                    Dim polja() As TypedValue = oEnt.GetXDataForApplication("ISScad_INFO").AsArray()
+                    frm_nivo.TextBox2.Text = polja(3).Value.ToString.Split(";")(ind_public)
+                    frm_nivo.TextBox3.Text = polja(4).Value.ToString.Split(";")(ind_public)
+                    frm_nivo.TextBox4.Text = "0"
+                    frm_nivo.TextBox5.Text = polja(5).Value.ToString.Split(";")(ind_public)
+                    frm_nivo.TextBox6.Text = polja(6).Value.ToString.Split(";")(ind_public)
+                    frm_nivo.TextBox7.Text = "0"
+                    frm_nivo.TextBox8.Text = polja(7).Value.ToString.Split(";")(ind_public)
+                    frm_nivo.TextBox9.Text = polja(8).Value.ToString.Split(";")(ind_public)
+                    frm_nivo.TextBox10.Text = "0"
+                End If
+                tr.Commit()
+            End Using
+        End Using
+        Application.ShowModelessDialog(frm_nivo)
+    End Sub
+
+    Private Sub Button3_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button3.Click
+        ISSCADCOM3()
+    End Sub
+
+    Private Sub Button4_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button4.Click
+        ISSCADCOM4()
+    End Sub
+
+    ''' <summary>
+    ''' Removes the selected floor from every ISScad_INFO list. The circle goes with the last floor,
+    ''' so the palette falls back to Nivo0.
+    ''' </summary>
+    Private Sub Button5_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button5.Click
+        On Error Resume Next
+        Err.Number = 0
+        Dim INDEX As Integer = ListView1.SelectedItems(0).Index
+        If Err.Number <> 0 Then
+            MsgBox("Označite etazu u izborniku prije pritiska na alat!", , Naziv_aplikacije)
+            Exit Sub
+        End If
+
+        Dim docum As Document = Application.DocumentManager.MdiActiveDocument
+        Using docum.LockDocument()
+            Using tr As Transaction = docum.Database.TransactionManager.StartTransaction()
+                Dim oTValue(1) As TypedValue
+                oTValue.SetValue(New TypedValue(DxfCode.Start, "Circle,"), 0)
+                oTValue.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ISScad_INFO"), 1)
+                Dim oPSR As EditorInput.PromptSelectionResult = docum.Editor.SelectAll(New EditorInput.SelectionFilter(oTValue))
+                If oPSR.Status = EditorInput.PromptStatus.OK Then
+                    For Each oID As ObjectId In oPSR.Value.GetObjectIds()
+                        Dim oEnt As Entity = tr.GetObject(oID, OpenMode.ForWrite)
+                        Dim polja() As TypedValue = oEnt.GetXDataForApplication("ISScad_INFO").AsArray()
+                        If polja(1).Value.ToString.Split(";").Length < 2 Then
+                            oEnt.Erase()
+                        Else
+                            For i As Integer = 1 To 8
+                                Dim niz As New List(Of String)(polja(i).Value.ToString.Split(";"))
+                                niz.RemoveAt(INDEX)
+                                polja(i) = New TypedValue(DxfCode.ExtendedDataAsciiString, String.Join(";", niz))
+                            Next
+                            oEnt.XData = New ResultBuffer(polja)
+                        End If
+                    Next
+                End If
+                tr.Commit()
+            End Using
+        End Using
+        Ispuni_Listview()
+    End Sub
+
+    Private Sub Button6_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button6.Click
+        Ispuni_Listview()
+    End Sub
+
+    Private Sub Button7_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button7.Click
+        On Error Resume Next
+
+        Dim monitor As Screen = Screen.FromControl(mypalleteWD)
+
+        Dim monitorName As String = monitor.DeviceName.ToString
+
+        Registry.SetValue("HKEY_CURRENT_USER\Software\ESSmonitor", "ESSmonitor", monitorName)
+
+        Utils.SetFocusToDwgView()
+        Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
+
+        Doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        Doc.SendStringToExecute("ISSREGO ", True, False, False)
+    End Sub
+
+    Private Sub Button8_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button8.Click
+        On Error Resume Next
+
+        Dim monitor As Screen = Screen.FromControl(mypalleteWD)
+
+        Dim monitorName As String = monitor.DeviceName.ToString
+
+        Registry.SetValue("HKEY_CURRENT_USER\Software\ESSmonitor", "ESSmonitor", monitorName)
+
+        Utils.SetFocusToDwgView()
+        Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
+
+        Doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        Doc.SendStringToExecute("ISSMATERIJALO ", True, False, False)
+    End Sub
+
+    Private Sub Button9_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button9.Click
+        On Error Resume Next
+
+        Dim monitor As Screen = Screen.FromControl(mypalleteWD)
+
+        Dim monitorName As String = monitor.DeviceName.ToString
+
+        Registry.SetValue("HKEY_CURRENT_USER\Software\ESSmonitor", "ESSmonitor", monitorName)
+
+        Utils.SetFocusToDwgView()
+        Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
+
+        Doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        Doc.SendStringToExecute("ISSLINIJAO ", True, False, False)
+    End Sub
+
+    Private Sub Button10_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button10.Click
+        On Error Resume Next
+
+        Dim monitor As Screen = Screen.FromControl(mypalleteWD)
+
+        Dim monitorName As String = monitor.DeviceName.ToString
+
+        Registry.SetValue("HKEY_CURRENT_USER\Software\ESSmonitor", "ESSmonitor", monitorName)
+
+        Utils.SetFocusToDwgView()
+        Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
+
+        Doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        Doc.SendStringToExecute("ISSCIJEVO ", True, False, False)
+    End Sub
+
+    Private Sub Button19_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button19.Click
+        Utils.SetFocusToDwgView()
+        Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
+
+        Doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        Doc.SendStringToExecute("ISSCADCOM14 ", True, False, False)
+    End Sub
+
+    Private Sub Button20_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button20.Click
+        Utils.SetFocusToDwgView()
+        Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
+
+        Doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        Doc.SendStringToExecute("ISSCADCOM15 ", True, False, False)
+    End Sub
+
+    Private Sub Button23_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button23.Click
+        Utils.SetFocusToDwgView()
+        Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
+
+        Doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        Doc.SendStringToExecute("ISSCADCOM17 ", True, False, False)
+    End Sub
+
+    Private Sub Button24_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button24.Click
+        Utils.SetFocusToDwgView()
+        Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
+
+        Doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        Doc.SendStringToExecute("ISSCADCOM18 ", True, False, False)
+    End Sub
+
+    Private Sub Button21_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button21.Click
+        Utils.SetFocusToDwgView()
+        Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
+
+        Doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        Doc.SendStringToExecute("ISSCADCOM19 ", True, False, False)
+    End Sub
+
+    Private Sub Button22_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button22.Click
+        Utils.SetFocusToDwgView()
+        Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
+
+        Doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
+        Doc.SendStringToExecute("ISSCADCOM20 ", True, False, False)
+    End Sub
+
+    Private Sub ListView1_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ListView1.SelectedIndexChanged
+
+    End Sub
+
+    Private Sub Paleta1_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
+
+    End Sub
+
     ''' <summary>
     ''' Typed keys are limited to letters, digits, control keys such as Backspace, and "_" and "-".
     ''' Spaces and other punctuation are rejected. Text that is pasted or set from code does not
@@ -634,6 +865,11 @@ Partial Public Class Paleta1
     ''' from one button to another without crossing it keeps the earlier hint.
     ''' </summary>
     Private Sub GroupBox2_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles GroupBox2.MouseMove
+        alat_int = 1
+        Label1.Visible = False
+    End Sub
+
+    Private Sub Paleta1_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseMove
         alat_int = 1
         Label1.Visible = False
     End Sub

@@ -57,7 +57,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
         public static Windows.Window MainWindow => Core.Application.MainWindow;
         public static object GetSystemVariable(string name) => Core.Application.GetSystemVariable(name);
         public static void SetSystemVariable(string name, object value) => Core.Application.SetSystemVariable(name, value);
-        public static DialogResult ShowModalDialog(Form formToShow) => formToShow.ShowDialog();
+        public static DialogResult ShowModalDialog(Form formToShow) { Host.EnsureTimer(); return formToShow.ShowDialog(); }
         public static void ShowModelessDialog(Form formToShow) => formToShow.Show();
     }
 

@@ -44,6 +44,12 @@ namespace Autodesk.AutoCAD.EditorInput
         public void AddAllowedClass(Type type, bool exactMatch) { Allowed.Add((type, exactMatch)); }
     }
 
+    public sealed class PromptStringOptions : PromptOptions
+    {
+        public PromptStringOptions(string message) : base(message) { }
+        public bool AllowSpaces { get; set; }
+    }
+
     public sealed class JigPromptPointOptions : PromptOptions
     {
         public JigPromptPointOptions(string message) : base(message) { }
@@ -52,8 +58,9 @@ namespace Autodesk.AutoCAD.EditorInput
 
     public class PromptResult
     {
-        internal PromptResult(PromptStatus s) { Status = s; }
+        internal PromptResult(PromptStatus s, string text = "") { Status = s; StringResult = text; }
         public PromptStatus Status { get; }
+        public string StringResult { get; }
     }
 
     public sealed class PromptPointResult : PromptResult
@@ -171,8 +178,9 @@ namespace Autodesk.AutoCAD.EditorInput
         static ViewTableRecord Copy(ViewTableRecord v) => new ViewTableRecord
         { CenterPoint = v.CenterPoint, Height = v.Height, Width = v.Width, ViewDirection = v.ViewDirection, Target = v.Target, ViewTwist = v.ViewTwist };
 
-        IEnumerable<Entity> ModelSpace()
-            => Document.Database.Space(BlockTableRecord.ModelSpace).Select(i => (Entity)i.Obj).Where(e => e.Visible);
+        /// <summary>Model space, the invisible entities too only when asked (as SelectAll scans the whole drawing).</summary>
+        IEnumerable<Entity> ModelSpace(bool invisible = false)
+            => Document.Database.Space(BlockTableRecord.ModelSpace).Select(i => (Entity)i.Obj).Where(e => invisible || e.Visible);
 
         /// <summary>Entities under p, nearest first (within the pick tolerance).</summary>
         internal List<Entity> At(Point3d p)
@@ -204,6 +212,17 @@ namespace Autodesk.AutoCAD.EditorInput
         }
 
         public PromptPointResult GetPoint(PromptPointOptions options) => Point(options.Message);
+
+        /// <summary>A typed line: Enter gives OK with "", *Cancel* Cancel. Without AllowSpaces a
+        /// space ends the string, as Enter does, and what follows it is the next input.</summary>
+        public PromptResult GetString(PromptStringOptions options)
+        {
+            var line = Host.Ask(options.Message);
+            if (line == null) return new PromptResult(PromptStatus.Cancel);
+            int sp = options.AllowSpaces ? -1 : line.IndexOf(' ');
+            if (sp >= 0) { Host.Unread(line.Substring(sp + 1)); line = line.Substring(0, sp); }
+            return new PromptResult(PromptStatus.OK, line);
+        }
 
         public PromptEntityResult GetEntity(PromptEntityOptions options)
         {
@@ -239,7 +258,7 @@ namespace Autodesk.AutoCAD.EditorInput
             return Result(picked.Distinct(), filter);
         }
 
-        public PromptSelectionResult SelectAll(SelectionFilter filter) => Result(ModelSpace(), filter);
+        public PromptSelectionResult SelectAll(SelectionFilter filter) => Result(ModelSpace(true), filter);
 
         static PromptSelectionResult Result(IEnumerable<Entity> ents, SelectionFilter filter)
         {

@@ -73,8 +73,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
                 {
                     var app = (string)g[0].Value;
                     if (regApps != null && !regApps.Has(app)) throw new Exception("eRegappIdNotFound");
-                    var old = Groups(xdata).FirstOrDefault(o => string.Equals((string)o[0].Value, app, StringComparison.OrdinalIgnoreCase));
-                    var list = Groups(xdata).Where(o => o != old).SelectMany(o => o).ToList();
+                    var list = Groups(xdata).Where(o => !string.Equals((string)o[0].Value, app, StringComparison.OrdinalIgnoreCase)).SelectMany(o => o).ToList();
                     if (g.Count > 1) list.AddRange(g);
                     xdata = list;
                 }
