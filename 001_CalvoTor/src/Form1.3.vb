@@ -125,7 +125,7 @@ Line:
 
     End Sub
 
-    Private Sub Form1_Shown(sender As Object, e As EventArgs)
+    Private Sub Form1_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         Dim img As Image = My.Resources.zatvori
         Button24.Image = ResizeImageForButton(img, Button24, 30)
         Button24.ImageAlign = ContentAlignment.MiddleCenter
