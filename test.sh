@@ -7,6 +7,8 @@ tests=$(ls */tests/*.Tests.*proj)
 for p in $projects $tests; do
   [ -f "$p" ] && dotnet build "$p" -nologo -v q -clp:ErrorsOnly
 done
+# The launcher finds the stand-in host as it would find an installed AutoCAD.
+mono stubs/acad/bin/Debug/net48/acad.exe /register
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 export MONO_IOMAP=all
 passed=0; failed=0

@@ -54,6 +54,23 @@ public class LauncherTests
     }
 
     [Fact]
+    public void Pokreni_s_AutoCADom_starts_the_registered_host_with_WelnoNo_and_the_palette()
+    {
+        // The host inherits the launcher's standard input and output: the open input keeps it
+        // running, and its output tells what it loaded.
+        var p = StartLauncher(BuildDir);
+        var output = new System.Text.StringBuilder();
+        p.OutputDataReceived += (s, e) => { lock (output) output.AppendLine(e.Data); };
+        p.BeginOutputReadLine();
+        Click(232, 237);
+        Assert.True(p.WaitForExit(15000));
+        for (int i = 0; i < 100 && !output.ToString().Contains("Command: _.ISSCAD"); i++) Thread.Sleep(200);
+        Assert.Contains("Loaded WelnoNo.dll", output.ToString());
+        Assert.NotEqual("", WaitForWindow("ISScad v25"));
+        p.StandardInput.Close();
+    }
+
+    [Fact]
     public void Izlaz_closes_the_launcher()
     {
         var p = StartLauncher(BuildDir);
