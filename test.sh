@@ -14,7 +14,8 @@ export MONO_IOMAP=all
 passed=0; failed=0
 for p in $tests; do
   name=$(basename "$p" .vbproj); name=${name%.csproj}
-  out=$(xvfb-run -a mono "$runner" "$(dirname "$p")/bin/Debug/net48/$name.dll" -noshadow 2>&1 | tee /dev/stderr) || true
+  out=$(xvfb-run -a mono "$runner" "$(dirname "$p")/bin/Debug/net48/$name.dll" -noshadow 2>&1) || true
+  echo "$out"
   line=$(echo "$out" | grep -E "^ +$name +Total:" | tail -1)
   total=$(echo "$line" | sed -E 's/.*Total: ([0-9]+).*/\1/'); errs=$(echo "$line" | sed -E 's/.*Errors: ([0-9]+).*/\1/')
   fail=$(echo "$line" | sed -E 's/.*Failed: ([0-9]+).*/\1/'); skip=$(echo "$line" | sed -E 's/.*Skipped: ([0-9]+).*/\1/')
