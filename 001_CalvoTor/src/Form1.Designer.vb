@@ -114,7 +114,7 @@ Partial Class Form1
         Me.Button1.Name = "Button1"
         Me.Button1.Size = New System.Drawing.Size(110, 30)
         Me.Button1.TabIndex = 0
-        Me.Button1.Text = "Button1"
+        Me.Button1.Text = "elbow45"
         '
         'Button2
         '
@@ -122,7 +122,7 @@ Partial Class Form1
         Me.Button2.Name = "Button2"
         Me.Button2.Size = New System.Drawing.Size(110, 30)
         Me.Button2.TabIndex = 1
-        Me.Button2.Text = "Button2"
+        Me.Button2.Text = "relbow45"
         '
         'Button3
         '
@@ -130,7 +130,7 @@ Partial Class Form1
         Me.Button3.Name = "Button3"
         Me.Button3.Size = New System.Drawing.Size(110, 30)
         Me.Button3.TabIndex = 2
-        Me.Button3.Text = "Button3"
+        Me.Button3.Text = "elbow90"
         '
         'Button4
         '
@@ -138,7 +138,7 @@ Partial Class Form1
         Me.Button4.Name = "Button4"
         Me.Button4.Size = New System.Drawing.Size(110, 30)
         Me.Button4.TabIndex = 3
-        Me.Button4.Text = "Button4"
+        Me.Button4.Text = "relbow90"
         '
         'Button5
         '
@@ -146,7 +146,7 @@ Partial Class Form1
         Me.Button5.Name = "Button5"
         Me.Button5.Size = New System.Drawing.Size(110, 30)
         Me.Button5.TabIndex = 4
-        Me.Button5.Text = "Button5"
+        Me.Button5.Text = "branche45"
         '
         'Button6
         '
@@ -154,7 +154,7 @@ Partial Class Form1
         Me.Button6.Name = "Button6"
         Me.Button6.Size = New System.Drawing.Size(110, 30)
         Me.Button6.TabIndex = 5
-        Me.Button6.Text = "Button6"
+        Me.Button6.Text = "rbranche45"
         '
         'Button7
         '
@@ -162,7 +162,7 @@ Partial Class Form1
         Me.Button7.Name = "Button7"
         Me.Button7.Size = New System.Drawing.Size(110, 30)
         Me.Button7.TabIndex = 6
-        Me.Button7.Text = "Button7"
+        Me.Button7.Text = "branche90"
         '
         'GroupBox4
         '
@@ -185,7 +185,7 @@ Partial Class Form1
         Me.Button8.Name = "Button8"
         Me.Button8.Size = New System.Drawing.Size(110, 30)
         Me.Button8.TabIndex = 0
-        Me.Button8.Text = "Button8"
+        Me.Button8.Text = "rbranche90"
         '
         'Button9
         '
@@ -193,7 +193,7 @@ Partial Class Form1
         Me.Button9.Name = "Button9"
         Me.Button9.Size = New System.Drawing.Size(110, 30)
         Me.Button9.TabIndex = 1
-        Me.Button9.Text = "Button9"
+        Me.Button9.Text = "rc1"
         '
         'Button10
         '
@@ -201,7 +201,7 @@ Partial Class Form1
         Me.Button10.Name = "Button10"
         Me.Button10.Size = New System.Drawing.Size(110, 30)
         Me.Button10.TabIndex = 2
-        Me.Button10.Text = "Button10"
+        Me.Button10.Text = "rc2"
         '
         'Button11
         '
@@ -209,7 +209,7 @@ Partial Class Form1
         Me.Button11.Name = "Button11"
         Me.Button11.Size = New System.Drawing.Size(110, 30)
         Me.Button11.TabIndex = 3
-        Me.Button11.Text = "Button11"
+        Me.Button11.Text = "sifon"
         '
         'Button12
         '
@@ -217,7 +217,7 @@ Partial Class Form1
         Me.Button12.Name = "Button12"
         Me.Button12.Size = New System.Drawing.Size(110, 30)
         Me.Button12.TabIndex = 4
-        Me.Button12.Text = "Button12"
+        Me.Button12.Text = "sifon1"
         '
         'Button13
         '
@@ -225,7 +225,7 @@ Partial Class Form1
         Me.Button13.Name = "Button13"
         Me.Button13.Size = New System.Drawing.Size(110, 30)
         Me.Button13.TabIndex = 5
-        Me.Button13.Text = "Button13"
+        Me.Button13.Text = "sifon2"
         '
         'Button14
         '
@@ -233,7 +233,7 @@ Partial Class Form1
         Me.Button14.Name = "Button14"
         Me.Button14.Size = New System.Drawing.Size(110, 30)
         Me.Button14.TabIndex = 6
-        Me.Button14.Text = "Button14"
+        Me.Button14.Text = "sifon3"
         '
         'GroupBox5
         '
@@ -256,7 +256,7 @@ Partial Class Form1
         Me.Button15.Name = "Button15"
         Me.Button15.Size = New System.Drawing.Size(110, 30)
         Me.Button15.TabIndex = 0
-        Me.Button15.Text = "Button15"
+        Me.Button15.Text = "sifon4"
         '
         'Button16
         '
@@ -264,7 +264,7 @@ Partial Class Form1
         Me.Button16.Name = "Button16"
         Me.Button16.Size = New System.Drawing.Size(110, 30)
         Me.Button16.TabIndex = 1
-        Me.Button16.Text = "Button16"
+        Me.Button16.Text = "reduction"
         '
         'Button17
         '
@@ -272,7 +272,7 @@ Partial Class Form1
         Me.Button17.Name = "Button17"
         Me.Button17.Size = New System.Drawing.Size(110, 30)
         Me.Button17.TabIndex = 2
-        Me.Button17.Text = "Button17"
+        Me.Button17.Text = "dxelbow45"
         '
         'Button18
         '
@@ -280,7 +280,7 @@ Partial Class Form1
         Me.Button18.Name = "Button18"
         Me.Button18.Size = New System.Drawing.Size(110, 30)
         Me.Button18.TabIndex = 3
-        Me.Button18.Text = "Button18"
+        Me.Button18.Text = "dxelbow451"
         '
         'Button19
         '
@@ -288,7 +288,7 @@ Partial Class Form1
         Me.Button19.Name = "Button19"
         Me.Button19.Size = New System.Drawing.Size(110, 30)
         Me.Button19.TabIndex = 4
-        Me.Button19.Text = "Button19"
+        Me.Button19.Text = "brancheelbow"
         '
         'Button20
         '
@@ -296,7 +296,7 @@ Partial Class Form1
         Me.Button20.Name = "Button20"
         Me.Button20.Size = New System.Drawing.Size(110, 30)
         Me.Button20.TabIndex = 5
-        Me.Button20.Text = "Button20"
+        Me.Button20.Text = "brancheelbow_1"
         '
         'Button21
         '
@@ -304,7 +304,7 @@ Partial Class Form1
         Me.Button21.Name = "Button21"
         Me.Button21.Size = New System.Drawing.Size(110, 30)
         Me.Button21.TabIndex = 6
-        Me.Button21.Text = "Button21"
+        Me.Button21.Text = "dbranche45"
         '
         'GroupBox6
         '
@@ -325,7 +325,7 @@ Partial Class Form1
         Me.Button22.Name = "Button22"
         Me.Button22.Size = New System.Drawing.Size(110, 30)
         Me.Button22.TabIndex = 0
-        Me.Button22.Text = "Button22"
+        Me.Button22.Text = "dbranche90"
         '
         'Button25
         '
@@ -333,7 +333,7 @@ Partial Class Form1
         Me.Button25.Name = "Button25"
         Me.Button25.Size = New System.Drawing.Size(110, 30)
         Me.Button25.TabIndex = 1
-        Me.Button25.Text = "Button25"
+        Me.Button25.Text = "rotb"
         '
         'Button26
         '
@@ -341,7 +341,7 @@ Partial Class Form1
         Me.Button26.Name = "Button26"
         Me.Button26.Size = New System.Drawing.Size(110, 30)
         Me.Button26.TabIndex = 2
-        Me.Button26.Text = "Button26"
+        Me.Button26.Text = "revizija"
         '
         'Button28
         '
@@ -349,7 +349,7 @@ Partial Class Form1
         Me.Button28.Name = "Button28"
         Me.Button28.Size = New System.Drawing.Size(110, 30)
         Me.Button28.TabIndex = 3
-        Me.Button28.Text = "Button28"
+        Me.Button28.Text = "Kut iz linije"
         '
         'Button30
         '
@@ -357,7 +357,7 @@ Partial Class Form1
         Me.Button30.Name = "Button30"
         Me.Button30.Size = New System.Drawing.Size(110, 30)
         Me.Button30.TabIndex = 4
-        Me.Button30.Text = "Button30"
+        Me.Button30.Text = "vc"
         '
         'GroupBox2
         '
@@ -509,7 +509,7 @@ Partial Class Form1
         Me.Label2.Name = "Label2"
         Me.Label2.Size = New System.Drawing.Size(80, 20)
         Me.Label2.TabIndex = 6
-        Me.Label2.Text = "Label2"
+        Me.Label2.Text = ""
         '
         'Label3
         '
@@ -517,7 +517,7 @@ Partial Class Form1
         Me.Label3.Name = "Label3"
         Me.Label3.Size = New System.Drawing.Size(80, 20)
         Me.Label3.TabIndex = 7
-        Me.Label3.Text = "Label3"
+        Me.Label3.Text = ""
         '
         'Label4
         '
@@ -525,7 +525,7 @@ Partial Class Form1
         Me.Label4.Name = "Label4"
         Me.Label4.Size = New System.Drawing.Size(80, 20)
         Me.Label4.TabIndex = 8
-        Me.Label4.Text = "Label4"
+        Me.Label4.Text = ""
         '
         'Button24
         '

@@ -181,4 +181,12 @@ Partial Public Class Form8
 
     End Sub
 
+    ''' <summary>
+    ''' U redu: writes the edits back as Button2 does, then closes as Button3 does.
+    ''' </summary>
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+        Button2_Click(sender, e)
+        Button3_Click(sender, e)
+    End Sub
+
 End Class

@@ -304,7 +304,7 @@ Partial Class Form8
         Me.Button1.Name = "Button1"
         Me.Button1.Size = New System.Drawing.Size(150, 40)
         Me.Button1.TabIndex = 17
-        Me.Button1.Text = "Button1"
+        Me.Button1.Text = "U redu"
         '
         'ImageList1
         '
