@@ -438,81 +438,10 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Same flow as PictureBox3_Click, with a base angle of 0°.
+    ''' Same flow as PictureBox3_Click, with a base angle of 0° (PictureBox1) or 45° (PictureBox2).
     ''' </summary>
-    Private Sub PictureBox1_Click(sender As Object, e As EventArgs) Handles PictureBox1.Click
-        rotacija = 0 + kut_zaokreta
-        strTocka = "R"
-        frm.Enabled = False
-        If RadioButton1.Checked = True Then strTocka = "R"
-        If RadioButton2.Checked = True Then strTocka = "M"
-        If RadioButton3.Checked = True Then strTocka = "G"
-        If RadioButton4.Checked = True Then strTocka = "B"
-        If RadioButton5.Checked = True Then strTocka = "O"
-
-        If strObjekat = "sifon" Then
-            frm.Enabled = True
-            Me.Hide()
-            kf1 = 1.08
-            Sifon("DN 50", 90, 90, rotacija, strTocka, strLejer)
-        End If
-        If strObjekat = "sifon1" Then
-            frm.Enabled = True
-            Me.Hide()
-            kf1 = 1.08
-            Sifon1("DN 50", 90, 90, rotacija, strTocka, strLejer)
-        End If
-        If strObjekat = "sifon2" Then
-            frm.Enabled = True
-            Me.Hide()
-            kf1 = 1.08
-            Sifon2("DN 50", 90, 90, rotacija, strTocka, strLejer)
-        End If
-        If strObjekat = "sifon3" Then
-            frm.Enabled = True
-            Me.Hide()
-            kf1 = 1.08
-            Sifon3("DN 50", 90, 90, rotacija, strTocka, strLejer)
-        End If
-        If strObjekat = "sifon4" Then
-            frm.Enabled = True
-            Me.Hide()
-            kf1 = 1.08
-            Sifon4("DN 50", 90, 90, rotacija, strTocka, strLejer)
-        End If
-
-        If strObjekat = "dxelbow45" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
-        If strObjekat = "dxelbow451" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
-        If strObjekat = "kapa" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
-        If strObjekat = "elbow45" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
-        If strObjekat = "relbow45" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
-        If strObjekat = "elbow90" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
-        If strObjekat = "relbow90" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
-        If strObjekat = "rc1" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
-        If strObjekat = "vc" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
-        If strObjekat = "rc2" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
-
-        If strObjekat = "branche45" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
-        If strObjekat = "rbranche45" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
-        If strObjekat = "branche90" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
-        If strObjekat = "rbranche90" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
-        If strObjekat = "dbranche90" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
-        If strObjekat = "dbranche45" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
-        If strObjekat = "reduction" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form4)
-        If strObjekat = "brancheelbow" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
-        If strObjekat = "brancheelbow_1" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
-        If strObjekat = "rt" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
-        If strObjekat = "rg" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
-        If strObjekat = "rotb" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form3)
-
-        If strObjekat = "revizija" Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(New Form2)
-    End Sub
-
-    ''' <summary>
-    ''' Same flow as PictureBox3_Click, with a base angle of 45°.
-    ''' </summary>
-    Private Sub PictureBox2_Click(sender As Object, e As EventArgs) Handles PictureBox2.Click
-        rotacija = 0.78539816# + kut_zaokreta
+    Private Sub PictureBox1_Click(sender As Object, e As EventArgs) Handles PictureBox1.Click, PictureBox2.Click
+        rotacija = If(sender Is PictureBox2, 0.78539816#, 0) + kut_zaokreta
         strTocka = "R"
         frm.Enabled = False
         If RadioButton1.Checked = True Then strTocka = "R"
@@ -582,36 +511,10 @@ Partial Public Class Form1
     ''' <summary>
     ''' Hints with the direction each box draws in, the turn from Button23/stari_select included.
     ''' </summary>
-    Private Sub PictureBox1_MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox1.MouseMove
-        tooltip1.SetToolTip(PictureBox1, "Smjer: " & (0 + kut_stupnjevi) & "°")
-    End Sub
-
-    Private Sub PictureBox2_MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox2.MouseMove
-        tooltip1.SetToolTip(PictureBox2, "Smjer: " & (45 + kut_stupnjevi) & "°")
-    End Sub
-
-    Private Sub PictureBox3_MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox3.MouseMove
-        tooltip1.SetToolTip(PictureBox3, "Smjer: " & (90 + kut_stupnjevi) & "°")
-    End Sub
-
-    Private Sub PictureBox4_MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox4.MouseMove
-        tooltip1.SetToolTip(PictureBox4, "Smjer: " & (135 + kut_stupnjevi) & "°")
-    End Sub
-
-    Private Sub PictureBox5_MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox5.MouseMove
-        tooltip1.SetToolTip(PictureBox5, "Smjer: " & (180 + kut_stupnjevi) & "°")
-    End Sub
-
-    Private Sub PictureBox6_MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox6.MouseMove
-        tooltip1.SetToolTip(PictureBox6, "Smjer: " & (225 + kut_stupnjevi) & "°")
-    End Sub
-
-    Private Sub PictureBox7_MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox7.MouseMove
-        tooltip1.SetToolTip(PictureBox7, "Smjer: " & (270 + kut_stupnjevi) & "°")
-    End Sub
-
-    Private Sub PictureBox8_MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox8.MouseMove
-        tooltip1.SetToolTip(PictureBox8, "Smjer: " & (315 + kut_stupnjevi) & "°")
+    Private Sub PictureBox1_MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox1.MouseMove, PictureBox2.MouseMove, PictureBox3.MouseMove, PictureBox4.MouseMove, PictureBox5.MouseMove, PictureBox6.MouseMove, PictureBox7.MouseMove, PictureBox8.MouseMove
+        ' PictureBox1 to PictureBox8 draw at 0° to 315° in steps of 45°.
+        Dim kut As Integer = 45 * (CInt(CType(sender, PictureBox).Name.Substring(10)) - 1)
+        tooltip1.SetToolTip(sender, "Smjer: " & (kut + kut_stupnjevi) & "°")
     End Sub
 
 End Class
