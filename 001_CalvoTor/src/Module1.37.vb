@@ -126,10 +126,10 @@ Partial Public Module Module1
                                 ' The first TypedValue returned for an application is the
                                 ' registered application name, so w = 0 is skipped and the fields
                                 ' start at w = 1. Entries after the fifteenth are ignored.
-                                ' GetXDataForApplication gives Nothing for a block without
-                                ' ISSObjekt data, and For Each over Nothing throws. Every selected
-                                ' block must therefore carry this XData.
-                                For Each tv As TypedValue In Blockreferenca.GetXDataForApplication("ISSObjekt")
+                                ' Pipes (Form5_CIJEV) and some fittings carry their data under
+                                ' MELREMEXObjekt instead. A block with neither gives Nothing, and
+                                ' For Each over Nothing throws.
+                                For Each tv As TypedValue In If(Blockreferenca.GetXDataForApplication("ISSObjekt"), Blockreferenca.GetXDataForApplication("MELREMEXObjekt"))
                                     If w = 1 Then Cenx = tv.Value.ToString
                                     If w = 2 Then Cdn = tv.Value.ToString
                                     If w = 3 Then Ctde = tv.Value.ToString
@@ -147,6 +147,14 @@ Partial Public Module Module1
                                     If w = 15 Then Cnap3 = tv.Value.ToString
                                     w = w + 1
                                 Next
+                                ' The fittings write their type code without the "REAL" the
+                                ' comparisons below use ("ISSOe90_" for "ISSOe90_REAL"), some
+                                ' under MELREMEX names, and "MelremexObjekt" where the others
+                                ' write "IssObjekt" (nothing to label).
+                                Ctip = Replace(Ctip, "MELREMEXO", "ISSO")
+                                If Ctip Like "ISSO*_" Then Ctip = Ctip & "REAL"
+                                If Cnap2 = "MelremexObjekt" Then Cnap2 = "IssObjekt"
+                                If Cnap3 = "MelremexObjekt" Then Cnap3 = "IssObjekt"
 
                                 ' The reference block starts row 0 at its own column i and is
                                 ' anchored at the picked point with zero distance. Its pool slot
@@ -1299,7 +1307,7 @@ Partial Public Module Module1
                                                         insert_shema_objekt(razmatrani_kut2, Dn1Oz(qq, k), Not3Oz(qq, k), Not2Oz(qq, k), btr268_.Name, Pt_ins, Dn1Oz(qq, k), Dn2Oz(qq, k), Dn3Oz(qq, k), Dn4Oz(qq, k), Dn5Oz(qq, k), Dn6Oz(qq, k), OznakaOz(qq, k), OpisOz(qq, k), GradOz(qq, k), ZoneOz(qq, k), PrirubnicaOz(qq, k), object_typeOz(qq, k), Not1Oz(qq, k), Not2Oz(qq, k), Not3Oz(qq, k))
                                                     Else
                                                         'Insert bloka
-                                                        insert_shema_objekt(razmatrani_kut2, Dn1Oz(qq, k), Not3Oz(qq, k), Not2Oz(qq, k), "ssifon" & rez_razm, Pt_ins, Dn1Oz(qq, k), Dn2Oz(qq, k), Dn3Oz(qq, k), Dn4Oz(qq, k), Dn5Oz(qq, k), Dn6Oz(qq, k), OznakaOz(qq, k), OpisOz(qq, k), GradOz(qq, k), ZoneOz(qq, k), PrirubnicaOz(qq, k), object_typeOz(qq, k), Not1Oz(qq, k), Not2Oz(qq, k), Not3Oz(qq, k))
+                                                        insert_shema_objekt(razmatrani_kut2, Dn1Oz(qq, k), Not3Oz(qq, k), Not2Oz(qq, k), "sISSsifon", Pt_ins, Dn1Oz(qq, k), Dn2Oz(qq, k), Dn3Oz(qq, k), Dn4Oz(qq, k), Dn5Oz(qq, k), Dn6Oz(qq, k), OznakaOz(qq, k), OpisOz(qq, k), GradOz(qq, k), ZoneOz(qq, k), PrirubnicaOz(qq, k), object_typeOz(qq, k), Not1Oz(qq, k), Not2Oz(qq, k), Not3Oz(qq, k))
 
                                                     End If
 
@@ -1341,7 +1349,7 @@ Partial Public Module Module1
 
                                                     Else
                                                         'Insert bloka
-                                                        insert_shema_objekt(razmatrani_kut2, Dn1Oz(qq, k), Not3Oz(qq, k), Not2Oz(qq, k), "s" & object_typeOz(qq, k) & rez_razm & "_" & rez_oznaka, Pt_ins, Dn1Oz(qq, k), Dn2Oz(qq, k), Dn3Oz(qq, k), Dn4Oz(qq, k), Dn5Oz(qq, k), Dn6Oz(qq, k), OznakaOz(qq, k), OpisOz(qq, k), GradOz(qq, k), ZoneOz(qq, k), PrirubnicaOz(qq, k), object_typeOz(qq, k), Not1Oz(qq, k), Not2Oz(qq, k), Not3Oz(qq, k))
+                                                        insert_shema_objekt(razmatrani_kut2, Dn1Oz(qq, k), Not3Oz(qq, k), Not2Oz(qq, k), "s" & object_typeOz(qq, k) & "_" & rez_oznaka, Pt_ins, Dn1Oz(qq, k), Dn2Oz(qq, k), Dn3Oz(qq, k), Dn4Oz(qq, k), Dn5Oz(qq, k), Dn6Oz(qq, k), OznakaOz(qq, k), OpisOz(qq, k), GradOz(qq, k), ZoneOz(qq, k), PrirubnicaOz(qq, k), object_typeOz(qq, k), Not1Oz(qq, k), Not2Oz(qq, k), Not3Oz(qq, k))
                                                     End If
                                                 End If
                                                 If object_typeOz(qq, k) = "ISSOrev_REAL" Then
@@ -1380,7 +1388,7 @@ Partial Public Module Module1
 
                                                     Else
                                                         'Insert bloka
-                                                        insert_shema_objekt(razmatrani_kut2, Dn1Oz(qq, k), Not3Oz(qq, k), Not2Oz(qq, k), "s" & object_typeOz(qq, k) & rez_razm & "_" & rez_oznaka, Pt_ins, Dn1Oz(qq, k), Dn2Oz(qq, k), Dn3Oz(qq, k), Dn4Oz(qq, k), Dn5Oz(qq, k), Dn6Oz(qq, k), OznakaOz(qq, k), OpisOz(qq, k), GradOz(qq, k), ZoneOz(qq, k), PrirubnicaOz(qq, k), object_typeOz(qq, k), Not1Oz(qq, k), Not2Oz(qq, k), Not3Oz(qq, k))
+                                                        insert_shema_objekt(razmatrani_kut2, Dn1Oz(qq, k), Not3Oz(qq, k), Not2Oz(qq, k), "s" & object_typeOz(qq, k) & "_" & rez_oznaka, Pt_ins, Dn1Oz(qq, k), Dn2Oz(qq, k), Dn3Oz(qq, k), Dn4Oz(qq, k), Dn5Oz(qq, k), Dn6Oz(qq, k), OznakaOz(qq, k), OpisOz(qq, k), GradOz(qq, k), ZoneOz(qq, k), PrirubnicaOz(qq, k), object_typeOz(qq, k), Not1Oz(qq, k), Not2Oz(qq, k), Not3Oz(qq, k))
                                                     End If
                                                 End If
                                                 Dim sat As String = TimeOfDay.Hour.ToString
@@ -1395,7 +1403,7 @@ Partial Public Module Module1
                                                     ' The pipe length in the name is twice the first Dn1
                                                     ' value, rounded to four decimals. Example: Dn1
                                                     ' "12.345;2" gives 24.69 and the name
-                                                    ' "sISScijev_24_69". When a block is created it is
+                                                    ' "sISScijev_24_69". The block is
                                                     ' keyed on length alone, not on designation or
                                                     ' angle, and is turned at insertion.
                                                     Dim Duzinacije As Double = Math.Round(CDbl(Dn1Oz(qq, k).Split(";"c)(0)) * 2, 4)
@@ -1443,7 +1451,7 @@ Partial Public Module Module1
                                                         insert_shema_objekt(razmatrani_kut2, Dn1Oz(qq, k), Not3Oz(qq, k), Not2Oz(qq, k), btr268_.Name, Pt_ins, Dn1Oz(qq, k), Dn2Oz(qq, k), Dn3Oz(qq, k), Dn4Oz(qq, k), Dn5Oz(qq, k), Dn6Oz(qq, k), OznakaOz(qq, k), OpisOz(qq, k), GradOz(qq, k), ZoneOz(qq, k), PrirubnicaOz(qq, k), object_typeOz(qq, k), Not1Oz(qq, k), Not2Oz(qq, k), Not3Oz(qq, k))
                                                     Else
                                                         'Insert bloka
-                                                        insert_shema_objekt(razmatrani_kut2, Dn1Oz(qq, k), Not3Oz(qq, k), Not2Oz(qq, k), "s" & object_typeOz(qq, k) & rez_razm & "_" & rez_oznaka & datum & dan & Mjesec & Godina, Pt_ins, Dn1Oz(qq, k), Dn2Oz(qq, k), Dn3Oz(qq, k), Dn4Oz(qq, k), Dn5Oz(qq, k), Dn6Oz(qq, k), OznakaOz(qq, k), OpisOz(qq, k), GradOz(qq, k), ZoneOz(qq, k), PrirubnicaOz(qq, k), object_typeOz(qq, k), Not1Oz(qq, k), Not2Oz(qq, k), Not3Oz(qq, k))
+                                                        insert_shema_objekt(razmatrani_kut2, Dn1Oz(qq, k), Not3Oz(qq, k), Not2Oz(qq, k), "s" & object_typeOz(qq, k) & Duzina_cijevi2, Pt_ins, Dn1Oz(qq, k), Dn2Oz(qq, k), Dn3Oz(qq, k), Dn4Oz(qq, k), Dn5Oz(qq, k), Dn6Oz(qq, k), OznakaOz(qq, k), OpisOz(qq, k), GradOz(qq, k), ZoneOz(qq, k), PrirubnicaOz(qq, k), object_typeOz(qq, k), Not1Oz(qq, k), Not2Oz(qq, k), Not3Oz(qq, k))
                                                     End If
                                                 End If
 

@@ -272,6 +272,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
             if (Database == null) { pending.Add(entity); return ObjectId.Null; }
             var id = Database.AddObject(entity, Entities);
             entity.OwnerId = ObjectId;
+            if (entity.layer == null) entity.layer = Database.Clayer.IsNull ? "0" : ((SymbolTableRecord)Database.Clayer.Obj).Name;
             return id;
         }
         internal void AdoptPending() { foreach (var e in pending) AppendEntity(e); pending.Clear(); }

@@ -111,7 +111,9 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
     public abstract class Entity : DBObject
     {
-        public string Layer { get; set; } = "0";
+        /// <summary>Null until given; AppendEntity into a drawing then gives the current layer.</summary>
+        internal string layer;
+        public string Layer { get => layer ?? "0"; set => layer = value; }
         public int ColorIndex { get; set; } = 256;
         public bool Visible { get; set; } = true;
 
