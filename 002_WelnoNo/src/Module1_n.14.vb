@@ -68,8 +68,7 @@ Partial Module Module1_n
             oznaka_txt.SetDatabaseDefaults(db)
             oznaka_txt.HorizontalMode = TextHorizontalMode.TextLeft
             oznaka_txt.VerticalMode = TextVerticalMode.TextVerticalMid
-            oznaka_txt.Position = New Point3d(tocka.X, tocka.Y, 0)
-            oznaka_txt.AlignmentPoint = oznaka_txt.Position
+            oznaka_txt.AlignmentPoint = New Point3d(tocka.X, tocka.Y, 0)
             oznaka_txt.Rotation = 0
             oznaka_txt.Height = VIS_TEKSTA
             oznaka_txt.WidthFactor = 0.8
