@@ -55,6 +55,7 @@ Public Class Class1
             mypalleteWD.CheckBox1.Checked = True
             mypalleteWD.CheckBox2.Checked = False
             mypalleteWD.Button34.BackColor = System.Drawing.Color.LightSkyBlue
+            mypalleteWD.Button34.UseVisualStyleBackColor = False
             mypalleteWD.Button36.UseVisualStyleBackColor = True
             mypalleteWD.Button35.UseVisualStyleBackColor = True
             mypalleteWD.Button39.UseVisualStyleBackColor = True
@@ -85,7 +86,7 @@ Public Class Class1
 
             Dim IMEto_3D2 As String
             IMEto_3D2 = Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D & ".png"
-            Dim myimage00 As System.Drawing.Image = System.Drawing.Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D & ".png")
+            Dim myimage00 As System.Drawing.Image = System.Drawing.Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D & ".png")
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New System.Drawing.Size(100, 100)
             If mypalleteWD.ImageList2.Images.Count = 0 Then

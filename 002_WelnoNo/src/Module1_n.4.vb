@@ -98,13 +98,10 @@ Partial Friend Module Module1_n
 
                     Dim tip_Xdat As ResultBuffer
                     tip_Xdat = ent.GetXDataForApplication("ISSproracun1")
-                    ' A block without this data ends the command without a commit. Disposing the
-                    ' transaction aborts it, so a newly added application name is dropped and the
-                    ' dialog is not shown.
+                    ' A block without this data gets an outlet added: its record starts empty, so
+                    ' every status stays "0".
                     If tip_Xdat Is Nothing Then
-                        acRegAppTbl.Dispose()
-                        acTrans1.Dispose()
-                        Exit Sub
+                        tip_Xdat = New ResultBuffer(New TypedValue(1001, "ISSproracun1"))
                     End If
 
 

@@ -132,7 +132,7 @@ Partial Public Class Paleta1
             rotacija_PICTUREBOX1(mypalleteWD.ImageList1.Images(0), CInt(kut_3D - mypalleteWD.NumericUpDown4.Value))
 
             If mypalleteWD.CheckBox1.Checked = True Then
-                Dim image13 As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D & ".png")
+                Dim image13 As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D & ".png")
                 mypalleteWD.ImageList2.Images.Clear()
                 mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
                 If mypalleteWD.ImageList2.Images.Count = 0 Then
@@ -170,7 +170,7 @@ Partial Public Class Paleta1
 
                 rotacija_PICTUREBOX1(mypalleteWD.ImageList1.Images(0), CInt(kut_3D - mypalleteWD.NumericUpDown4.Value))
 
-                Dim image13 As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D & ".png")
+                Dim image13 As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D & ".png")
                 mypalleteWD.ImageList2.Images.Clear()
                 mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
                 If mypalleteWD.ImageList2.Images.Count = 0 Then
@@ -196,7 +196,7 @@ Partial Public Class Paleta1
                 End If
 
 
-                Dim image13 As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D_2 & ".png")
+                Dim image13 As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D_2 & ".png")
                 mypalleteWD.ImageList2.Images.Clear()
                 mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
                 If mypalleteWD.ImageList2.Images.Count = 0 Then
@@ -314,6 +314,7 @@ Partial Public Class Paleta1
         ' This marks Button34 as the chosen fitting. Every other fitting button is reset so that
         ' their UseVisualStyleBackColor checks elsewhere read as not selected.
         mypalleteWD.Button34.BackColor = System.Drawing.Color.LightSkyBlue
+        mypalleteWD.Button34.UseVisualStyleBackColor = False
         mypalleteWD.Button36.UseVisualStyleBackColor = True
         mypalleteWD.Button35.UseVisualStyleBackColor = True
         mypalleteWD.Button39.UseVisualStyleBackColor = True
@@ -347,7 +348,7 @@ Partial Public Class Paleta1
         ' For example, 22.5 becomes 22.
         rotacija_PICTUREBOX1(mypalleteWD.ImageList1.Images(0), CInt(kut_3D - mypalleteWD.NumericUpDown4.Value))
         If mypalleteWD.CheckBox1.Checked = True Then
-            Dim image13 As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D & ".png")
+            Dim image13 As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D & ".png")
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
             If mypalleteWD.ImageList2.Images.Count = 0 Then
@@ -372,7 +373,7 @@ Partial Public Class Paleta1
 
             ' This replaces whatever PictureBox2 received above, so the vertical picture wins when
             ' both boxes are checked.
-            Dim image13 As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D_2 & ".png")
+            Dim image13 As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D_2 & ".png")
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
             If mypalleteWD.ImageList2.Images.Count = 0 Then
@@ -413,6 +414,7 @@ Partial Public Class Paleta1
         provjera_rb_a()
 
         mypalleteWD.Button36.BackColor = System.Drawing.Color.LightSkyBlue
+        mypalleteWD.Button36.UseVisualStyleBackColor = False
         mypalleteWD.Button34.UseVisualStyleBackColor = True
         mypalleteWD.Button35.UseVisualStyleBackColor = True
         mypalleteWD.Button39.UseVisualStyleBackColor = True
@@ -446,7 +448,7 @@ Partial Public Class Paleta1
         mypalleteWD.PictureBox1.Image = mypalleteWD.ImageList1.Images(0)
         rotacija_PICTUREBOX1(mypalleteWD.ImageList1.Images(0), CInt(kut_3D - mypalleteWD.NumericUpDown4.Value))
         If mypalleteWD.CheckBox1.Checked = True Then
-            Dim image13 As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D & ".png")
+            Dim image13 As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D & ".png")
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
             If mypalleteWD.ImageList2.Images.Count = 0 Then
@@ -466,7 +468,7 @@ Partial Public Class Paleta1
             IME_OBJEKTA_3D_2 = "V1_Revizija"
             ROTACIJA_OBJEKTA_3D = 0
             kut_3D = 0
-            Dim image13 As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D_2 & ".png")
+            Dim image13 As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D_2 & ".png")
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
             If mypalleteWD.ImageList2.Images.Count = 0 Then

@@ -129,7 +129,7 @@ Partial Public Class Paleta1
             Dim bmp1 As Image = Nothing
             ' Image.FromFile throws if the .png is missing and keeps the file open while the image
             ' is alive. Each name set above needs a matching file in 3D_Blokovi\Slike.
-            bmp1 = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D & ".png")
+            bmp1 = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D & ".png")
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
             If mypalleteWD.ImageList2.Images.Count = 0 Then
@@ -304,7 +304,7 @@ Partial Public Class Paleta1
             Dim bmp1 As Image = Nothing
             ' The second view reads its image by IME_OBJEKTA_3D_2, while PictureBox1 still uses
             ' IME_OBJEKTA_3D. Both names must be set by the branch above.
-            bmp1 = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D_2 & ".png")
+            bmp1 = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D_2 & ".png")
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
             If mypalleteWD.ImageList2.Images.Count = 0 Then
@@ -363,6 +363,7 @@ Partial Public Class Paleta1
         ' as the selected fitting. The lines below reset every other fitting button so only one
         ' stays marked.
         mypalleteWD.Button35.BackColor = Color.LightSkyBlue
+        mypalleteWD.Button35.UseVisualStyleBackColor = False
 
         mypalleteWD.Button34.UseVisualStyleBackColor = True
         mypalleteWD.Button36.UseVisualStyleBackColor = True
@@ -408,7 +409,7 @@ Partial Public Class Paleta1
         ' it below with the V1_ image.
         If mypalleteWD.CheckBox1.Checked = True Then
             Dim bmp1 As Image = Nothing
-            bmp1 = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D & ".png")
+            bmp1 = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D & ".png")
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
             If mypalleteWD.ImageList2.Images.Count = 0 Then
@@ -443,7 +444,7 @@ Partial Public Class Paleta1
 
 
             Dim bmp1 As Image = Nothing
-            bmp1 = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D_2 & ".png")
+            bmp1 = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D_2 & ".png")
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
             If mypalleteWD.ImageList2.Images.Count = 0 Then
@@ -484,6 +485,7 @@ Partial Public Class Paleta1
         provjera_rb_a()
 
         mypalleteWD.Button41.BackColor = Color.LightSkyBlue
+        mypalleteWD.Button41.UseVisualStyleBackColor = False
         mypalleteWD.Button34.UseVisualStyleBackColor = True
         mypalleteWD.Button35.UseVisualStyleBackColor = True
 
@@ -523,7 +525,7 @@ Partial Public Class Paleta1
 
         If mypalleteWD.CheckBox1.Checked = True Then
             Dim bmp1 As Image = Nothing
-            bmp1 = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D & ".png")
+            bmp1 = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D & ".png")
 
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
@@ -550,7 +552,7 @@ Partial Public Class Paleta1
             kut_3D = 0
 
             Dim bmp1 As Image = Nothing
-            bmp1 = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D_2 & ".png")
+            bmp1 = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D_2 & ".png")
 
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
@@ -591,6 +593,7 @@ Partial Public Class Paleta1
         provjera_rb_a()
 
         mypalleteWD.Button39.BackColor = Color.LightSkyBlue
+        mypalleteWD.Button39.UseVisualStyleBackColor = False
         mypalleteWD.Button36.UseVisualStyleBackColor = True
         mypalleteWD.Button35.UseVisualStyleBackColor = True
         mypalleteWD.Button34.UseVisualStyleBackColor = True
@@ -632,7 +635,7 @@ Partial Public Class Paleta1
 
         If mypalleteWD.CheckBox1.Checked = True Then
             Dim bmp1 As Image = Nothing
-            bmp1 = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D & ".png")
+            bmp1 = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D & ".png")
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
             If mypalleteWD.ImageList2.Images.Count = 0 Then
@@ -659,7 +662,7 @@ Partial Public Class Paleta1
             kut_3D = 0
 
             Dim bmp1 As Image = Nothing
-            bmp1 = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D_2 & ".png")
+            bmp1 = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D_2 & ".png")
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
             If mypalleteWD.ImageList2.Images.Count = 0 Then

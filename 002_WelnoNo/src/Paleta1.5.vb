@@ -49,6 +49,7 @@ Partial Public Class Paleta1
         ' returns every other fitting button to the default look. Each handler lists all the other
         ' fitting buttons, so a new button has to be added to every handler's list.
         mypalleteWD.Button40.BackColor = Color.LightSkyBlue
+        mypalleteWD.Button40.UseVisualStyleBackColor = False
         mypalleteWD.Button34.UseVisualStyleBackColor = True
         mypalleteWD.Button36.UseVisualStyleBackColor = True
         mypalleteWD.Button39.UseVisualStyleBackColor = True
@@ -95,7 +96,7 @@ Partial Public Class Paleta1
 
         If mypalleteWD.CheckBox1.Checked = True Then
 
-            Dim img As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D & ".png")
+            Dim img As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D & ".png")
 
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
@@ -128,7 +129,7 @@ Partial Public Class Paleta1
             ' are checked, the "V1_" picture replaces the one loaded above. The PNG must exist
             ' under Slike, or Image.FromFile throws FileNotFoundException, which this handler does
             ' not catch.
-            Dim img As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D_2 & ".png")
+            Dim img As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D_2 & ".png")
 
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
@@ -174,6 +175,7 @@ Partial Public Class Paleta1
         provjera_rb_a()
 
         mypalleteWD.Button42.BackColor = Color.LightSkyBlue
+        mypalleteWD.Button42.UseVisualStyleBackColor = False
         mypalleteWD.Button34.UseVisualStyleBackColor = True
         mypalleteWD.Button36.UseVisualStyleBackColor = True
         mypalleteWD.Button39.UseVisualStyleBackColor = True
@@ -211,7 +213,7 @@ Partial Public Class Paleta1
 
         If mypalleteWD.CheckBox1.Checked = True Then
 
-            Dim img As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D & ".png")
+            Dim img As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D & ".png")
 
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
@@ -236,7 +238,7 @@ Partial Public Class Paleta1
             ROTACIJA_OBJEKTA_3D = 0.0
             kut_3D = 0
 
-            Dim img As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D_2 & ".png")
+            Dim img As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D_2 & ".png")
 
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
@@ -279,6 +281,7 @@ Partial Public Class Paleta1
         provjera_rb_a()
 
         mypalleteWD.Button43.BackColor = Color.LightSkyBlue
+        mypalleteWD.Button43.UseVisualStyleBackColor = False
         mypalleteWD.Button34.UseVisualStyleBackColor = True
         mypalleteWD.Button36.UseVisualStyleBackColor = True
         mypalleteWD.Button39.UseVisualStyleBackColor = True
@@ -316,7 +319,7 @@ Partial Public Class Paleta1
 
         If mypalleteWD.CheckBox1.Checked = True Then
 
-            Dim img As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D & ".png")
+            Dim img As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D & ".png")
 
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
@@ -341,7 +344,7 @@ Partial Public Class Paleta1
             ROTACIJA_OBJEKTA_3D = 0.0
             kut_3D = 0
 
-            Dim img As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D_2 & ".png")
+            Dim img As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D_2 & ".png")
 
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
@@ -383,6 +386,7 @@ Partial Public Class Paleta1
         provjera_rb_a()
 
         mypalleteWD.Button44.BackColor = Color.LightSkyBlue
+        mypalleteWD.Button44.UseVisualStyleBackColor = False
         mypalleteWD.Button34.UseVisualStyleBackColor = True
         mypalleteWD.Button36.UseVisualStyleBackColor = True
         mypalleteWD.Button39.UseVisualStyleBackColor = True
@@ -420,7 +424,7 @@ Partial Public Class Paleta1
 
         If mypalleteWD.CheckBox1.Checked = True Then
 
-            Dim img As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D & ".png")
+            Dim img As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D & ".png")
 
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
@@ -445,7 +449,7 @@ Partial Public Class Paleta1
             ROTACIJA_OBJEKTA_3D = 0.0
             kut_3D = 0
 
-            Dim img As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D_2 & ".png")
+            Dim img As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D_2 & ".png")
 
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
@@ -487,6 +491,7 @@ Partial Public Class Paleta1
         provjera_rb_a()
 
         mypalleteWD.Button45.BackColor = Color.LightSkyBlue
+        mypalleteWD.Button45.UseVisualStyleBackColor = False
         mypalleteWD.Button34.UseVisualStyleBackColor = True
         mypalleteWD.Button36.UseVisualStyleBackColor = True
         mypalleteWD.Button39.UseVisualStyleBackColor = True
@@ -523,7 +528,7 @@ Partial Public Class Paleta1
 
         If mypalleteWD.CheckBox1.Checked = True Then
 
-            Dim img As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D & ".png")
+            Dim img As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D & ".png")
 
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
@@ -550,7 +555,7 @@ Partial Public Class Paleta1
             ROTACIJA_OBJEKTA_3D = 0.0
             kut_3D = 0
 
-            Dim img As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D_2 & ".png")
+            Dim img As Image = Image.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D_2 & ".png")
 
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)

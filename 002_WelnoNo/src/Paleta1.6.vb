@@ -29,6 +29,7 @@ Partial Public Class Paleta1
         ' Only the chosen part's button keeps the highlight; every other part button goes back to
         ' the default look.
         mypalleteWD.Button48.BackColor = Color.LightSkyBlue
+        mypalleteWD.Button48.UseVisualStyleBackColor = False
         mypalleteWD.Button36.UseVisualStyleBackColor = True
         mypalleteWD.Button35.UseVisualStyleBackColor = True
         mypalleteWD.Button39.UseVisualStyleBackColor = True
@@ -74,7 +75,7 @@ Partial Public Class Paleta1
 
         If mypalleteWD.CheckBox1.Checked = True Then
             Dim bitmapimage2 As Image
-            bitmapimage2 = Bitmap.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D & ".png")
+            bitmapimage2 = Bitmap.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D & ".png")
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
             If mypalleteWD.ImageList2.Images.Count = 0 Then
@@ -115,6 +116,7 @@ Partial Public Class Paleta1
         RadioButton14.Visible = False
         provjera_rb_a()
         mypalleteWD.Button49.BackColor = Color.LightSkyBlue
+        mypalleteWD.Button49.UseVisualStyleBackColor = False
         mypalleteWD.Button36.UseVisualStyleBackColor = True
         mypalleteWD.Button35.UseVisualStyleBackColor = True
         mypalleteWD.Button39.UseVisualStyleBackColor = True
@@ -150,7 +152,7 @@ Partial Public Class Paleta1
 
         If mypalleteWD.CheckBox1.Checked = True Then
             Dim bitmapimage2 As Image
-            bitmapimage2 = Bitmap.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D & ".png")
+            bitmapimage2 = Bitmap.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D & ".png")
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
             If mypalleteWD.ImageList2.Images.Count = 0 Then
@@ -194,6 +196,7 @@ Partial Public Class Paleta1
         ' The pipe always starts with RadioButton10 selected, after provjera_rb_a has run.
         RadioButton10.Checked = True
         mypalleteWD.Button50.BackColor = Color.LightSkyBlue
+        mypalleteWD.Button50.UseVisualStyleBackColor = False
         mypalleteWD.Button36.UseVisualStyleBackColor = True
         mypalleteWD.Button35.UseVisualStyleBackColor = True
         mypalleteWD.Button39.UseVisualStyleBackColor = True
@@ -230,7 +233,7 @@ Partial Public Class Paleta1
 
         If mypalleteWD.CheckBox1.Checked = True Then
             Dim bitmapimage2 As Image
-            bitmapimage2 = Bitmap.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi\Slike\" & IME_OBJEKTA_3D & ".png")
+            bitmapimage2 = Bitmap.FromFile(Putanja_Glavnog_Foldera & "3D_Blokovi/Slike/" & IME_OBJEKTA_3D & ".png")
             mypalleteWD.ImageList2.Images.Clear()
             mypalleteWD.ImageList2.ImageSize = New Size(100, 100)
             If mypalleteWD.ImageList2.Images.Count = 0 Then
