@@ -259,7 +259,11 @@ Partial Public Class Paleta1
         Ispuni_Listview()
     End Sub
 
-    Private Sub Button7_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button7.Click
+    ''' <summary>
+    ''' Buttons 7 to 10 start CalvoTor's registration, material, line and pipe commands the way
+    ''' Buttons 11 to 18 start theirs.
+    ''' </summary>
+    Private Sub Button7_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button7.Click, Button8.Click, Button9.Click, Button10.Click
         On Error Resume Next
 
         Dim monitor As Screen = Screen.FromControl(mypalleteWD)
@@ -272,103 +276,26 @@ Partial Public Class Paleta1
         Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
 
         Doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
-        Doc.SendStringToExecute("ISSREGO ", True, False, False)
+        If sender Is Button7 Then Doc.SendStringToExecute("ISSREGO ", True, False, False)
+        If sender Is Button8 Then Doc.SendStringToExecute("ISSMATERIJALO ", True, False, False)
+        If sender Is Button9 Then Doc.SendStringToExecute("ISSLINIJAO ", True, False, False)
+        If sender Is Button10 Then Doc.SendStringToExecute("ISSCIJEVO ", True, False, False)
     End Sub
 
-    Private Sub Button8_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button8.Click
-        On Error Resume Next
-
-        Dim monitor As Screen = Screen.FromControl(mypalleteWD)
-
-        Dim monitorName As String = monitor.DeviceName.ToString
-
-        Registry.SetValue("HKEY_CURRENT_USER\Software\ESSmonitor", "ESSmonitor", monitorName)
-
+    ''' <summary>
+    ''' Buttons 19 to 24 start the label, copy, copy-to-floors, move and erase commands.
+    ''' </summary>
+    Private Sub Button19_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button19.Click, Button20.Click, Button21.Click, Button22.Click, Button23.Click, Button24.Click
         Utils.SetFocusToDwgView()
         Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
 
         Doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
-        Doc.SendStringToExecute("ISSMATERIJALO ", True, False, False)
-    End Sub
-
-    Private Sub Button9_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button9.Click
-        On Error Resume Next
-
-        Dim monitor As Screen = Screen.FromControl(mypalleteWD)
-
-        Dim monitorName As String = monitor.DeviceName.ToString
-
-        Registry.SetValue("HKEY_CURRENT_USER\Software\ESSmonitor", "ESSmonitor", monitorName)
-
-        Utils.SetFocusToDwgView()
-        Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
-
-        Doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
-        Doc.SendStringToExecute("ISSLINIJAO ", True, False, False)
-    End Sub
-
-    Private Sub Button10_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button10.Click
-        On Error Resume Next
-
-        Dim monitor As Screen = Screen.FromControl(mypalleteWD)
-
-        Dim monitorName As String = monitor.DeviceName.ToString
-
-        Registry.SetValue("HKEY_CURRENT_USER\Software\ESSmonitor", "ESSmonitor", monitorName)
-
-        Utils.SetFocusToDwgView()
-        Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
-
-        Doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
-        Doc.SendStringToExecute("ISSCIJEVO ", True, False, False)
-    End Sub
-
-    Private Sub Button19_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button19.Click
-        Utils.SetFocusToDwgView()
-        Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
-
-        Doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
-        Doc.SendStringToExecute("ISSCADCOM14 ", True, False, False)
-    End Sub
-
-    Private Sub Button20_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button20.Click
-        Utils.SetFocusToDwgView()
-        Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
-
-        Doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
-        Doc.SendStringToExecute("ISSCADCOM15 ", True, False, False)
-    End Sub
-
-    Private Sub Button23_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button23.Click
-        Utils.SetFocusToDwgView()
-        Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
-
-        Doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
-        Doc.SendStringToExecute("ISSCADCOM17 ", True, False, False)
-    End Sub
-
-    Private Sub Button24_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button24.Click
-        Utils.SetFocusToDwgView()
-        Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
-
-        Doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
-        Doc.SendStringToExecute("ISSCADCOM18 ", True, False, False)
-    End Sub
-
-    Private Sub Button21_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button21.Click
-        Utils.SetFocusToDwgView()
-        Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
-
-        Doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
-        Doc.SendStringToExecute("ISSCADCOM19 ", True, False, False)
-    End Sub
-
-    Private Sub Button22_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button22.Click
-        Utils.SetFocusToDwgView()
-        Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
-
-        Doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
-        Doc.SendStringToExecute("ISSCADCOM20 ", True, False, False)
+        If sender Is Button19 Then Doc.SendStringToExecute("ISSCADCOM14 ", True, False, False)
+        If sender Is Button20 Then Doc.SendStringToExecute("ISSCADCOM15 ", True, False, False)
+        If sender Is Button23 Then Doc.SendStringToExecute("ISSCADCOM17 ", True, False, False)
+        If sender Is Button24 Then Doc.SendStringToExecute("ISSCADCOM18 ", True, False, False)
+        If sender Is Button21 Then Doc.SendStringToExecute("ISSCADCOM19 ", True, False, False)
+        If sender Is Button22 Then Doc.SendStringToExecute("ISSCADCOM20 ", True, False, False)
     End Sub
 
     Private Sub ListView1_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ListView1.SelectedIndexChanged
