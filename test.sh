@@ -9,7 +9,8 @@ for p in $projects $tests; do
 done
 # The launcher finds the stand-in host as it would find an installed AutoCAD.
 mono stubs/acad/bin/Debug/net48/acad.exe /register
-runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
+packages=$(dotnet nuget locals global-packages -l | sed -n "s/^global-packages: //p")
+runner=$(ls "$packages"xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 export MONO_IOMAP=all
 passed=0; failed=0
 for p in $tests; do
