@@ -112,10 +112,11 @@ Partial Public Class Form1
     ''' is added as is, so it must be in radians too. For example, kut_zaokreta = 0.5 gives rotacija
     ''' = 2.07079633.
     ''' </summary>
-    Private Sub PictureBox3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox3.Click
+    Private Sub PictureBox3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox3.Click, PictureBox1.Click, PictureBox2.Click
         ' rotacija and strTocka are set before any branch runs, so every trap call and dialog
-        ' below sees the values for this click.
-        rotacija = 1.57079633 + kut_zaokreta
+        ' below sees the values for this click. PictureBox1 and PictureBox2 are the 0° and 45°
+        ' directions.
+        rotacija = If(sender Is PictureBox1, 0, If(sender Is PictureBox2, 0.78539816#, 1.57079633)) + kut_zaokreta
         ' Default insertion point if no radio button is checked. The checks below run in order, so
         ' if more than one were checked, the last one wins.
         strTocka = "R"
