@@ -153,12 +153,12 @@ Public Class Form5_CIJEV
     ''' <summary>
     ''' Tube is Shared, so it reads the options through frm_c rather than through the instance whose
     ''' button was clicked. With RadioButton1 checked it draws the plan outline. Otherwise it draws
-    ''' the schematic symbol on MELREMEX_SHEMA.
+    ''' the schematic symbol on ISS_SHEMA.
     ''' </summary>
     Public Shared Sub Tube(strdn As String, decRad As Decimal)
 
-        kreiraj_lejer("MELREMEX_SHEMA", 6)
-        provjera_SP_lejera("MELREMEX_SHEMA")
+        kreiraj_lejer("ISS_SHEMA", 6)
+        provjera_SP_lejera("ISS_SHEMA")
 
         If (frm_c.RadioButton1.Checked = True) Then
 
@@ -474,11 +474,11 @@ Public Class Form5_CIJEV
                     ' The XData app name must exist in the RegApp table before XData that names it
                     ' is attached. When it is missing, it is registered here inside the same
                     ' transaction.
-                    If acad_App.Has("MELREMEXObjekt") = False Then
+                    If acad_App.Has("ISSObjekt") = False Then
                         acad_App.UpgradeOpen()
                         Dim newacad_App As New RegAppTableRecord
 
-                        newacad_App.Name = "MELREMEXObjekt"
+                        newacad_App.Name = "ISSObjekt"
 
                         ' Append the new AppId to the RegApp table
 
@@ -534,7 +534,7 @@ Public Class Form5_CIJEV
                     ' store "sISScijev_" and "0".
                     Dim myAdStudDataType(15) As TypedValue
 
-                    myAdStudDataType.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "MELREMEXObjekt"), 0)
+                    myAdStudDataType.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ISSObjekt"), 0)
                     myAdStudDataType.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, xDistance.ToString() & ";" & yDistance.ToString()), 1)
                     myAdStudDataType.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 2)
                     myAdStudDataType.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 3)
@@ -548,8 +548,8 @@ Public Class Form5_CIJEV
                     myAdStudDataType.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "Cijev"), 11)
                     myAdStudDataType.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "ISScijev_"), 12)
                     myAdStudDataType.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, decRad.ToString), 13)
-                    myAdStudDataType.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "MelremexObjekt"), 14)
-                    myAdStudDataType.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "MelremexObjekt"), 15)
+                    myAdStudDataType.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 14)
+                    myAdStudDataType.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 15)
 
                     Dim myRB As New ResultBuffer(myAdStudDataType)
 
@@ -578,11 +578,11 @@ Public Class Form5_CIJEV
                     Dim acad_App1 As RegAppTable = acTrans.GetObject(acCurDb.RegAppTableId, OpenMode.ForRead)
 
 
-                    If acad_App1.Has("MELREMEXObjekt") = False Then
+                    If acad_App1.Has("ISSObjekt") = False Then
                         acad_App1.UpgradeOpen()
                         Dim newacad_App1 As New RegAppTableRecord
 
-                        newacad_App1.Name = "MELREMEXObjekt"
+                        newacad_App1.Name = "ISSObjekt"
 
                         ' Append the new AppId to the RegApp table
 
@@ -625,7 +625,7 @@ Public Class Form5_CIJEV
 
                     Dim myAdStudDataType2(15) As TypedValue
 
-                    myAdStudDataType2.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "MELREMEXObjekt"), 0)
+                    myAdStudDataType2.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ISSObjekt"), 0)
                     myAdStudDataType2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, xDistance2.ToString() & ";" & yDistance2.ToString()), 1)
                     myAdStudDataType2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 2)
                     myAdStudDataType2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 3)
@@ -639,8 +639,8 @@ Public Class Form5_CIJEV
                     myAdStudDataType2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "Cijev"), 11)
                     myAdStudDataType2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "ISScijev_"), 12)
                     myAdStudDataType2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, decRad.ToString), 13)
-                    myAdStudDataType2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "MelremexObjekt"), 14)
-                    myAdStudDataType2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "MelremexObjekt"), 15)
+                    myAdStudDataType2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 14)
+                    myAdStudDataType2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 15)
 
                     Dim myRB2 As New ResultBuffer(myAdStudDataType2)
 
@@ -790,7 +790,7 @@ Public Class Form5_CIJEV
                 Dim acBlkTbl As BlockTable = acTrans.GetObject(acCurDb.BlockTableId, 0)
 
                 ' Schematic names carry an "s" prefix and no strLejer. These references always go
-                ' on MELREMEX_SHEMA.
+                ' on ISS_SHEMA.
                 If Not acBlkTbl.Has("sMELREMEXTube_REAL" & strRazlika & "_" & Prvih3) Then
                     acBlkTbl.UpgradeOpen()
                     Dim acBlkTblRec As New BlockTableRecord
@@ -833,11 +833,11 @@ Public Class Form5_CIJEV
                     Dim acad_App As RegAppTable = acTrans.GetObject(acCurDb.RegAppTableId, OpenMode.ForRead)
 
 
-                    If acad_App.Has("MELREMEXObjekt") = False Then
+                    If acad_App.Has("ISSObjekt") = False Then
                         acad_App.UpgradeOpen()
                         Dim newacad_App As New RegAppTableRecord
 
-                        newacad_App.Name = "MELREMEXObjekt"
+                        newacad_App.Name = "ISSObjekt"
 
                         ' Append the new AppId to the RegApp table
 
@@ -884,7 +884,7 @@ Public Class Form5_CIJEV
 
                     Dim myAdStudDataType(15) As TypedValue
 
-                    myAdStudDataType.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "MELREMEXObjekt"), 0)
+                    myAdStudDataType.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ISSObjekt"), 0)
                     myAdStudDataType.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, xDistance.ToString() & ";" & yDistance.ToString()), 1)
                     myAdStudDataType.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 2)
                     myAdStudDataType.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 3)
@@ -898,15 +898,15 @@ Public Class Form5_CIJEV
                     myAdStudDataType.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "Cijev"), 11)
                     myAdStudDataType.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "sISScijev_"), 12)
                     myAdStudDataType.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0"), 13)
-                    myAdStudDataType.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "MelremexObjekt"), 14)
-                    myAdStudDataType.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "MelremexObjekt"), 15)
+                    myAdStudDataType.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 14)
+                    myAdStudDataType.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 15)
 
                     Dim myRB As New ResultBuffer(myAdStudDataType)
 
                     myref.XData = myRB
 
 
-                    myref.Layer = "MELREMEX_SHEMA"
+                    myref.Layer = "ISS_SHEMA"
 
                     Dim acBlkTblRec2 As BlockTableRecord
                     acBlkTblRec2 = acTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
@@ -914,7 +914,7 @@ Public Class Form5_CIJEV
                     acBlkTblRec2.AppendEntity(myref)
                     myref.Rotation = uhao
 
-                    myref.Layer = "MELREMEX_SHEMA"
+                    myref.Layer = "ISS_SHEMA"
 
                     acTrans.AddNewlyCreatedDBObject(myref, True)
                     acad_App.Dispose()
@@ -935,11 +935,11 @@ Public Class Form5_CIJEV
 
                 Dim acad_App1 As RegAppTable = acTrans.GetObject(acCurDb.RegAppTableId, OpenMode.ForRead)
 
-                If acad_App1.Has("MELREMEXObjekt") = False Then
+                If acad_App1.Has("ISSObjekt") = False Then
                     acad_App1.UpgradeOpen()
                     Dim newacad_App1 As New RegAppTableRecord
 
-                    newacad_App1.Name = "MELREMEXObjekt"
+                    newacad_App1.Name = "ISSObjekt"
 
                     ' Append the new AppId to the RegApp table
 
@@ -980,7 +980,7 @@ Public Class Form5_CIJEV
                 yDistance2 = 2.4 * decRad * kf + 0.4 * sirinaDN
                 Dim myAdStudDataType2(15) As TypedValue
 
-                myAdStudDataType2.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "MELREMEXObjekt"), 0)
+                myAdStudDataType2.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ISSObjekt"), 0)
                 myAdStudDataType2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, xDistance2.ToString() & ";" & yDistance2.ToString()), 1)
                 myAdStudDataType2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 2)
                 myAdStudDataType2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 3)
@@ -994,14 +994,14 @@ Public Class Form5_CIJEV
                 myAdStudDataType2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "Cijev"), 11)
                 myAdStudDataType2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "sISScijev_"), 12)
                 myAdStudDataType2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0"), 13)
-                myAdStudDataType2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "MelremexObjekt"), 14)
-                myAdStudDataType2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "MelremexObjekt"), 15)
+                myAdStudDataType2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 14)
+                myAdStudDataType2.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 15)
 
                 Dim myRB2 As New ResultBuffer(myAdStudDataType2)
 
                 xref.XData = myRB2
 
-                xref.Layer = "MELREMEX_SHEMA"
+                xref.Layer = "ISS_SHEMA"
 
                 Dim acBlkTblRec21 As BlockTableRecord
                 acBlkTblRec21 = acTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
@@ -1009,7 +1009,7 @@ Public Class Form5_CIJEV
                 acBlkTblRec21.AppendEntity(xref)
                 xref.Rotation = uhao
 
-                xref.Layer = "MELREMEX_SHEMA"
+                xref.Layer = "ISS_SHEMA"
                 acTrans.AddNewlyCreatedDBObject(xref, True)
                 acad_App1.Dispose()
                 ' Commit the changes and dispose of the transaction

@@ -275,10 +275,10 @@ Partial Public Module Module1
                     ' An XData application name must exist in the drawing's RegAppTable. The name
                     ' is added here on first use, before the reference carrying it is appended.
                     Dim rat As RegAppTable = tr.GetObject(Baza.RegAppTableId, OpenMode.ForRead)
-                    If rat.Has("MELREMEXObjekt") = False Then
+                    If rat.Has("ISSObjekt") = False Then
                         rat.UpgradeOpen()
                         Dim ratr As New RegAppTableRecord
-                        ratr.Name = "MELREMEXObjekt"
+                        ratr.Name = "ISSObjekt"
                         rat.Add(ratr)
                         tr.AddNewlyCreatedDBObject(ratr, True)
                     End If
@@ -296,7 +296,7 @@ Partial Public Module Module1
                     ' Sixteen slots, indexes 0 to 15. Slot 0 (code 1001) names the application and
                     ' must come first; the other slots are strings (code 1000).
                     Dim kollApp As Autodesk.AutoCAD.DatabaseServices.TypedValue() = New Autodesk.AutoCAD.DatabaseServices.TypedValue(15) {}
-                    kollApp.SetValue(New TypedValue(1001, "MELREMEXObjekt"), 0)
+                    kollApp.SetValue(New TypedValue(1001, "ISSObjekt"), 0)
                     ' ToString uses the current culture, so the decimal separator follows the
                     ' machine settings (7.5 may be written 7,5). Code reading the value back must
                     ' parse it the same way.
@@ -311,10 +311,10 @@ Partial Public Module Module1
                     kollApp.SetValue(New TypedValue(1000, Mat_kan), 9)
                     kollApp.SetValue(New TypedValue(1000, Pro_kan), 10)
                     kollApp.SetValue(New TypedValue(1000, "S"), 11)
-                    kollApp.SetValue(New TypedValue(1000, "MELREMEXOsif2_"), 12)
+                    kollApp.SetValue(New TypedValue(1000, "ISSOsif2_"), 12)
                     kollApp.SetValue(New TypedValue(1000, "0"), 13)
-                    kollApp.SetValue(New TypedValue(1000, "MelremexObjekt"), 14)
-                    kollApp.SetValue(New TypedValue(1000, "MelremexObjekt"), 15)
+                    kollApp.SetValue(New TypedValue(1000, "IssObjekt"), 14)
+                    kollApp.SetValue(New TypedValue(1000, "IssObjekt"), 15)
                     Dim rb As New ResultBuffer(kollApp)
 
                     br.XData = rb
@@ -350,10 +350,10 @@ Partial Public Module Module1
                 If identifikator = 1 Then
 
                     Dim rat As RegAppTable = tr.GetObject(Baza.RegAppTableId, OpenMode.ForRead)
-                    If rat.Has("MELREMEXObjekt") = False Then
+                    If rat.Has("ISSObjekt") = False Then
                         rat.UpgradeOpen()
                         Dim ratr As New RegAppTableRecord
-                        ratr.Name = "MELREMEXObjekt"
+                        ratr.Name = "ISSObjekt"
                         rat.Add(ratr)
                         tr.AddNewlyCreatedDBObject(ratr, True)
                     End If
@@ -364,7 +364,7 @@ Partial Public Module Module1
                     Dim koordx As Double = 4.4 * dblsirdelj * kf1 + 0.4 * dblsirdelj
                     Dim koordy As Double = 0
                     Dim kollApp As Autodesk.AutoCAD.DatabaseServices.TypedValue() = New Autodesk.AutoCAD.DatabaseServices.TypedValue(15) {}
-                    kollApp.SetValue(New TypedValue(1001, "MELREMEXObjekt"), 0)
+                    kollApp.SetValue(New TypedValue(1001, "ISSObjekt"), 0)
                     kollApp.SetValue(New TypedValue(1000, koordx.ToString + ";" + koordy.ToString), 1)
                     kollApp.SetValue(New TypedValue(1000, "0" + ";" + "0"), 2)
                     kollApp.SetValue(New TypedValue(1000, "0" + ";" + "0"), 3)
@@ -376,10 +376,10 @@ Partial Public Module Module1
                     kollApp.SetValue(New TypedValue(1000, Mat_kan), 9)
                     kollApp.SetValue(New TypedValue(1000, Pro_kan), 10)
                     kollApp.SetValue(New TypedValue(1000, "S"), 11)
-                    kollApp.SetValue(New TypedValue(1000, "MELREMEXOsif2_"), 12)
+                    kollApp.SetValue(New TypedValue(1000, "ISSOsif2_"), 12)
                     kollApp.SetValue(New TypedValue(1000, "0"), 13)
-                    kollApp.SetValue(New TypedValue(1000, "MelremexObjekt"), 14)
-                    kollApp.SetValue(New TypedValue(1000, "MelremexObjekt"), 15)
+                    kollApp.SetValue(New TypedValue(1000, "IssObjekt"), 14)
+                    kollApp.SetValue(New TypedValue(1000, "IssObjekt"), 15)
                     Dim rb As New ResultBuffer(kollApp)
 
                     br.XData = rb

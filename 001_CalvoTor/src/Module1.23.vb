@@ -187,10 +187,10 @@ Partial Public Module Module1
                 ' tagged.
                 Dim rat1 As RegAppTable = CType(tr.GetObject(db.RegAppTableId,
                                OpenMode.ForRead), RegAppTable)
-                If rat1.Has("MELREMEXObjekt") = False Then
+                If rat1.Has("ISSObjekt") = False Then
                     rat1.UpgradeOpen()
                     Dim ratr As RegAppTableRecord = New RegAppTableRecord()
-                    ratr.Name = "MELREMEXObjekt"
+                    ratr.Name = "ISSObjekt"
                     rat1.Add(ratr)
                     tr.AddNewlyCreatedDBObject(ratr, True)
                 End If
@@ -252,10 +252,10 @@ Partial Public Module Module1
                 values.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Mat_kan), 9)
                 values.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Pro_kan), 10)
                 values.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "L45"), 11)
-                values.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "MELREMEXOe45_"), 12)
+                values.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "ISSOe45_"), 12)
                 values.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0"), 13)
-                values.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "MelremexObjekt"), 14)
-                values.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "MelremexObjekt"), 15)
+                values.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 14)
+                values.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 15)
                 Dim rb As ResultBuffer
                 rb = New ResultBuffer(values)
                 br.XData = rb
@@ -293,10 +293,10 @@ Partial Public Module Module1
 
                 Dim rat1 As RegAppTable = CType(tr.GetObject(db.RegAppTableId,
                                OpenMode.ForRead), RegAppTable)
-                If rat1.Has("MELREMEXObjekt") = False Then
+                If rat1.Has("ISSObjekt") = False Then
                     rat1.UpgradeOpen()
                     Dim ratr As RegAppTableRecord = New RegAppTableRecord()
-                    ratr.Name = "MELREMEXObjekt"
+                    ratr.Name = "ISSObjekt"
                     rat1.Add(ratr)
                     tr.AddNewlyCreatedDBObject(ratr, True)
                 End If
@@ -345,10 +345,10 @@ Partial Public Module Module1
                 values.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Mat_kan), 9)
                 values.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Pro_kan), 10)
                 values.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "L45"), 11)
-                values.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "MELREMEXOe45_"), 12)
+                values.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "ISSOe45_"), 12)
                 values.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0"), 13)
-                values.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "MelremexObjekt"), 14)
-                values.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "MelremexObjekt"), 15)
+                values.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 14)
+                values.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 15)
                 Dim rb As ResultBuffer
                 rb = New ResultBuffer(values)
                 br.XData = rb

@@ -406,13 +406,13 @@ Partial Public Module Module1
                 '===================================================
                 Dim regAppTable As RegAppTable = tr.GetObject(ThisDrawing.RegAppTableId, OpenMode.ForRead)
                 ' A regapp name must exist in the drawing before xdata using it is attached. Only
-                ' MELREMEXObjekt is registered here, while the 1001 entry takes its name from the
+                ' ISSObjekt is registered here, while the 1001 entry takes its name from the
                 ' first field returned by the dimension calculation, so that field must name a
                 ' registered application.
-                If regAppTable.Has("MELREMEXObjekt") = False Then
+                If regAppTable.Has("ISSObjekt") = False Then
                     regAppTable.UpgradeOpen()
                     Dim rega As New RegAppTableRecord
-                    rega.Name = "MELREMEXObjekt"
+                    rega.Name = "ISSObjekt"
                     regAppTable.Add(rega)
                     tr.AddNewlyCreatedDBObject(rega, True)
                 End If
@@ -529,10 +529,10 @@ Partial Public Module Module1
                 xdata.SetValue(New TypedValue(1000, Mat_kan), 9)
                 xdata.SetValue(New TypedValue(1000, Pro_kan), 10)
                 xdata.SetValue(New TypedValue(1000, "R45"), 11)
-                xdata.SetValue(New TypedValue(1000, "MELREMEXOb45_"), 12)
+                xdata.SetValue(New TypedValue(1000, "ISSOb45_"), 12)
                 xdata.SetValue(New TypedValue(1000, "0"), 13)
-                xdata.SetValue(New TypedValue(1000, "MelremexObjekt"), 14)
-                xdata.SetValue(New TypedValue(1000, "MelremexObjekt"), 15)
+                xdata.SetValue(New TypedValue(1000, "IssObjekt"), 14)
+                xdata.SetValue(New TypedValue(1000, "IssObjekt"), 15)
 
 
                 Dim rb As New ResultBuffer(xdata)
@@ -566,10 +566,10 @@ Partial Public Module Module1
                 'XDATA
                 '===================================================
                 Dim regAppTable As RegAppTable = tr.GetObject(ThisDrawing.RegAppTableId, OpenMode.ForRead)
-                If regAppTable.Has("MELREMEXObjekt") = False Then
+                If regAppTable.Has("ISSObjekt") = False Then
                     regAppTable.UpgradeOpen()
                     Dim rega As New RegAppTableRecord
-                    rega.Name = "MELREMEXObjekt"
+                    rega.Name = "ISSObjekt"
                     regAppTable.Add(rega)
                     tr.AddNewlyCreatedDBObject(rega, True)
                 End If
@@ -678,10 +678,10 @@ Partial Public Module Module1
                 xdata.SetValue(New TypedValue(1000, Mat_kan), 9)
                 xdata.SetValue(New TypedValue(1000, Pro_kan), 10)
                 xdata.SetValue(New TypedValue(1000, "R45"), 11)
-                xdata.SetValue(New TypedValue(1000, "MELREMEXOb45_"), 12)
+                xdata.SetValue(New TypedValue(1000, "ISSOb45_"), 12)
                 xdata.SetValue(New TypedValue(1000, "0"), 13)
-                xdata.SetValue(New TypedValue(1000, "MelremexObjekt"), 14)
-                xdata.SetValue(New TypedValue(1000, "MelremexObjekt"), 15)
+                xdata.SetValue(New TypedValue(1000, "IssObjekt"), 14)
+                xdata.SetValue(New TypedValue(1000, "IssObjekt"), 15)
 
                 Dim rb As New ResultBuffer(xdata)
                 br.XData = rb

@@ -428,11 +428,11 @@ Partial Public Module Module1
                 ' Register the Block Size(ne treba) and Description Dynamic Properties.                     
                 Dim rat As RegAppTable = t.GetObject(bazaPodataka.RegAppTableId, OpenMode.ForRead)
                 ' Group code 1001 in XData must name an application registered in the RegAppTable,
-                ' or setting XData fails. This registers MELREMEXObjekt when it is missing.
-                If rat.Has("MELREMEXObjekt") = False Then
+                ' or setting XData fails. This registers ISSObjekt when it is missing.
+                If rat.Has("ISSObjekt") = False Then
                     rat.UpgradeOpen()
                     Dim ratr As New RegAppTableRecord
-                    ratr.Name = "MELREMEXObjekt"
+                    ratr.Name = "ISSObjekt"
                     rat.Add(ratr)
                     t.AddNewlyCreatedDBObject(ratr, True)
                 End If
@@ -571,10 +571,10 @@ Partial Public Module Module1
                 oTvArr.SetValue(New TypedValue(1000, Mat_kan), 9)                'tip materijala
                 oTvArr.SetValue(New TypedValue(1000, Pro_kan), 10)         'd4
                 oTvArr.SetValue(New TypedValue(1000, "R45"), 11)                 'naziv objekta
-                oTvArr.SetValue(New TypedValue(1000, "MELREMEXOb451_"), 12)           'naziv CAD bloka
+                oTvArr.SetValue(New TypedValue(1000, "ISSOb451_"), 12)           'naziv CAD bloka
                 oTvArr.SetValue(New TypedValue(1000, "0"), 13)                   'rotacija CAD bloka
-                oTvArr.SetValue(New TypedValue(1000, "MelremexObjekt"), 14)           'naziv aplikacije
-                oTvArr.SetValue(New TypedValue(1000, "MelremexObjekt"), 15)           'naziv aplikacije
+                oTvArr.SetValue(New TypedValue(1000, "IssObjekt"), 14)           'naziv aplikacije
+                oTvArr.SetValue(New TypedValue(1000, "IssObjekt"), 15)           'naziv aplikacije
                 Dim oResBuf As New ResultBuffer(oTvArr)
 
                 br.XData = oResBuf
@@ -606,10 +606,10 @@ Partial Public Module Module1
 
                 ' Register the Block Size(ne treba) and Description Dynamic Properties.                     
                 Dim rat As RegAppTable = t.GetObject(bazaPodataka.RegAppTableId, OpenMode.ForRead)
-                If rat.Has("MELREMEXObjekt") = False Then
+                If rat.Has("ISSObjekt") = False Then
                     rat.UpgradeOpen()
                     Dim ratr As New RegAppTableRecord
-                    ratr.Name = "MELREMEXObjekt"
+                    ratr.Name = "ISSObjekt"
                     rat.Add(ratr)
                     t.AddNewlyCreatedDBObject(ratr, True)
                 End If
@@ -736,10 +736,10 @@ Partial Public Module Module1
                 oTvArr.SetValue(New TypedValue(1000, Mat_kan), 9)                'tip materijala
                 oTvArr.SetValue(New TypedValue(1000, Pro_kan), 10)               'd4
                 oTvArr.SetValue(New TypedValue(1000, "R45"), 11)                 'naziv objekta
-                oTvArr.SetValue(New TypedValue(1000, "MELREMEXOb451_"), 12)           'naziv CAD bloka
+                oTvArr.SetValue(New TypedValue(1000, "ISSOb451_"), 12)           'naziv CAD bloka
                 oTvArr.SetValue(New TypedValue(1000, "0"), 13)                   'rotacija CAD bloka
-                oTvArr.SetValue(New TypedValue(1000, "MelremexObjekt"), 14)           'naziv aplikacije
-                oTvArr.SetValue(New TypedValue(1000, "MelremexObjekt"), 15)           'naziv aplikacije
+                oTvArr.SetValue(New TypedValue(1000, "IssObjekt"), 14)           'naziv aplikacije
+                oTvArr.SetValue(New TypedValue(1000, "IssObjekt"), 15)           'naziv aplikacije
                 Dim oResBuf As New ResultBuffer(oTvArr)
 
                 br.XData = oResBuf

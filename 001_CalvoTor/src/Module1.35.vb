@@ -236,11 +236,11 @@ Partial Public Module Module1
 
                     ' XData may only name an application that is already registered in the
                     ' database, so registration has to come before the XData is assigned.
-                    If acRegAppTbl.Has("MELREMEXObjekt") = False Then
+                    If acRegAppTbl.Has("ISSObjekt") = False Then
                         acRegAppTbl.UpgradeOpen()
                         Dim acRegAppTblRec As RegAppTableRecord = New _
                           RegAppTableRecord()
-                        acRegAppTblRec.Name = "MELREMEXObjekt"
+                        acRegAppTblRec.Name = "ISSObjekt"
                         acRegAppTbl.Add(acRegAppTblRec)
                         tr.AddNewlyCreatedDBObject(acRegAppTblRec, True)
                     End If
@@ -281,7 +281,7 @@ Partial Public Module Module1
                     ' are strings (code 1000), so code that reads this data depends on each
                     ' position staying where it is.
                     Dim MELREMEXParam(15) As TypedValue
-                    MELREMEXParam.SetValue(New TypedValue(1001, "MELREMEXObjekt"), 0)
+                    MELREMEXParam.SetValue(New TypedValue(1001, "ISSObjekt"), 0)
                     MELREMEXParam.SetValue(New TypedValue(1000, inset1.ToString + ";" + inset2.ToString), 1)
                     MELREMEXParam.SetValue(New TypedValue(1000, "0;0"), 2)
                     MELREMEXParam.SetValue(New TypedValue(1000, "0;0"), 3)
@@ -293,10 +293,10 @@ Partial Public Module Module1
                     MELREMEXParam.SetValue(New TypedValue(1000, Mat_kan), 9)
                     MELREMEXParam.SetValue(New TypedValue(1000, Pro_kan), 10)
                     MELREMEXParam.SetValue(New TypedValue(1000, "R"), 11)
-                    MELREMEXParam.SetValue(New TypedValue(1000, "MELREMEXOrev_"), 12)
+                    MELREMEXParam.SetValue(New TypedValue(1000, "ISSOrev_"), 12)
                     MELREMEXParam.SetValue(New TypedValue(1000, "0"), 13)
-                    MELREMEXParam.SetValue(New TypedValue(1000, "MelremexObjekt"), 14)
-                    MELREMEXParam.SetValue(New TypedValue(1000, "MelremexObjekt"), 15)
+                    MELREMEXParam.SetValue(New TypedValue(1000, "IssObjekt"), 14)
+                    MELREMEXParam.SetValue(New TypedValue(1000, "IssObjekt"), 15)
                     Dim rb As New ResultBuffer(MELREMEXParam)
                     acBlkRef.XData = rb
                     ' Forces the dragged reference back onto Z = 0.
@@ -328,11 +328,11 @@ Partial Public Module Module1
                     Dim acRegAppTbl As RegAppTable
                     acRegAppTbl = tr.GetObject(db.RegAppTableId, OpenMode.ForRead)
 
-                    If acRegAppTbl.Has("MELREMEXObjekt") = False Then
+                    If acRegAppTbl.Has("ISSObjekt") = False Then
                         acRegAppTbl.UpgradeOpen()
                         Dim acRegAppTblRec As RegAppTableRecord = New _
                           RegAppTableRecord()
-                        acRegAppTblRec.Name = "MELREMEXObjekt"
+                        acRegAppTblRec.Name = "ISSObjekt"
                         acRegAppTbl.Add(acRegAppTblRec)
                         tr.AddNewlyCreatedDBObject(acRegAppTblRec, True)
                     End If
@@ -363,7 +363,7 @@ Partial Public Module Module1
                     inset1 = 4.4 * decRad * kf + 2.3 * sirinaDN + 0.4 * sirinaDN
                     inset2 = 2.4 * decRad * kf + 0.4 * sirinaDN
                     Dim MELREMEXParam(15) As TypedValue
-                    MELREMEXParam.SetValue(New TypedValue(1001, "MELREMEXObjekt"), 0)
+                    MELREMEXParam.SetValue(New TypedValue(1001, "ISSObjekt"), 0)
                     MELREMEXParam.SetValue(New TypedValue(1000, inset1.ToString + ";" + inset2.ToString), 1)
                     MELREMEXParam.SetValue(New TypedValue(1000, "0;0"), 2)
                     MELREMEXParam.SetValue(New TypedValue(1000, "0;0"), 3)
@@ -375,10 +375,10 @@ Partial Public Module Module1
                     MELREMEXParam.SetValue(New TypedValue(1000, Mat_kan), 9)
                     MELREMEXParam.SetValue(New TypedValue(1000, Pro_kan), 10)
                     MELREMEXParam.SetValue(New TypedValue(1000, "R"), 11)
-                    MELREMEXParam.SetValue(New TypedValue(1000, "MELREMEXOrev_"), 12)
+                    MELREMEXParam.SetValue(New TypedValue(1000, "ISSOrev_"), 12)
                     MELREMEXParam.SetValue(New TypedValue(1000, "0"), 13)
-                    MELREMEXParam.SetValue(New TypedValue(1000, "MelremexObjekt"), 14)
-                    MELREMEXParam.SetValue(New TypedValue(1000, "MelremexObjekt"), 15)
+                    MELREMEXParam.SetValue(New TypedValue(1000, "IssObjekt"), 14)
+                    MELREMEXParam.SetValue(New TypedValue(1000, "IssObjekt"), 15)
                     Dim rb As New ResultBuffer(MELREMEXParam)
                     acBlkRef.XData = rb
                     acBlkRef.Position = New Point3d(acBlkRef.Position.X, acBlkRef.Position.Y, 0.0)

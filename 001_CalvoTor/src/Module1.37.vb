@@ -126,10 +126,10 @@ Partial Public Module Module1
                                 ' The first TypedValue returned for an application is the
                                 ' registered application name, so w = 0 is skipped and the fields
                                 ' start at w = 1. Entries after the fifteenth are ignored.
-                                ' Pipes (Form5_CIJEV) and some fittings carry their data under
-                                ' MELREMEXObjekt instead. A block with neither gives Nothing, and
-                                ' For Each over Nothing throws.
-                                For Each tv As TypedValue In If(Blockreferenca.GetXDataForApplication("ISSObjekt"), Blockreferenca.GetXDataForApplication("MELREMEXObjekt"))
+                                ' GetXDataForApplication gives Nothing for a block without
+                                ' ISSObjekt data, and For Each over Nothing throws. Every selected
+                                ' block must therefore carry this XData.
+                                For Each tv As TypedValue In Blockreferenca.GetXDataForApplication("ISSObjekt")
                                     If w = 1 Then Cenx = tv.Value.ToString
                                     If w = 2 Then Cdn = tv.Value.ToString
                                     If w = 3 Then Ctde = tv.Value.ToString
@@ -148,13 +148,8 @@ Partial Public Module Module1
                                     w = w + 1
                                 Next
                                 ' The fittings write their type code without the "REAL" the
-                                ' comparisons below use ("ISSOe90_" for "ISSOe90_REAL"), some
-                                ' under MELREMEX names, and "MelremexObjekt" where the others
-                                ' write "IssObjekt" (nothing to label).
-                                Ctip = Replace(Ctip, "MELREMEXO", "ISSO")
+                                ' comparisons below use ("ISSOe90_" for "ISSOe90_REAL").
                                 If Ctip Like "ISSO*_" Then Ctip = Ctip & "REAL"
-                                If Cnap2 = "MelremexObjekt" Then Cnap2 = "IssObjekt"
-                                If Cnap3 = "MelremexObjekt" Then Cnap3 = "IssObjekt"
 
                                 ' The reference block starts row 0 at its own column i and is
                                 ' anchored at the picked point with zero distance. Its pool slot

@@ -390,10 +390,10 @@ Partial Public Module Module1
                     ' XData can be attached only under a registered application name, so the name
                     ' is added to RegAppTable first when the drawing lacks it.
                     Dim rat As RegAppTable = tr.GetObject(db.RegAppTableId, OpenMode.ForRead)
-                    If (rat.Has("MELREMEXObjekt") = False) Then
+                    If (rat.Has("ISSObjekt") = False) Then
                         rat.UpgradeOpen()
                         Dim ratr As New RegAppTableRecord
-                        ratr.Name = "MELREMEXObjekt"
+                        ratr.Name = "ISSObjekt"
                         rat.Add(ratr)
                         tr.AddNewlyCreatedDBObject(ratr, True)
                     End If
@@ -447,7 +447,7 @@ Partial Public Module Module1
                     ' to 6 holding "x;y" pairs and 7 to 15 the label, the kan fields, the type and
                     ' the names.
                     Dim acDataValues(15) As TypedValue
-                    acDataValues.SetValue(New TypedValue(1001, "MELREMEXObjekt"), 0)
+                    acDataValues.SetValue(New TypedValue(1001, "ISSObjekt"), 0)
                     ' ToString follows the current culture, so the decimal mark may be a comma;
                     ' the ";" keeps the two numbers apart either way.
                     acDataValues.SetValue(New TypedValue(1000, kor1.ToString + ";" + kor2.ToString), 1)
@@ -461,10 +461,10 @@ Partial Public Module Module1
                     acDataValues.SetValue(New TypedValue(1000, Mat_kan), 9)
                     acDataValues.SetValue(New TypedValue(1000, Pro_kan), 10)
                     acDataValues.SetValue(New TypedValue(1000, "R90"), 11)
-                    acDataValues.SetValue(New TypedValue(1000, "MELREMEXOb90_"), 12)
+                    acDataValues.SetValue(New TypedValue(1000, "ISSOb90_"), 12)
                     acDataValues.SetValue(New TypedValue(1000, "0"), 13)
-                    acDataValues.SetValue(New TypedValue(1000, "MelremexObjekt"), 14)
-                    acDataValues.SetValue(New TypedValue(1000, "MelremexObjekt"), 15)
+                    acDataValues.SetValue(New TypedValue(1000, "IssObjekt"), 14)
+                    acDataValues.SetValue(New TypedValue(1000, "IssObjekt"), 15)
 
 
                     Dim Rb As New ResultBuffer(acDataValues)
@@ -509,10 +509,10 @@ Partial Public Module Module1
                 If identifikator = 1 Then
 
                     Dim rat As RegAppTable = tr.GetObject(db.RegAppTableId, OpenMode.ForRead)
-                    If (rat.Has("MELREMEXObjekt") = False) Then
+                    If (rat.Has("ISSObjekt") = False) Then
                         rat.UpgradeOpen()
                         Dim ratr As New RegAppTableRecord
-                        ratr.Name = "MELREMEXObjekt"
+                        ratr.Name = "ISSObjekt"
                         rat.Add(ratr)
                         tr.AddNewlyCreatedDBObject(ratr, True)
                     End If
@@ -559,7 +559,7 @@ Partial Public Module Module1
                     Dim kor6 As Double = 2.4 * fb2 * kf2 + 0.4 * fb2
 
                     Dim acDataValues(15) As TypedValue
-                    acDataValues.SetValue(New TypedValue(1001, "MELREMEXObjekt"), 0)
+                    acDataValues.SetValue(New TypedValue(1001, "ISSObjekt"), 0)
                     acDataValues.SetValue(New TypedValue(1000, kor1.ToString + ";" + kor2.ToString), 1)
                     acDataValues.SetValue(New TypedValue(1000, kor5.ToString + ";" + kor6.ToString), 2)
                     acDataValues.SetValue(New TypedValue(1000, "0;0"), 3)
@@ -571,10 +571,10 @@ Partial Public Module Module1
                     acDataValues.SetValue(New TypedValue(1000, Mat_kan), 9)
                     acDataValues.SetValue(New TypedValue(1000, Pro_kan), 10)
                     acDataValues.SetValue(New TypedValue(1000, "R90"), 11)
-                    acDataValues.SetValue(New TypedValue(1000, "MELREMEXOb90_"), 12)
+                    acDataValues.SetValue(New TypedValue(1000, "ISSOb90_"), 12)
                     acDataValues.SetValue(New TypedValue(1000, "0"), 13)
-                    acDataValues.SetValue(New TypedValue(1000, "MelremexObjekt"), 14)
-                    acDataValues.SetValue(New TypedValue(1000, "MelremexObjekt"), 15)
+                    acDataValues.SetValue(New TypedValue(1000, "IssObjekt"), 14)
+                    acDataValues.SetValue(New TypedValue(1000, "IssObjekt"), 15)
 
 
                     Dim Rb As New ResultBuffer(acDataValues)

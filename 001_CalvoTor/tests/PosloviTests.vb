@@ -45,10 +45,12 @@ Public Class PosloviTests
     End Sub
 
     <Fact>
-    Public Sub CIJEVI_cijev_izmedu_dvije_tocke_s_XData()
-        Host.Input("!Button2", "0,0", "100,0")
+    Public Sub CIJEVI_cijev_izmedu_dvije_tocke_broji_se_u_metrima()
+        Host.Input("!Button2", "0,0", "300,0", "ALL", "", "!Button2", "0,-500")
         Application.ShowModalDialog(frm_c)
-        Assert.Matches("position=\(50,0,0\) .*block=MELREMEXTube\S* xdata=MELREMEXObjekt\|.*\|DN 50\|.*\|Cijev\|", Host.Listing())
+        brojac()
+        Assert.Matches("position=\(150,0,0\) .*block=MELREMEXTube\S* xdata=ISSObjekt\|.*\|DN 50\|.*\|Cijev\|", Host.Listing())
+        Assert.Matches("text=""Cijev""\n(.*\n){4}.*text=""3""", Host.Listing())
     End Sub
 
     <Fact>

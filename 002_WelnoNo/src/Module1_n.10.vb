@@ -409,9 +409,9 @@ Partial Friend Module Module1_n
                     ' ToString uses the current culture, so the decimal separator in these values
                     ' follows the Windows regional settings. The semicolon separates the two
                     ' copies of the length.
-                    XDATA_(solid.ObjectId, "MELREMEXObjekt3D", (new_Length.ToString) + ";" + (new_Length.ToString), "0", "0",
+                    XDATA_(solid.ObjectId, "ISSObjekt3D", (new_Length.ToString) + ";" + (new_Length.ToString), "0", "0",
                            (new_Length.ToString) + ";" + (new_Length.ToString), "0", "0", "DN " + PROFIL_PUBLIC,
-                           Tip_kan, Mat_kan, Pro_kan, "Cijev", "MELREMEXOcijev_", db_pipe.ToString, "MelremexObjekt", "MelremexObjekt")
+                           Tip_kan, Mat_kan, Pro_kan, "Cijev", "ISSOcijev_", db_pipe.ToString, "IssObjekt", "IssObjekt")
                     '*************************************************************
 
                     tr.Commit()

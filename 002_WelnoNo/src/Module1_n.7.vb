@@ -567,7 +567,7 @@ Partial Module Module1_n
                             ' The global profile, type, material and Pro_kan strings are written
                             ' as they stand when this runs, so they must be set before
                             ' crtaj_spojnicu is called.
-                            XDATA_(sol.ObjectId, "MELREMEXObjekt3D", (duljina_jedna.ToString & ";" & duljina_jedna.ToString),
+                            XDATA_(sol.ObjectId, "ISSObjekt3D", (duljina_jedna.ToString & ";" & duljina_jedna.ToString),
                           "0", "0", (duljina_jedna.ToString & ";" & duljina_jedna.ToString),
                           "0", "0",
                                    "DN " & PROFIL_PUBLIC,
@@ -575,9 +575,9 @@ Partial Module Module1_n
                           Mat_kan,
                           Pro_kan,
                           "Spojnica",
-                          "MELREMEXOspojnica_",
+                          "ISSOspojnica_",
                           duljina_ukupno.ToString,
-                          "MelremexObjekt", "MelremexObjekt")
+                          "IssObjekt", "IssObjekt")
 
                             tr.Commit()
 

@@ -57,7 +57,15 @@ namespace Autodesk.AutoCAD.ApplicationServices
         public static Windows.Window MainWindow => Core.Application.MainWindow;
         public static object GetSystemVariable(string name) => Core.Application.GetSystemVariable(name);
         public static void SetSystemVariable(string name, object value) => Core.Application.SetSystemVariable(name, value);
-        public static DialogResult ShowModalDialog(Form formToShow) { Host.EnsureTimer(); return formToShow.ShowDialog(); }
+        /// <summary>Mono leaves the other windows disabled when a modal dialog ends by hiding itself
+        /// (as most of the plug-ins' dialogs do); Windows enables them again, and so does this.</summary>
+        public static DialogResult ShowModalDialog(Form formToShow)
+        {
+            Host.EnsureTimer();
+            var enabled = System.Windows.Forms.Application.OpenForms.Cast<Form>().Where(f => f != formToShow && f.Enabled).ToList();
+            try { return formToShow.ShowDialog(); }
+            finally { enabled.ForEach(f => f.Enabled = true); }
+        }
         public static void ShowModelessDialog(Form formToShow) => formToShow.Show();
     }
 
