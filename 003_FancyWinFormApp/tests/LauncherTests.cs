@@ -95,6 +95,9 @@ public class LauncherTests
         var p = StartLauncher(LauncherOnlyDir());
         Click(667, 237);
         Assert.NotEqual("", WaitForWindow("ISScad - Upozorenje"));
+        // The warning outlasts the 2 s close timer and its fade: the launcher does not end under it.
+        Thread.Sleep(3500);
+        Assert.False(p.HasExited);
         p.Kill();
     }
 }

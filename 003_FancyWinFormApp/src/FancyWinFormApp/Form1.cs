@@ -218,8 +218,8 @@ namespace FancyWinFormApp
             try
             {
                 // The fade-out timer starts here, before AutoCAD is created. The window then
-                // closes on its own schedule whatever happens below, including while an error box
-                // is still showing.
+                // closes on its own schedule unless an error box is shown below, which stops the
+                // sequence and brings the buttons back.
                 PokreniSekvencuZatvaranja();
 
                 // Kreiranje AutoCAD aplikacije
@@ -265,6 +265,10 @@ namespace FancyWinFormApp
             catch (Exception)
             {
                 // Fallback strategija koristeći skriptu
+                if (acadApp != null)
+                {
+                    try { acadApp.GetType().InvokeMember("Quit", System.Reflection.BindingFlags.InvokeMethod, null, acadApp, null); } catch { }
+                }
                 try
                 {
                     string tempDir = Path.GetTempPath();
@@ -294,12 +298,14 @@ namespace FancyWinFormApp
                     }
                     else
                     {
+                        ZaustaviSekvencuZatvaranja();
                         MessageBox.Show("AutoCAD nije pronađen u registru ni COM objektu.\nPokreni ga ručno i učitaj WelnoNo.dll.",
                             "ISScad - Upozorenje", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                     }
                 }
                 catch (Exception ex2)
                 {
+                    ZaustaviSekvencuZatvaranja();
                     MessageBox.Show("Greška prilikom pokušaja pokretanja putem skripte:\n" + ex2.Message, "ISScad - Greška", MessageBoxButtons.OK, MessageBoxIcon.Error);
                 }
             }
@@ -347,13 +353,14 @@ namespace FancyWinFormApp
             }
             catch (Exception)
             {
+                ZaustaviSekvencuZatvaranja();
                 MessageBox.Show("Aplikacija ne može pronaći otvoren AutoCAD 3D program.", "ISScad - Upozorenje", MessageBoxButtons.OK, MessageBoxIcon.Warning);
             }
         }
 
         /// <summary>
         /// Shared by both launch paths. After this the form can no longer be used, and it closes 2
-        /// seconds later plus the fade time.
+        /// seconds later plus the fade time, unless ZaustaviSekvencuZatvaranja stops it first.
         /// </summary>
         private void PokreniSekvencuZatvaranja()
         {
@@ -365,6 +372,17 @@ namespace FancyWinFormApp
 
             // Pokreni tajmer zatvaranja programa
             zatvoriTimer.Start();
+        }
+
+        private void ZaustaviSekvencuZatvaranja()
+        {
+            zatvoriTimer.Stop();
+            fadeOutTimer.Stop();
+            this.Opacity = 1;
+            btnPokreniCAD.Visible = true;
+            btnPokreniAI.Visible = true;
+            btnIzlaz.Visible = true;
+            loadingLabel.Visible = false;
         }
 
         protected override void OnMouseDown(MouseEventArgs e)
