@@ -44,7 +44,7 @@ namespace Autodesk.AutoCAD.ApplicationServices.Core
                 return;
             }
             if (!Variables.TryGetValue(name, out var old) || name.Equals("ACADVER", StringComparison.OrdinalIgnoreCase)) throw new Exception("eInvalidInput");
-            Variables[name] = old is short ? (object)Convert.ToInt16(value) : value;
+            Variables[name] = old is short ? Convert.ToInt16(value) : value;
         }
     }
 }

@@ -105,10 +105,10 @@ namespace Autodesk.AutoCAD.EditorInput
             {
                 var tv = items[i++]; bool m;
                 var op = (tv.Value as string ?? "").Trim().ToUpperInvariant();
-                if (tv.TypeCode == -4 && op.EndsWith(">")) { if (op == end) break; continue; }
-                if (tv.TypeCode == -4 && op.StartsWith("<")) m = Group(e, ref i, op == "<OR", op.Substring(1) + ">");
-                else if (tv.TypeCode == 0) m = Names(tv).Contains(DxfName(e));
-                else if (tv.TypeCode == 1001) m = Names(tv).Any(a => e.GetXDataForApplication(a) != null);
+                if (tv.TypeCode == (short)DxfCode.Operator && op.EndsWith(">")) { if (op == end) break; continue; }
+                if (tv.TypeCode == (short)DxfCode.Operator && op.StartsWith("<")) m = Group(e, ref i, op == "<OR", op.Substring(1) + ">");
+                else if (tv.TypeCode == (short)DxfCode.Start) m = Names(tv).Contains(DxfName(e));
+                else if (tv.TypeCode == (short)DxfCode.ExtendedDataRegAppName) m = Names(tv).Any(a => e.GetXDataForApplication(a) != null);
                 else continue;
                 result = any ? result || m : result && m;
             }

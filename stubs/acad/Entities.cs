@@ -84,7 +84,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         {
             var r = new List<List<TypedValue>>();
             foreach (var tv in items)
-                if (tv.TypeCode == 1001) r.Add(new List<TypedValue> { tv });
+                if (tv.TypeCode == (short)DxfCode.ExtendedDataRegAppName) r.Add(new List<TypedValue> { tv });
                 else if (r.Count > 0) r[r.Count - 1].Add(tv);
                 else throw new Exception("eBadDxfSequence");
             return r;

@@ -82,7 +82,7 @@ namespace Autodesk.AutoCAD.Geometry
         static Matrix3d FromAxes(Point3d o, Vector3d x, Vector3d y, Vector3d z) => new Matrix3d(new[] {
             x.X, y.X, z.X, o.X, x.Y, y.Y, z.Y, o.Y, x.Z, y.Z, z.Z, o.Z, 0, 0, 0, 1.0 });
 
-        public static Matrix3d Displacement(Vector3d v) => FromAxes(new Point3d(v.X, v.Y, v.Z), new Vector3d(1, 0, 0), new Vector3d(0, 1, 0), new Vector3d(0, 0, 1));
+        public static Matrix3d Displacement(Vector3d v) => FromAxes(new Point3d(v.X, v.Y, v.Z), new Vector3d(1, 0, 0), new Vector3d(0, 1, 0), Vector3d.ZAxis);
 
         public static Matrix3d Rotation(double angle, Vector3d axis, Point3d center)
         {

@@ -254,8 +254,8 @@ namespace FancyWinFormApp
                 Type docType = doc.GetType();
                 // Backslashes are doubled because the path goes inside a LISP string literal,
                 // where a single backslash is an escape character.
-                string escapedCmdPath = dllPath.Replace("\\", "\\\\");
-                string cmd = $"(command \"netload\" \"{escapedCmdPath}\")\n";
+                string escapedDllPath = dllPath.Replace("\\", "\\\\");
+                string cmd = $"(command \"netload\" \"{escapedDllPath}\")\n";
                 docType.InvokeMember("SendCommand", System.Reflection.BindingFlags.InvokeMethod, null, doc, new object[] { cmd });
                 // Gives the NETLOAD command time to finish before ISSCAD is sent, since that
                 // command only exists once the library is loaded.
@@ -345,8 +345,8 @@ namespace FancyWinFormApp
 
                 doc = acadAppType.InvokeMember("ActiveDocument", System.Reflection.BindingFlags.GetProperty, null, acadApp, null);
                 Type docType = doc.GetType();
-                string escapedCmdPath = dllPath.Replace("\\", "\\\\");
-                string cmd = $"(command \"netload\" \"{escapedCmdPath}\")\n";
+                string escapedDllPath = dllPath.Replace("\\", "\\\\");
+                string cmd = $"(command \"netload\" \"{escapedDllPath}\")\n";
                 docType.InvokeMember("SendCommand", System.Reflection.BindingFlags.InvokeMethod, null, doc, new object[] { cmd });
                 Thread.Sleep(1200);
                 docType.InvokeMember("SendCommand", System.Reflection.BindingFlags.InvokeMethod, null, doc, new object[] { "ISSCAD\n" });
