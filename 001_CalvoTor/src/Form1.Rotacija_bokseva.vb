@@ -52,8 +52,8 @@ Line:
                     If TypeOf acEntGS Is Acaddb.Line Then
 
                         Dim aklin As Acaddb.Line = acEntGS
-                        Dim pt00 As New Point2d(CDbl(aklin.StartPoint.X), CDbl(aklin.StartPoint.Y))
-                        Dim pt01 As New Point2d(CDbl(aklin.EndPoint.X), CDbl(aklin.EndPoint.Y))
+                        Dim pt00 As New Point2d(aklin.StartPoint.X, aklin.StartPoint.Y)
+                        Dim pt01 As New Point2d(aklin.EndPoint.X, aklin.EndPoint.Y)
                         Dim kut As Double = pt00.GetVectorTo(pt01).Angle
                         ' An angle that falls exactly on one of the listed 45° boundaries matches
                         ' no band and keeps this zero, which is the same as a whole step.

@@ -591,13 +591,13 @@ Public Class Form10_b
                 ' its CenterParent position and then moves.
                 Me.StartPosition = FormStartPosition.Manual
                 '' pozicioniranje na sredinu zadanog monitora
-                Dim FormBottom As Integer = (monitor.WorkingArea.Height / 2) - (Me.Height / 2)
+                Dim FormTop As Integer = (monitor.WorkingArea.Height / 2) - (Me.Height / 2)
                 ' "/" divides as Double and the result is rounded to Integer on assignment, with
                 ' halves going to the even number. For example, a working area 1920 wide and a
                 ' form 1135 wide give 960 - 567.5 = 392.5, stored as 392. Both offsets are added
                 ' to Bounds.Location, the screen's top-left corner.
-                Dim FormRight As Integer = (monitor.WorkingArea.Width / 2) - (Me.Width / 2)
-                Me.Location = monitor.Bounds.Location + New Point(FormRight, FormBottom)
+                Dim FormLeft As Integer = (monitor.WorkingArea.Width / 2) - (Me.Width / 2)
+                Me.Location = monitor.Bounds.Location + New Point(FormLeft, FormTop)
                 Exit For
             End If
 

@@ -1,7 +1,7 @@
 Imports Autodesk.AutoCAD
 Imports System.Windows.Forms
 Imports Microsoft.Win32
-Imports ZwcadApp = Autodesk.AutoCAD.ApplicationServices.Application
+Imports AcApp = Autodesk.AutoCAD.ApplicationServices.Application
 
 Public Class Form2
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
@@ -102,7 +102,7 @@ Public Class Form2
         End If
         ' This runs after the chosen routine returns and hands keyboard focus back to the AutoCAD
         ' main window.
-        SetFocus(ZwcadApp.MainWindow.Handle)
+        SetFocus(AcApp.MainWindow.Handle)
 
     End Sub
 
@@ -178,7 +178,7 @@ Public Class Form2
             frm.Hide()
             Kapa(lon, decRazlika, rotacija, strTocka, strLejer)
         End If
-        SetFocus(ZwcadApp.MainWindow.Handle)
+        SetFocus(AcApp.MainWindow.Handle)
 
     End Sub
 
@@ -258,7 +258,7 @@ Public Class Form2
             frm.Hide()
             Kapa(lon, decRazlika, rotacija, strTocka, strLejer)
         End If
-        SetFocus(ZwcadApp.MainWindow.Handle)
+        SetFocus(AcApp.MainWindow.Handle)
     End Sub
 
     Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
@@ -338,7 +338,7 @@ Public Class Form2
             Kapa(lon, decRazlika, rotacija, strTocka, strLejer)
         End If
 
-        SetFocus(ZwcadApp.MainWindow.Handle)
+        SetFocus(AcApp.MainWindow.Handle)
 
     End Sub
 
@@ -414,7 +414,7 @@ Public Class Form2
             frm.Hide()
             Kapa(lon, decRazlika, rotacija, strTocka, strLejer)
         End If
-        SetFocus(ZwcadApp.MainWindow.Handle)
+        SetFocus(AcApp.MainWindow.Handle)
 
     End Sub
 
@@ -490,7 +490,7 @@ Public Class Form2
             frm.Hide()
             Kapa(lon, decRazlika, rotacija, strTocka, strLejer)
         End If
-        SetFocus(ZwcadApp.MainWindow.Handle)
+        SetFocus(AcApp.MainWindow.Handle)
 
     End Sub
 
@@ -566,7 +566,7 @@ Public Class Form2
             frm.Hide()
             Kapa(lon, decRazlika, rotacija, strTocka, strLejer)
         End If
-        SetFocus(ZwcadApp.MainWindow.Handle)
+        SetFocus(AcApp.MainWindow.Handle)
 
     End Sub
 
@@ -643,7 +643,7 @@ Public Class Form2
             Kapa(lon, decRazlika, rotacija, strTocka, strLejer)
         End If
 
-        SetFocus(ZwcadApp.MainWindow.Handle)
+        SetFocus(AcApp.MainWindow.Handle)
 
     End Sub
 
@@ -652,7 +652,7 @@ Public Class Form2
     ''' values are left as they were.
     ''' </summary>
     Private Sub Button9_Click(sender As Object, e As EventArgs) Handles Button9.Click 'odustani
-        SetFocus(ZwcadApp.MainWindow.Handle)
+        SetFocus(AcApp.MainWindow.Handle)
         frm.Enabled = True
         Me.Dispose()
 
@@ -728,8 +728,7 @@ Public Class Form2
                 Dim vw As Integer = (ekran.WorkingArea.Width / 2) - (Me.Width / 2)
                 ' The offset is added to the screen's Bounds origin, so it is measured from the
                 ' screen's top-left corner in virtual-desktop coordinates.
-                Dim poc_lok = ekran.Bounds.Location + New Point(vw, vh)
-                Me.Location = poc_lok
+                Me.Location = ekran.Bounds.Location + New Point(vw, vh)
 
                 Exit Sub
 

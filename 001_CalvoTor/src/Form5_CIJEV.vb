@@ -291,7 +291,7 @@ Public Class Form5_CIJEV
             Dim point2L2 As Point3d = PolarPoint(Pt2Var, -1.57079633, 1.6 * sirinaDN)
 
             Using acTrans As Transaction = acCurDb.TransactionManager.StartTransaction
-                Dim acBlkTbl As BlockTable = acTrans.GetObject(acCurDb.BlockTableId, 0)
+                Dim acBlkTbl As BlockTable = acTrans.GetObject(acCurDb.BlockTableId, OpenMode.ForRead)
 
                 ' The name is prefix, length, "_", size and then strLejer, e.g.
                 ' "MELREMEXTube_REAL1_4142_110" followed by strLejer. The same pipe on a different
@@ -468,22 +468,22 @@ Public Class Form5_CIJEV
 
                     Dim myref As New BlockReference(Pt1Real, objBlkTblRec1)
 
-                    Dim acad_App As RegAppTable = acTrans.GetObject(acCurDb.RegAppTableId, OpenMode.ForRead)
+                    Dim acRegAppTbl As RegAppTable = acTrans.GetObject(acCurDb.RegAppTableId, OpenMode.ForRead)
 
 
                     ' The XData app name must exist in the RegApp table before XData that names it
                     ' is attached. When it is missing, it is registered here inside the same
                     ' transaction.
-                    If acad_App.Has("ISSObjekt") = False Then
-                        acad_App.UpgradeOpen()
-                        Dim newacad_App As New RegAppTableRecord
+                    If acRegAppTbl.Has("ISSObjekt") = False Then
+                        acRegAppTbl.UpgradeOpen()
+                        Dim acRegAppTblRec As New RegAppTableRecord
 
-                        newacad_App.Name = "ISSObjekt"
+                        acRegAppTblRec.Name = "ISSObjekt"
 
                         ' Append the new AppId to the RegApp table
 
-                        acad_App.Add(newacad_App)
-                        acTrans.AddNewlyCreatedDBObject(newacad_App, True)
+                        acRegAppTbl.Add(acRegAppTblRec)
+                        acTrans.AddNewlyCreatedDBObject(acRegAppTblRec, True)
 
                     End If
 
@@ -562,7 +562,7 @@ Public Class Form5_CIJEV
                     myref.Layer = strLejer
 
                     acTrans.AddNewlyCreatedDBObject(myref, True)
-                    acad_App.Dispose()
+                    acRegAppTbl.Dispose()
                     ' Commit the changes and dispose of the transaction
                     acTrans.Commit()
                     acTrans.Dispose()
@@ -574,20 +574,20 @@ Public Class Form5_CIJEV
                     objBlkTblRec = acBlkTbl.Item(strBlokName)
 
 
-                    Dim xref As New BlockReference(Pt1Real, objBlkTblRec)
-                    Dim acad_App1 As RegAppTable = acTrans.GetObject(acCurDb.RegAppTableId, OpenMode.ForRead)
+                    Dim blkRef As New BlockReference(Pt1Real, objBlkTblRec)
+                    Dim acRegAppTbl1 As RegAppTable = acTrans.GetObject(acCurDb.RegAppTableId, OpenMode.ForRead)
 
 
-                    If acad_App1.Has("ISSObjekt") = False Then
-                        acad_App1.UpgradeOpen()
-                        Dim newacad_App1 As New RegAppTableRecord
+                    If acRegAppTbl1.Has("ISSObjekt") = False Then
+                        acRegAppTbl1.UpgradeOpen()
+                        Dim acRegAppTblRec1 As New RegAppTableRecord
 
-                        newacad_App1.Name = "ISSObjekt"
+                        acRegAppTblRec1.Name = "ISSObjekt"
 
                         ' Append the new AppId to the RegApp table
 
-                        acad_App1.Add(newacad_App1)
-                        acTrans.AddNewlyCreatedDBObject(newacad_App1, True)
+                        acRegAppTbl1.Add(acRegAppTblRec1)
+                        acTrans.AddNewlyCreatedDBObject(acRegAppTblRec1, True)
 
                     End If
 
@@ -644,17 +644,17 @@ Public Class Form5_CIJEV
 
                     Dim myRB2 As New ResultBuffer(myAdStudDataType2)
 
-                    xref.XData = myRB2
+                    blkRef.XData = myRB2
 
                     Dim acBlkTblRec21 As BlockTableRecord
                     acBlkTblRec21 = acTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
 
-                    acBlkTblRec21.AppendEntity(xref)
-                    xref.Rotation = uhao
-                    xref.Layer = strLejer
+                    acBlkTblRec21.AppendEntity(blkRef)
+                    blkRef.Rotation = uhao
+                    blkRef.Layer = strLejer
 
-                    acTrans.AddNewlyCreatedDBObject(xref, True)
-                    acad_App1.Dispose()
+                    acTrans.AddNewlyCreatedDBObject(blkRef, True)
+                    acRegAppTbl1.Dispose()
                     ' Commit the changes and dispose of the transaction
                     acTrans.Commit()
                     acTrans.Dispose()
@@ -744,7 +744,7 @@ Public Class Form5_CIJEV
             razlikaR = CDec(Math.Sqrt(CDbl(iksR + ipsilonR)))
             Dim razlika2R As Decimal
             ' As in the plan branch, the geometry uses 2 decimal places and the name uses 4.
-            razlika2R = CDec(Math.Round(razlikaR, 2))
+            razlika2R = Math.Round(razlikaR, 2)
 
             Dim strRazlika = Math.Round(razlikaR, 4).ToString
 
@@ -771,9 +771,9 @@ Public Class Form5_CIJEV
 
             Dim ptVarrab As New Point3d(0, 0, 0)
 
-            Dim Pt1Var As Point3d = PolarPoint(ptVarrab, 3.1415926535898, CDec(razlika2R / 2))
+            Dim Pt1Var As Point3d = PolarPoint(ptVarrab, 3.1415926535898, razlika2R / 2)
 
-            Dim Pt2Var As Point3d = PolarPoint(ptVarrab, 0, CDec(razlika2R / 2))
+            Dim Pt2Var As Point3d = PolarPoint(ptVarrab, 0, razlika2R / 2)
 
             Dim Pt1Real As Point3d = PolarPoint(ptR, uhao, CDbl(razlika2R / 2))
 
@@ -787,7 +787,7 @@ Public Class Form5_CIJEV
             Dim point2L2 As Point3d = PolarPoint(Pt2Var, -1.57079633, 1.6 * decRad)
 
             Using acTrans As Transaction = acCurDb.TransactionManager.StartTransaction
-                Dim acBlkTbl As BlockTable = acTrans.GetObject(acCurDb.BlockTableId, 0)
+                Dim acBlkTbl As BlockTable = acTrans.GetObject(acCurDb.BlockTableId, OpenMode.ForRead)
 
                 ' Schematic names carry an "s" prefix and no strLejer. These references always go
                 ' on ISS_SHEMA.
@@ -830,19 +830,19 @@ Public Class Form5_CIJEV
 
                     Dim myref As New BlockReference(Pt1Real, objBlkTblRec1)
 
-                    Dim acad_App As RegAppTable = acTrans.GetObject(acCurDb.RegAppTableId, OpenMode.ForRead)
+                    Dim acRegAppTbl As RegAppTable = acTrans.GetObject(acCurDb.RegAppTableId, OpenMode.ForRead)
 
 
-                    If acad_App.Has("ISSObjekt") = False Then
-                        acad_App.UpgradeOpen()
-                        Dim newacad_App As New RegAppTableRecord
+                    If acRegAppTbl.Has("ISSObjekt") = False Then
+                        acRegAppTbl.UpgradeOpen()
+                        Dim acRegAppTblRec As New RegAppTableRecord
 
-                        newacad_App.Name = "ISSObjekt"
+                        acRegAppTblRec.Name = "ISSObjekt"
 
                         ' Append the new AppId to the RegApp table
 
-                        acad_App.Add(newacad_App)
-                        acTrans.AddNewlyCreatedDBObject(newacad_App, True)
+                        acRegAppTbl.Add(acRegAppTblRec)
+                        acTrans.AddNewlyCreatedDBObject(acRegAppTblRec, True)
 
                     End If
 
@@ -917,7 +917,7 @@ Public Class Form5_CIJEV
                     myref.Layer = "ISS_SHEMA"
 
                     acTrans.AddNewlyCreatedDBObject(myref, True)
-                    acad_App.Dispose()
+                    acRegAppTbl.Dispose()
                     ' Commit the changes and dispose of the transaction
                     acTrans.Commit()
                     acTrans.Dispose()
@@ -931,20 +931,20 @@ Public Class Form5_CIJEV
 
                 objBlkTblRec = acBlkTbl.Item(strBlokName)
 
-                Dim xref As New BlockReference(Pt1Real, objBlkTblRec)
+                Dim blkRef As New BlockReference(Pt1Real, objBlkTblRec)
 
-                Dim acad_App1 As RegAppTable = acTrans.GetObject(acCurDb.RegAppTableId, OpenMode.ForRead)
+                Dim acRegAppTbl1 As RegAppTable = acTrans.GetObject(acCurDb.RegAppTableId, OpenMode.ForRead)
 
-                If acad_App1.Has("ISSObjekt") = False Then
-                    acad_App1.UpgradeOpen()
-                    Dim newacad_App1 As New RegAppTableRecord
+                If acRegAppTbl1.Has("ISSObjekt") = False Then
+                    acRegAppTbl1.UpgradeOpen()
+                    Dim acRegAppTblRec1 As New RegAppTableRecord
 
-                    newacad_App1.Name = "ISSObjekt"
+                    acRegAppTblRec1.Name = "ISSObjekt"
 
                     ' Append the new AppId to the RegApp table
 
-                    acad_App1.Add(newacad_App1)
-                    acTrans.AddNewlyCreatedDBObject(newacad_App1, True)
+                    acRegAppTbl1.Add(acRegAppTblRec1)
+                    acTrans.AddNewlyCreatedDBObject(acRegAppTblRec1, True)
 
                 End If
 
@@ -999,19 +999,19 @@ Public Class Form5_CIJEV
 
                 Dim myRB2 As New ResultBuffer(myAdStudDataType2)
 
-                xref.XData = myRB2
+                blkRef.XData = myRB2
 
-                xref.Layer = "ISS_SHEMA"
+                blkRef.Layer = "ISS_SHEMA"
 
                 Dim acBlkTblRec21 As BlockTableRecord
                 acBlkTblRec21 = acTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
 
-                acBlkTblRec21.AppendEntity(xref)
-                xref.Rotation = uhao
+                acBlkTblRec21.AppendEntity(blkRef)
+                blkRef.Rotation = uhao
 
-                xref.Layer = "ISS_SHEMA"
-                acTrans.AddNewlyCreatedDBObject(xref, True)
-                acad_App1.Dispose()
+                blkRef.Layer = "ISS_SHEMA"
+                acTrans.AddNewlyCreatedDBObject(blkRef, True)
+                acRegAppTbl1.Dispose()
                 ' Commit the changes and dispose of the transaction
                 acTrans.Commit()
 

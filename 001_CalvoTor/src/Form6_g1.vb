@@ -37,7 +37,7 @@ Public Class Form6_g1
         Using acTrans As Transaction = acCurDb.TransactionManager.StartTransaction()
             Dim acBlkTbl As BlockTable
             acBlkTbl = acTrans.GetObject(acCurDb.BlockTableId, OpenMode.ForRead)
-            Dim Ent88 As DBObject = acTrans.GetObject(grupa1_id, OpenMode.ForWrite)
+            Dim grupa1_objekt As DBObject = acTrans.GetObject(grupa1_id, OpenMode.ForWrite)
 
             Dim acRegAppTbl As RegAppTable
             acRegAppTbl = acTrans.GetObject(acCurDb.RegAppTableId,
@@ -74,7 +74,7 @@ Public Class Form6_g1
             resb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, podatak14_form6_c), 14)
             resb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, podatak15_form6_c), 15)
             Dim rb1 As New ResultBuffer(resb1)
-            Ent88.XData = rb1
+            grupa1_objekt.XData = rb1
             acRegAppTbl.Dispose()
             ' Without Commit, the transaction is aborted when the Using block ends and the XData
             ' is lost.

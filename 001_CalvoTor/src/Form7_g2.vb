@@ -18,26 +18,26 @@ Public Class Form7_g2
         ' These four sizes fill the same slots in every catalogue kind below. The default set
         ' applies unless podatak9_form6_c is "SML" or "As". Example: with "SML" the third pipe
         ' reads "DN 80".
-        Dim d32, d40, d50, d63 As String
+        Dim dn50, dn75, dn110, dn160 As String
 
-        d32 = "50"
-        d40 = "75"
-        d50 = "110"
-        d63 = "160"
+        dn50 = "50"
+        dn75 = "75"
+        dn110 = "110"
+        dn160 = "160"
 
         If podatak9_form6_c = "SML" Then
 
-            d32 = "50"
-            d40 = "80"
-            d50 = "100"
-            d63 = "150"
+            dn50 = "50"
+            dn75 = "80"
+            dn110 = "100"
+            dn160 = "150"
         End If
         If podatak9_form6_c = "As" Then
 
-            d32 = "56"
-            d40 = "70"
-            d50 = "100"
-            d63 = "150"
+            dn50 = "56"
+            dn75 = "70"
+            dn110 = "100"
+            dn160 = "150"
         End If
 
         ' Count is read once when the loop starts and row 0 is removed on each pass, so all rows
@@ -68,19 +68,19 @@ Public Class Form7_g2
         item.SubItems.Add("DN 32")
         item = ListView2.Items.Add("Cijev", 0)
 
-        item.SubItems.Add("DN " + d32)
+        item.SubItems.Add("DN " + dn50)
         item = ListView2.Items.Add("Cijev", 0)
 
-        item.SubItems.Add("DN " + d40)
+        item.SubItems.Add("DN " + dn75)
         item = ListView2.Items.Add("Cijev", 0)
 
-        item.SubItems.Add("DN " + d50)
+        item.SubItems.Add("DN " + dn110)
         item = ListView2.Items.Add("Cijev", 0)
 
         item.SubItems.Add("DN 125")
         item = ListView2.Items.Add("Cijev", 0)
 
-        item.SubItems.Add("DN " + d63)
+        item.SubItems.Add("DN " + dn160)
         item = ListView2.Items.Add("Cijev", 0)
 
         item.SubItems.Add("DN 200")
@@ -93,47 +93,47 @@ Public Class Form7_g2
         item.SubItems.Add("DN 40/32")
         item = ListView2.Items.Add("Redukcija", 4)
 
-        item.SubItems.Add("DN " + d32 + "/" + "40")
+        item.SubItems.Add("DN " + dn50 + "/" + "40")
         item = ListView2.Items.Add("Redukcija", 4)
 
-        item.SubItems.Add("DN " + d40 + "/" + d32)
+        item.SubItems.Add("DN " + dn75 + "/" + dn50)
         item = ListView2.Items.Add("Redukcija", 4)
 
-        item.SubItems.Add("DN " + d50 + "/" + d32)
+        item.SubItems.Add("DN " + dn110 + "/" + dn50)
         item = ListView2.Items.Add("Redukcija", 4)
 
-        item.SubItems.Add("DN " + d50 + "/" + d40)
+        item.SubItems.Add("DN " + dn110 + "/" + dn75)
         item = ListView2.Items.Add("Redukcija", 4)
 
-        item.SubItems.Add("DN 125" + "/" + d50)
+        item.SubItems.Add("DN 125" + "/" + dn110)
         item = ListView2.Items.Add("Redukcija", 4)
 
-        item.SubItems.Add("DN " + d63 + "/" + d50)
+        item.SubItems.Add("DN " + dn160 + "/" + dn110)
 
         item = ListView2.Items.Add("Redukcija", 4)
-        item.SubItems.Add("DN " + d63 + "/" + "125")
+        item.SubItems.Add("DN " + dn160 + "/" + "125")
         item = ListView2.Items.Add("Redukcija", 4)
 
-        item.SubItems.Add("DN " + "200" + "/" + d63)
+        item.SubItems.Add("DN " + "200" + "/" + dn160)
 
         item = ListView2.Items.Add("Revizija", 5)
 
         item.SubItems.Add("DN 32")
         item = ListView2.Items.Add("Revizija", 5)
 
-        item.SubItems.Add("DN " + d32)
+        item.SubItems.Add("DN " + dn50)
         item = ListView2.Items.Add("Revizija", 5)
 
-        item.SubItems.Add("DN " + d40)
+        item.SubItems.Add("DN " + dn75)
         item = ListView2.Items.Add("Revizija", 5)
 
-        item.SubItems.Add("DN " + d50)
+        item.SubItems.Add("DN " + dn110)
 
         item = ListView2.Items.Add("Revizija", 5)
         item.SubItems.Add("DN " + "125")
 
         item = ListView2.Items.Add("Revizija", 5)
-        item.SubItems.Add("DN " + d63)
+        item.SubItems.Add("DN " + dn160)
         item = ListView2.Items.Add("Revizija", 5)
 
         item.SubItems.Add("DN " + "200")
@@ -147,19 +147,19 @@ Public Class Form7_g2
         item.SubItems.Add("DN 32")
         item = ListView2.Items.Add("Z_kapa", 7)
 
-        item.SubItems.Add("DN " + d32)
+        item.SubItems.Add("DN " + dn50)
         item = ListView2.Items.Add("Z_kapa", 7)
 
-        item.SubItems.Add("DN " + d40)
+        item.SubItems.Add("DN " + dn75)
         item = ListView2.Items.Add("Z_kapa", 7)
 
-        item.SubItems.Add("DN " + d50)
+        item.SubItems.Add("DN " + dn110)
 
         item = ListView2.Items.Add("Z_kapa", 7)
         item.SubItems.Add("DN " + "125")
 
         item = ListView2.Items.Add("Z_kapa", 7)
-        item.SubItems.Add("DN " + d63)
+        item.SubItems.Add("DN " + dn160)
         item = ListView2.Items.Add("Z_kapa", 7)
 
         item.SubItems.Add("DN " + "200")
@@ -211,7 +211,7 @@ Public Class Form7_g2
 
         Else
             Dim split_sadrzaj() As String
-            split_sadrzaj = podatak15_form6_c.Split(New Char() {CType(";", Char)})
+            split_sadrzaj = podatak15_form6_c.Split(New Char() {";"c})
             Dim br_count, br_count2 As Integer
             br_count = UBound(split_sadrzaj) + 1
             ' The division is floating point and its result is rounded into an Integer. The stored
@@ -299,9 +299,7 @@ Public Class Form7_g2
                     End If
 
                     If Not IsNumeric(promjena) Then
-                        Dim title As Object
-                        title = "ISS - Upozorenje"
-                        MsgBox("Krivo ste upisali duljinu!", MsgBoxStyle.OkOnly, title)
+                        MsgBox("Krivo ste upisali duljinu!", MsgBoxStyle.OkOnly, "ISS - Upozorenje")
                         Exit Sub
                     End If
                 End If
@@ -509,9 +507,7 @@ Public Class Form7_g2
 
                             If n <> ListView3.Items.Count - 1 Then
 
-                                Dim title As Object
-                                title = "ISS - Upozorenje"
-                                MsgBox("Obavezan objekt se nalazi na neispravnom mjestu u vertikalnoj grupi!", MsgBoxStyle.OkOnly, title)
+                                MsgBox("Obavezan objekt se nalazi na neispravnom mjestu u vertikalnoj grupi!", MsgBoxStyle.OkOnly, "ISS - Upozorenje")
 
                                 For n_ = 0 To ListView3.Items.Count - 1
                                     ListView3.Items(0).Remove()
@@ -567,9 +563,7 @@ Public Class Form7_g2
                         If ListView3.Items(n).SubItems(0).Text = "Spustanje" Then
                             If n <> 0 Then
 
-                                Dim title As Object
-                                title = "ISS - Upozorenje"
-                                MsgBox("Obavezan objekt se nalazi na neispravnom mjestu u vertikalnoj grupi!", MsgBoxStyle.OkOnly, title)
+                                MsgBox("Obavezan objekt se nalazi na neispravnom mjestu u vertikalnoj grupi!", MsgBoxStyle.OkOnly, "ISS - Upozorenje")
 
                                 For n_ = 0 To ListView3.Items.Count - 1
                                     ListView3.Items(0).Remove()
@@ -621,9 +615,7 @@ Public Class Form7_g2
                         If ListView3.Items(n).SubItems(0).Text = "Z_kapa" Then
                             If n <> 0 Then
 
-                                Dim title As Object
-                                title = "ISS - Upozorenje"
-                                MsgBox("Z. kapa se nalazi na neispravnom mjestu u vertikalnoj grupi!", MsgBoxStyle.OkOnly, title)
+                                MsgBox("Z. kapa se nalazi na neispravnom mjestu u vertikalnoj grupi!", MsgBoxStyle.OkOnly, "ISS - Upozorenje")
 
                                 For n_ = 0 To ListView3.Items.Count - 1
                                     ListView3.Items(0).Remove()
@@ -682,9 +674,7 @@ Public Class Form7_g2
                 Next n
                 If objekt_obavezan <> 1 Then
 
-                    Dim title As Object
-                    title = "ISS - Upozorenje"
-                    MsgBox("Vertikalna grupa mora sadržavati obavezan objekt!", MsgBoxStyle.OkOnly, title)
+                    MsgBox("Vertikalna grupa mora sadržavati obavezan objekt!", MsgBoxStyle.OkOnly, "ISS - Upozorenje")
 
                     For n_ = 0 To ListView3.Items.Count - 1
                         ListView3.Items(0).Remove()
@@ -733,9 +723,7 @@ Public Class Form7_g2
                     Exit Sub
                 End If
             Else
-                Dim title As Object
-                title = "ISS - Upozorenje"
-                MsgBox("Vertikalna grupa mora sadržavati najmanje jedan obavezan i neobavezan objekt ili ostati prazna!", MsgBoxStyle.OkOnly, title)
+                MsgBox("Vertikalna grupa mora sadržavati najmanje jedan obavezan i neobavezan objekt ili ostati prazna!", MsgBoxStyle.OkOnly, "ISS - Upozorenje")
                 'brisanje objekata iz vertikalne grupe
                 For n = 0 To ListView3.Items.Count - 1
                     ListView3.Items(0).Remove()

@@ -30,12 +30,10 @@ Partial Public Class Form8
 
             If DesiredScreen.DeviceName.ToString = NadjiLiciDisplay Then
                 Me.StartPosition = FormStartPosition.Manual
-                Dim xPos = CInt((DesiredScreen.WorkingArea.Height / 2) - (Me.Height / 2))
-                Dim yPos = CInt((DesiredScreen.WorkingArea.Width / 2) - (Me.Width / 2))
-                ' xPos holds the vertical offset and yPos the horizontal one, which is why they go
-                ' into the Point in reverse order. For example, a working height of 1040 and a
-                ' form height of 300 give xPos = 370.
-                Me.Location = DesiredScreen.Bounds.Location + New Point(yPos, xPos)
+                Dim yPos = CInt((DesiredScreen.WorkingArea.Height / 2) - (Me.Height / 2))
+                Dim xPos = CInt((DesiredScreen.WorkingArea.Width / 2) - (Me.Width / 2))
+                ' For example, a working height of 1040 and a form height of 300 give yPos = 370.
+                Me.Location = DesiredScreen.Bounds.Location + New Point(xPos, yPos)
                 Exit For
 
             End If
