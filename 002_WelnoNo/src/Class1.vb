@@ -27,15 +27,9 @@ Public Class Class1
         ' the list.
         If m_ps Is Nothing Then
             Mat_kan = "PVC"
-            Dim mat As String
-            mat = "PVC"
-            CalvoTor.ISSdllv17.spremi_materijal(mat)
-            Dim tipk As String
-            tipk = "Netlacna"
-            CalvoTor.ISSdllv17.spremi_tip_kan(tipk)
-            Dim prok As String
-            prok = "Vargon"
-            CalvoTor.ISSdllv17.spremi_pro_kan(prok)
+            CalvoTor.ISSdllv17.spremi_materijal("PVC")
+            CalvoTor.ISSdllv17.spremi_tip_kan("Netlacna")
+            CalvoTor.ISSdllv17.spremi_pro_kan("Vargon")
             ' Err is cleared so that the check below reflects only the registry read and the focus
             ' call. Errors raised earlier are ignored under On Error Resume Next.
             Err.Number = 0
@@ -337,9 +331,8 @@ Public Class Class1
                     Dim btr As BlockTableRecord = CType(tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord)
                     Dim sset As SelectionSet = selRes.Value
 
-                    Dim sset2 As New ObjectIdCollection()
                     ' The ids are copied into a separate collection before any entity is erased.
-                    sset2 = New ObjectIdCollection(sset.GetObjectIds())
+                    Dim sset2 As New ObjectIdCollection(sset.GetObjectIds())
 
                     For Each oid As ObjectId In sset2
                         Dim ent As Entity = tr.GetObject(oid, OpenMode.ForWrite)
@@ -463,7 +456,6 @@ Public Class jig_granica_obuhvata
             Select Case myPR.Status
                 Case PromptStatus.OK
                     ident_g_obuhvata = 1
-                    Dim base_pt As Point3d = pt3_prva_t_g_obuhvata
                     Return myPR
                     'none selected
                 Case Else
@@ -527,10 +519,10 @@ Friend NotInheritable Class ThumbnailReader
                 ' Goto thumbnail address
                 stm.Seek(20 + br.ReadInt32, SeekOrigin.Begin)
 
-                Dim type As Byte = br.ReadByte
+                Dim entryCount As Byte = br.ReadByte
 
                 ' No any image
-                If type <= 1 Then
+                If entryCount <= 1 Then
                     Return Nothing
                 End If
 
@@ -538,7 +530,7 @@ Friend NotInheritable Class ThumbnailReader
 
                 ' Each directory entry is 9 bytes: a type byte, an Int32 data address and an Int32
                 ' data size, read in that order.
-                For index = 1 To type Step 1
+                For index = 1 To entryCount Step 1
                     Dim imageType As Byte = br.ReadByte
                     address = br.ReadInt32
                     size = br.ReadInt32
@@ -596,7 +588,7 @@ Friend NotInheritable Class ThumbnailReader
                 Next
             End Using
         End Using
-        Return CType(Nothing, Bitmap)
+        Return Nothing
     End Function
 
 End Class

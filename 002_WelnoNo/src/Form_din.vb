@@ -753,13 +753,11 @@ Public Class Form_din
 
         ' Both button icons are resized to fit the button before being assigned, and they are
         ' placed before the text.
-        Dim image1 As Image = My.Resources.zatvori
-        Button1.Image = ResizeImageForButton(image1, Button1, 30)
+        Button1.Image = ResizeImageForButton(My.Resources.zatvori, Button1, 30)
         Button1.ImageAlign = ContentAlignment.MiddleCenter
         Button1.TextImageRelation = TextImageRelation.ImageBeforeText
 
-        Dim image2 As Image = My.Resources.potvrdi
-        Button2.Image = ResizeImageForButton(image2, Button2, 30)
+        Button2.Image = ResizeImageForButton(My.Resources.potvrdi, Button2, 30)
         Button2.ImageAlign = ContentAlignment.MiddleCenter
         Button2.TextImageRelation = TextImageRelation.ImageBeforeText
 

@@ -46,8 +46,7 @@ Public Class Form_kopiraj_na_slojeve
                 Dim blockTableRecord As BlockTableRecord = tr.GetObject(blockTable(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
                 Dim SelectionSet As SelectionSet = res.Value
 
-                Dim idArray As ObjectIdCollection = New ObjectIdCollection
-                idArray = New ObjectIdCollection(SelectionSet.GetObjectIds)
+                Dim idArray As New ObjectIdCollection(SelectionSet.GetObjectIds)
                 For Each idx In idArray
                     trec = tr.GetObject(idx, OpenMode.ForWrite)
                     ' Types other than these four keep the point of the previous object. If the
@@ -82,37 +81,37 @@ Public Class Form_kopiraj_na_slojeve
                         Dim Z_3d_točka As Double = startpoint.Z
 
 
-                        Dim x_pt1_max As Double = pt2_x_p
-                        Dim x_pt2_min As Double = pt1_x_p
+                        Dim x_max As Double = pt2_x_p
+                        Dim x_min As Double = pt1_x_p
 
                         ' The two corners may be stored in either order, so min and max are sorted
                         ' out first.
                         If pt2_x_p < pt1_x_p Then
-                            x_pt1_max = pt1_x_p
-                            x_pt2_min = pt2_x_p
+                            x_max = pt1_x_p
+                            x_min = pt2_x_p
                         Else
-                            x_pt1_max = pt2_x_p
-                            x_pt2_min = pt1_x_p
+                            x_max = pt2_x_p
+                            x_min = pt1_x_p
                         End If
                         ' The bounds are strict, so a point exactly on a rectangle edge matches no
                         ' floor.
-                        If X_3d_točka > x_pt2_min And X_3d_točka < x_pt1_max Then
+                        If X_3d_točka > x_min And X_3d_točka < x_max Then
                             pravokutnik_x_minmax = 1
                         Else
                             pravokutnik_x_minmax = 0
                         End If
 
-                        Dim y_pt1_max As Double = pt2_y_p
-                        Dim y_pt2_min As Double = pt1_y_p
+                        Dim y_max As Double = pt2_y_p
+                        Dim y_min As Double = pt1_y_p
 
                         If pt2_y_p < pt1_y_p Then
-                            y_pt1_max = pt1_y_p
-                            y_pt2_min = pt2_y_p
+                            y_max = pt1_y_p
+                            y_min = pt2_y_p
                         Else
-                            y_pt1_max = pt2_y_p
-                            y_pt2_min = pt1_y_p
+                            y_max = pt2_y_p
+                            y_min = pt1_y_p
                         End If
-                        If Y_3d_točka > y_pt2_min And Y_3d_točka < y_pt1_max Then
+                        If Y_3d_točka > y_min And Y_3d_točka < y_max Then
                             pravokutnik_y_minmax = 1
                         Else
                             pravokutnik_y_minmax = 0
@@ -144,8 +143,7 @@ nastavak:
                 Dim blockTableRecord As BlockTableRecord = tr.GetObject(blockTable(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
                 Dim SelectionSet As SelectionSet = res.Value
 
-                Dim idArray As ObjectIdCollection = New ObjectIdCollection
-                idArray = New ObjectIdCollection(SelectionSet.GetObjectIds)
+                Dim idArray As New ObjectIdCollection(SelectionSet.GetObjectIds)
                 For Each idx In idArray
 
                     For p = 0 To LIST_Naziv_1.Count - 1

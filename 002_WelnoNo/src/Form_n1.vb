@@ -178,7 +178,7 @@ Public Class Form_n1
             Dim p_2_z As Double = CDbl(p2_z)
             Dim f_t_x_d As Double = CDbl(f_t_x)
             Dim f_t_y_d As Double = CDbl(f_t_y)
-            Dim f_t_z_y_d As Double = CDbl(f_t_z)
+            Dim f_t_z_d As Double = CDbl(f_t_z)
             Dim max_x, min_x As Double
             ' Works out the minimum and maximum so the two corners can be picked in any order.
             If p_1_x < p_2_x Then
@@ -554,7 +554,7 @@ Public Class Form_n1
             Dim p_2_z As Double = CDbl(p2_z)
             Dim f_t_x_d As Double = CDbl(f_t_x)
             Dim f_t_y_d As Double = CDbl(f_t_y)
-            Dim f_t_z_y_d As Double = CDbl(f_t_z)
+            Dim f_t_z_d As Double = CDbl(f_t_z)
             Dim max_x, min_x As Double
             If p_1_x < p_2_x Then
                 max_x = p_2_x
@@ -871,13 +871,11 @@ Public Class Form_n1
 
     Private Sub Form_n1_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
         ' The button icons are scaled to 30 by ResizeImageForButton each time the dialog is shown.
-        Dim image_ok As System.Drawing.Image = My.Resources.potvrdi
-        Button3.Image = ResizeImageForButton(image_ok, Button3, 30)
+        Button3.Image = ResizeImageForButton(My.Resources.potvrdi, Button3, 30)
         Button3.ImageAlign = ContentAlignment.MiddleCenter
         Button3.TextImageRelation = TextImageRelation.ImageBeforeText
 
-        Dim image_exit As System.Drawing.Image = My.Resources.zatvori
-        Button2.Image = ResizeImageForButton(image_exit, Button2, 30)
+        Button2.Image = ResizeImageForButton(My.Resources.zatvori, Button2, 30)
         Button2.ImageAlign = ContentAlignment.MiddleCenter
         Button2.TextImageRelation = TextImageRelation.ImageBeforeText
 

@@ -59,10 +59,9 @@ Public Class Insert_Block2
     End Function
 
     Protected Overrides Function Update() As Boolean
-        Dim rotate_ins As Double = 0.0
         jiggedBlockReference.Position = lastmousePosition
         ' Rotation is reset to zero on every redraw.
-        jiggedBlockReference.Rotation = rotate_ins
+        jiggedBlockReference.Rotation = 0.0
         Return True
     End Function
 

@@ -340,17 +340,17 @@ Partial Module Module1_n
                             ' record.
                             ci = ci + 1
                         Next
-                        ' jez is formatted with the current culture only to find that culture's
+                        ' separator is formatted with the current culture only to find that culture's
                         ' decimal separator: as text, the second character of 0.6 is either "." or
                         ' ",". The value 0.6 is used for nothing else.
-                        Dim jez As Double = 0.6
+                        Dim separator As Double = 0.6
                         ' The stored numbers may use either "." or "," as the decimal separator.
                         ' Each string is rewritten to the separator of the current culture because
                         ' the implicit String to Double conversions below parse with the current
                         ' culture. Example: under a culture that writes 0.6, "1,5" becomes "1.5"
                         ' and converts to 1.5; left as it was, it would not be read as 1.5. A
                         ' culture whose separator is neither "." nor "," gets no rewrite.
-                        If Mid(jez.ToString, 2, 1) = "." Then
+                        If Mid(separator.ToString, 2, 1) = "." Then
                             bsc_dana0 = bsc_dana0.Replace(",", ".")
                             bsc_dana1 = bsc_dana1.Replace(",", ".")
                             bsc_dana2 = bsc_dana2.Replace(",", ".")
@@ -379,7 +379,7 @@ Partial Module Module1_n
                         End If
                         ' This is the mirror case for cultures that write decimals with a comma.
                         ' For any one culture, only one of the two rewrite blocks can run.
-                        If Mid(jez.ToString, 2, 1) = "," Then
+                        If Mid(separator.ToString, 2, 1) = "," Then
                             bsc_dana0 = bsc_dana0.Replace(".", ",")
                             bsc_dana1 = bsc_dana1.Replace(".", ",")
                             bsc_dana2 = bsc_dana2.Replace(".", ",")
@@ -540,7 +540,7 @@ Partial Module Module1_n
                             End If
                             ci = ci + 1
                         Next
-                        If Mid(jez.ToString, 2, 1) = "." Then
+                        If Mid(separator.ToString, 2, 1) = "." Then
                             bsc56 = bsc56.Replace(",", ".")
                             bsc57 = bsc57.Replace(",", ".")
                             bsc58 = bsc58.Replace(",", ".")
@@ -567,7 +567,7 @@ Partial Module Module1_n
                             bsc79 = bsc79.Replace(",", ".")
                             bsc80 = bsc80.Replace(",", ".")
                         End If
-                        If Mid(jez.ToString, 2, 1) = "," Then
+                        If Mid(separator.ToString, 2, 1) = "," Then
                             bsc56 = bsc56.Replace(".", ",")
                             bsc57 = bsc57.Replace(".", ",")
                             bsc58 = bsc58.Replace(".", ",")
@@ -618,33 +618,33 @@ Partial Module Module1_n
                         ' Commit, so application names registered above stay in the drawing.
                         If bsc_dana17 = "D" Or bsc_dana17 = "S" Or bsc_dana17 = "H" Then
                             If bsc_dana17 = "D" Then ' DIN 1986
-                                Dim bdln_sdc As New PromptPointOptions("")
-                                bdln_sdc.Message = vbLf & "Oznacite gornju lijevu tocku ubacaja izracuna: "
-                                bdln_sdc.UseBasePoint = False
-                                ' The point is read before its status is checked, but pne is only
+                                Dim ppo As New PromptPointOptions("")
+                                ppo.Message = vbLf & "Oznacite gornju lijevu tocku ubacaja izracuna: "
+                                ppo.UseBasePoint = False
+                                ' The point is read before its status is checked, but ishodiste is only
                                 ' used after the Cancel test below. Only X and Y are kept, so the
                                 ' table is always drawn at Z = 0 whatever the elevation of the
                                 ' picked point.
-                                Dim res_bdln_sdc As PromptPointResult = doc.Editor.GetPoint(bdln_sdc)
-                                Dim pne0 As Point3d = res_bdln_sdc.Value
-                                Dim pne As Point3d = New Point3d(pne0.X, pne0.Y, 0)
+                                Dim ppr As PromptPointResult = doc.Editor.GetPoint(ppo)
+                                Dim odabrana_tocka As Point3d = ppr.Value
+                                Dim ishodiste As Point3d = New Point3d(odabrana_tocka.X, odabrana_tocka.Y, 0)
                                 ' Exit Sub leaves the Using block, which disposes the transaction
                                 ' without Commit. A cancelled point prompt therefore draws
                                 ' nothing.
-                                If res_bdln_sdc.Status = PromptStatus.Cancel Then
+                                If ppr.Status = PromptStatus.Cancel Then
                                     Exit Sub
                                 End If
                                 ' The title band is a 1400 by 50 rectangle below the picked point,
                                 ' provided kut0 runs along +X and kut270 along -Y, as the explicit
-                                ' Y offsets of the text rows below require. pne is its top-left
-                                ' corner, issmp_flip the bottom-left, issmp_flap the top-right and
-                                ' issmp_flop the bottom-right. issmp_flip is also the running
+                                ' Y offsets of the text rows below require. ishodiste is its top-left
+                                ' corner, red_gore_lijevo the bottom-left, naslov_gore_desno the top-right and
+                                ' naslov_dolje_desno the bottom-right. red_gore_lijevo is also the running
                                 ' top-left corner of the next table row, so its start value
                                 ' decides where row 0 begins.
-                                Dim issmp_flip As Point3d = PolarPoint(pne, kut270, 50)
-                                Dim issmp_flap As Point3d = PolarPoint(pne, kut0, 1400)
-                                Dim issmp_flop As Point3d = PolarPoint(issmp_flap, kut270, 50)
-                                Dim new_line_1 As Line = New Line(pne, issmp_flap)
+                                Dim red_gore_lijevo As Point3d = PolarPoint(ishodiste, kut270, 50)
+                                Dim naslov_gore_desno As Point3d = PolarPoint(ishodiste, kut0, 1400)
+                                Dim naslov_dolje_desno As Point3d = PolarPoint(naslov_gore_desno, kut270, 50)
+                                Dim new_line_1 As Line = New Line(ishodiste, naslov_gore_desno)
                                 new_line_1.SetDatabaseDefaults(db)
                                 new_line_1.Visible = True
                                 ' Every entity of the table goes on layer ISScad_PRORACUN. This
@@ -654,21 +654,21 @@ Partial Module Module1_n
                                 new_line_1.ColorIndex = 7
                                 acBlkTblRec.AppendEntity(new_line_1)
                                 acTrans.AddNewlyCreatedDBObject(new_line_1, True)
-                                Dim new_line_2 As Line = New Line(pne, issmp_flip)
+                                Dim new_line_2 As Line = New Line(ishodiste, red_gore_lijevo)
                                 new_line_2.SetDatabaseDefaults(db)
                                 new_line_2.Visible = True
                                 new_line_2.Layer = "ISScad_PRORACUN"
                                 new_line_2.ColorIndex = 7
                                 acBlkTblRec.AppendEntity(new_line_2)
                                 acTrans.AddNewlyCreatedDBObject(new_line_2, True)
-                                Dim new_line_4 As Line = New Line(issmp_flop, issmp_flap)
+                                Dim new_line_4 As Line = New Line(naslov_dolje_desno, naslov_gore_desno)
                                 new_line_4.SetDatabaseDefaults(db)
                                 new_line_4.Visible = True
                                 new_line_4.Layer = "ISScad_PRORACUN"
                                 new_line_4.ColorIndex = 7
                                 acBlkTblRec.AppendEntity(new_line_4)
                                 acTrans.AddNewlyCreatedDBObject(new_line_4, True)
-                                Dim new_line_5 As Line = New Line(issmp_flip, issmp_flop)
+                                Dim new_line_5 As Line = New Line(red_gore_lijevo, naslov_dolje_desno)
                                 new_line_5.SetDatabaseDefaults(db)
                                 new_line_5.Visible = True
                                 new_line_5.Layer = "ISScad_PRORACUN"
@@ -681,7 +681,7 @@ Partial Module Module1_n
                                 Dim bsc_tlo_naslov As String = "POZICIJA " + bsc_dana16 + " - PRORACUN ODVODNJE PREMA DIN 1986 - q = " + bsc70 + " l/s"
                                 ' The title is left-aligned 10 in and 25 down from the picked
                                 ' point, which is the vertical middle of the 50-high title band.
-                                Dim bsc_tlo_ins As New Point3d(pne.X + 10, pne.Y - 25, 0)
+                                Dim bsc_tlo_ins As New Point3d(ishodiste.X + 10, ishodiste.Y - 25, 0)
                                 Dim bsc_tlo_txt As New DBText
                                 bsc_tlo_txt.SetDatabaseDefaults(db)
                                 bsc_tlo_txt.HorizontalMode = TextHorizontalMode.TextLeft
@@ -704,7 +704,7 @@ Partial Module Module1_n
                                     ' 800-1100 and 1100-1400 drawn in the loop below. They sit 100
                                     ' down, the middle of row 0, which spans 50 to 150 below the
                                     ' picked point.
-                                    Dim bsc_tlo6 As New Point3d(pne.X + 250, pne.Y - 100, 0)
+                                    Dim bsc_tlo6 As New Point3d(ishodiste.X + 250, ishodiste.Y - 100, 0)
                                     Dim bsc_tlo_txt6 As New DBText
                                     bsc_tlo_txt6.SetDatabaseDefaults(db)
                                     bsc_tlo_txt6.HorizontalMode = TextHorizontalMode.TextCenter
@@ -888,16 +888,16 @@ Partial Module Module1_n
                                     ' number at run time with the current culture.
                                     If out_Fz <> 0 Then
                                         ' These are the grid points for the current row, measured
-                                        ' from its top-left corner issmp_flip: dividers at 500,
+                                        ' from its top-left corner red_gore_lijevo: dividers at 500,
                                         ' 800, 1100 and 1400 to the right, and the row bottom 100
                                         ' below. Example: for a table picked at (0,0), row 0 spans
                                         ' Y -50 to -150 with dividers at X 500, 800, 1100 and
                                         ' 1400.
-                                        Dim bsc_tlo71 As Point3d = PolarPoint(issmp_flip, kut0, 500)
+                                        Dim bsc_tlo71 As Point3d = PolarPoint(red_gore_lijevo, kut0, 500)
                                         Dim bsc_tlo72 As Point3d = PolarPoint(bsc_tlo71, kut0, 300)
                                         Dim bsc_tlo73 As Point3d = PolarPoint(bsc_tlo72, kut0, 300)
                                         Dim bsc_tlo74 As Point3d = PolarPoint(bsc_tlo73, kut0, 300)
-                                        Dim bsc_tlo81 As Point3d = PolarPoint(issmp_flip, kut270, 100)
+                                        Dim bsc_tlo81 As Point3d = PolarPoint(red_gore_lijevo, kut270, 100)
                                         Dim bsc_tlo82 As Point3d = PolarPoint(bsc_tlo71, kut270, 100)
                                         Dim bsc_tlo83 As Point3d = PolarPoint(bsc_tlo72, kut270, 100)
                                         Dim bsc_tlo84 As Point3d = PolarPoint(bsc_tlo73, kut270, 100)
@@ -914,7 +914,7 @@ Partial Module Module1_n
                                         new_lineeee_1.ColorIndex = 7
                                         acBlkTblRec.AppendEntity(new_lineeee_1)
                                         acTrans.AddNewlyCreatedDBObject(new_lineeee_1, True)
-                                        Dim new_lineeee_2 As Line = New Line(issmp_flip, bsc_tlo81)
+                                        Dim new_lineeee_2 As Line = New Line(red_gore_lijevo, bsc_tlo81)
                                         new_lineeee_2.SetDatabaseDefaults(db)
                                         new_lineeee_2.Visible = True
                                         new_lineeee_2.Layer = "ISScad_PRORACUN"
@@ -979,7 +979,7 @@ Partial Module Module1_n
                                             ' 100 k below it, and this is its vertical middle.
                                             ' Example: row 1 text sits 200 down, inside a row
                                             ' spanning 150 to 250 down.
-                                            Dim bsc_tlo_red As New Point3d(pne.X + 250, pne.Y - 100 - 100 * bsc_tlo_sc4, 0)
+                                            Dim bsc_tlo_red As New Point3d(ishodiste.X + 250, ishodiste.Y - 100 - 100 * bsc_tlo_sc4, 0)
                                             ' The four fixture values use the same centred column
                                             ' positions as the headings: 250, 650, 950 and 1250
                                             ' from the left edge.
@@ -1127,14 +1127,14 @@ Partial Module Module1_n
                                                 ' Infinity or NaN, so the division can run before
                                                 ' the area is tested. Math.Round rounds half to even
                                                 ' by default.
-                                                Dim time_net As Double = Math.Round(CDbl(bsc_dana18) - CDbl(bsc_dana20), 3) / CDbl(bsc_dana24)
-                                                time_net = Math.Round(time_net, 3)
+                                                Dim intenzitet_oborina As Double = Math.Round(CDbl(bsc_dana18) - CDbl(bsc_dana20), 3) / CDbl(bsc_dana24)
+                                                intenzitet_oborina = Math.Round(intenzitet_oborina, 3)
                                                 ' An area of 0 shows an intensity of 0 instead of
                                                 ' Infinity or NaN. This includes the default "0"
                                                 ' that bsc_dana24 keeps when the record has fewer
                                                 ' than 25 entries.
                                                 If CDbl(bsc_dana24) = 0 Then
-                                                    time_net = 0
+                                                    intenzitet_oborina = 0
                                                 End If
                                                 Dim bsc_tlo_txt812p52 As New DBText
                                                 bsc_tlo_txt812p52.SetDatabaseDefaults(db)
@@ -1159,7 +1159,7 @@ Partial Module Module1_n
                                                 bsc_tlo_txt812p52b.Rotation = 0
                                                 bsc_tlo_txt812p52b.Height = 18
                                                 bsc_tlo_txt812p52b.WidthFactor = 0.8
-                                                bsc_tlo_txt812p52b.TextString = time_net & " l/s/ha"
+                                                bsc_tlo_txt812p52b.TextString = intenzitet_oborina & " l/s/ha"
                                                 bsc_tlo_txt812p52b.Layer = "ISScad_PRORACUN"
                                                 bsc_tlo_txt812p52b.ColorIndex = 7
                                                 acBlkTblRec.AppendEntity(bsc_tlo_txt812p52b)
@@ -1200,8 +1200,8 @@ Partial Module Module1_n
                                                 ' as total flow minus sanitary flow, rounded to 3
                                                 ' decimals, which is the same figure the intensity
                                                 ' row divides by. Example: 5.5 - 2.3 gives 3.2 l/s.
-                                                Dim time_net04 As Double = CDbl(bsc_dana18) - CDbl(bsc_dana20)
-                                                time_net04 = Math.Round(time_net04, 3)
+                                                Dim protok_oborinski As Double = CDbl(bsc_dana18) - CDbl(bsc_dana20)
+                                                protok_oborinski = Math.Round(protok_oborinski, 3)
                                                 Dim bsc_tlo_txt812p54 As New DBText
                                                 bsc_tlo_txt812p54.SetDatabaseDefaults(db)
                                                 bsc_tlo_txt812p54.HorizontalMode = TextHorizontalMode.TextLeft
@@ -1229,7 +1229,7 @@ Partial Module Module1_n
                                                 bsc_tlo_txt812p54b.Rotation = 0
                                                 bsc_tlo_txt812p54b.Height = 18
                                                 bsc_tlo_txt812p54b.WidthFactor = 0.8
-                                                bsc_tlo_txt812p54b.TextString = time_net04.ToString & " l/s"
+                                                bsc_tlo_txt812p54b.TextString = protok_oborinski.ToString & " l/s"
                                                 bsc_tlo_txt812p54b.Layer = "ISScad_PRORACUN"
                                                 bsc_tlo_txt812p54b.ColorIndex = 5
                                                 acBlkTblRec.AppendEntity(bsc_tlo_txt812p54b)
@@ -1303,9 +1303,9 @@ Partial Module Module1_n
                                         End If
                                         ' Moving the row cursor to this row's bottom-left corner
                                         ' puts the next drawn row directly underneath. Every other
-                                        ' grid point of the next row is recomputed from issmp_flip
+                                        ' grid point of the next row is recomputed from red_gore_lijevo
                                         ' at the start of its pass.
-                                        issmp_flip = bsc_tlo81
+                                        red_gore_lijevo = bsc_tlo81
                                         bsc_tlo71 = bsc_tlo82
                                         bsc_tlo72 = bsc_tlo83
                                         bsc_tlo73 = bsc_tlo84
@@ -1320,40 +1320,40 @@ Partial Module Module1_n
                             ' branches keep separate copies of the row plan, a new fixture type or
                             ' summary row has to be added to each of them.
                             If bsc_dana17 = "H" Then ' HRN EN 12056
-                                Dim bdln_sdc As New PromptPointOptions("")
-                                bdln_sdc.Message = vbLf & "Oznacite gornju lijevu tocku ubacaja izracuna: "
-                                bdln_sdc.UseBasePoint = False
-                                Dim res_bdln_sdc As PromptPointResult = doc.Editor.GetPoint(bdln_sdc)
-                                Dim pne0 As Point3d = res_bdln_sdc.Value
-                                Dim pne As Point3d = New Point3d(pne0.X, pne0.Y, 0)
-                                If res_bdln_sdc.Status = PromptStatus.Cancel Then
+                                Dim ppo As New PromptPointOptions("")
+                                ppo.Message = vbLf & "Oznacite gornju lijevu tocku ubacaja izracuna: "
+                                ppo.UseBasePoint = False
+                                Dim ppr As PromptPointResult = doc.Editor.GetPoint(ppo)
+                                Dim odabrana_tocka As Point3d = ppr.Value
+                                Dim ishodiste As Point3d = New Point3d(odabrana_tocka.X, odabrana_tocka.Y, 0)
+                                If ppr.Status = PromptStatus.Cancel Then
                                     Exit Sub
                                 End If
-                                Dim issmp_flip As Point3d = PolarPoint(pne, kut270, 50)
-                                Dim issmp_flap As Point3d = PolarPoint(pne, kut0, 1400)
-                                Dim issmp_flop As Point3d = PolarPoint(issmp_flap, kut270, 50)
-                                Dim new_line_1 As Line = New Line(pne, issmp_flap)
+                                Dim red_gore_lijevo As Point3d = PolarPoint(ishodiste, kut270, 50)
+                                Dim naslov_gore_desno As Point3d = PolarPoint(ishodiste, kut0, 1400)
+                                Dim naslov_dolje_desno As Point3d = PolarPoint(naslov_gore_desno, kut270, 50)
+                                Dim new_line_1 As Line = New Line(ishodiste, naslov_gore_desno)
                                 new_line_1.SetDatabaseDefaults(db)
                                 new_line_1.Visible = True
                                 new_line_1.Layer = "ISScad_PRORACUN"
                                 new_line_1.ColorIndex = 7
                                 acBlkTblRec.AppendEntity(new_line_1)
                                 acTrans.AddNewlyCreatedDBObject(new_line_1, True)
-                                Dim new_line_2 As Line = New Line(pne, issmp_flip)
+                                Dim new_line_2 As Line = New Line(ishodiste, red_gore_lijevo)
                                 new_line_2.SetDatabaseDefaults(db)
                                 new_line_2.Visible = True
                                 new_line_2.Layer = "ISScad_PRORACUN"
                                 new_line_2.ColorIndex = 7
                                 acBlkTblRec.AppendEntity(new_line_2)
                                 acTrans.AddNewlyCreatedDBObject(new_line_2, True)
-                                Dim new_line_4 As Line = New Line(issmp_flop, issmp_flap)
+                                Dim new_line_4 As Line = New Line(naslov_dolje_desno, naslov_gore_desno)
                                 new_line_4.SetDatabaseDefaults(db)
                                 new_line_4.Visible = True
                                 new_line_4.Layer = "ISScad_PRORACUN"
                                 new_line_4.ColorIndex = 7
                                 acBlkTblRec.AppendEntity(new_line_4)
                                 acTrans.AddNewlyCreatedDBObject(new_line_4, True)
-                                Dim new_line_5 As Line = New Line(issmp_flip, issmp_flop)
+                                Dim new_line_5 As Line = New Line(red_gore_lijevo, naslov_dolje_desno)
                                 new_line_5.SetDatabaseDefaults(db)
                                 new_line_5.Visible = True
                                 new_line_5.Layer = "ISScad_PRORACUN"
@@ -1364,7 +1364,7 @@ Partial Module Module1_n
                                 ' Like the DIN title, this one shows the position name and the q
                                 ' from bsc70 as stored text.
                                 Dim bsc_tlo_naslov As String = "POZICIJA " + bsc_dana16 + " - PRORACUN ODVODNJE PREMA HRN EN 12056 - q = " + bsc70 + " l/s"
-                                Dim bsc_tlo_ins As New Point3d(pne.X + 10, pne.Y - 25, 0)
+                                Dim bsc_tlo_ins As New Point3d(ishodiste.X + 10, ishodiste.Y - 25, 0)
                                 Dim bsc_tlo_txt As New DBText
                                 bsc_tlo_txt.SetDatabaseDefaults(db)
                                 bsc_tlo_txt.HorizontalMode = TextHorizontalMode.TextLeft
@@ -1380,7 +1380,7 @@ Partial Module Module1_n
                                 acTrans.AddNewlyCreatedDBObject(bsc_tlo_txt, True)
 
                                 If tlo_zbir <> 0 Then
-                                    Dim bsc_tlo6 As New Point3d(pne.X + 250, pne.Y - 100, 0)
+                                    Dim bsc_tlo6 As New Point3d(ishodiste.X + 250, ishodiste.Y - 100, 0)
                                     Dim bsc_tlo_txt6 As New DBText
                                     bsc_tlo_txt6.SetDatabaseDefaults(db)
                                     bsc_tlo_txt6.HorizontalMode = TextHorizontalMode.TextCenter
@@ -1543,11 +1543,11 @@ Partial Module Module1_n
                                         out_kolicina_v = CStr(bsc_dana13f * bsc69f)
                                     End If
                                     If out_Fz <> 0 Then
-                                        Dim bsc_tlo71 As Point3d = PolarPoint(issmp_flip, kut0, 500)
+                                        Dim bsc_tlo71 As Point3d = PolarPoint(red_gore_lijevo, kut0, 500)
                                         Dim bsc_tlo72 As Point3d = PolarPoint(bsc_tlo71, kut0, 300)
                                         Dim bsc_tlo73 As Point3d = PolarPoint(bsc_tlo72, kut0, 300)
                                         Dim bsc_tlo74 As Point3d = PolarPoint(bsc_tlo73, kut0, 300)
-                                        Dim bsc_tlo81 As Point3d = PolarPoint(issmp_flip, kut270, 100)
+                                        Dim bsc_tlo81 As Point3d = PolarPoint(red_gore_lijevo, kut270, 100)
                                         Dim bsc_tlo82 As Point3d = PolarPoint(bsc_tlo71, kut270, 100)
                                         Dim bsc_tlo83 As Point3d = PolarPoint(bsc_tlo72, kut270, 100)
                                         Dim bsc_tlo84 As Point3d = PolarPoint(bsc_tlo73, kut270, 100)
@@ -1560,7 +1560,7 @@ Partial Module Module1_n
                                         new_lineeee_1.ColorIndex = 7
                                         acBlkTblRec.AppendEntity(new_lineeee_1)
                                         acTrans.AddNewlyCreatedDBObject(new_lineeee_1, True)
-                                        Dim new_lineeee_2 As Line = New Line(issmp_flip, bsc_tlo81)
+                                        Dim new_lineeee_2 As Line = New Line(red_gore_lijevo, bsc_tlo81)
                                         new_lineeee_2.SetDatabaseDefaults(db)
                                         new_lineeee_2.Visible = True
                                         new_lineeee_2.Layer = "ISScad_PRORACUN"
@@ -1604,7 +1604,7 @@ Partial Module Module1_n
                                             End If
                                             bsc_tlo_sc4 = bsc_tlo_sc4 + 1
 
-                                            Dim bsc_tlo_red As New Point3d(pne.X + 250, pne.Y - 100 - 100 * bsc_tlo_sc4, 0)
+                                            Dim bsc_tlo_red As New Point3d(ishodiste.X + 250, ishodiste.Y - 100 - 100 * bsc_tlo_sc4, 0)
                                             If i < 15 Then
                                                 Dim bsc_tlo_txt81 As New DBText
                                                 bsc_tlo_txt81.SetDatabaseDefaults(db)
@@ -1730,10 +1730,10 @@ Partial Module Module1_n
                                                 ' This is the same intensity calculation as in the
                                                 ' DIN branch, with the same zero-area fallback
                                                 ' below.
-                                                Dim time_net As Double = Math.Round(CDbl(bsc_dana18) - CDbl(bsc_dana20), 3) / CDbl(bsc_dana24)
-                                                time_net = Math.Round(time_net, 3)
+                                                Dim intenzitet_oborina As Double = Math.Round(CDbl(bsc_dana18) - CDbl(bsc_dana20), 3) / CDbl(bsc_dana24)
+                                                intenzitet_oborina = Math.Round(intenzitet_oborina, 3)
                                                 If CDbl(bsc_dana24) = 0 Then
-                                                    time_net = 0
+                                                    intenzitet_oborina = 0
                                                 End If
                                                 Dim bsc_tlo_txt812p52 As New DBText
                                                 bsc_tlo_txt812p52.SetDatabaseDefaults(db)
@@ -1758,7 +1758,7 @@ Partial Module Module1_n
                                                 bsc_tlo_txt812p52b.Rotation = 0
                                                 bsc_tlo_txt812p52b.Height = 18
                                                 bsc_tlo_txt812p52b.WidthFactor = 0.8
-                                                bsc_tlo_txt812p52b.TextString = time_net & " l/s/ha"
+                                                bsc_tlo_txt812p52b.TextString = intenzitet_oborina & " l/s/ha"
                                                 bsc_tlo_txt812p52b.Layer = "ISScad_PRORACUN"
                                                 bsc_tlo_txt812p52b.ColorIndex = 7
                                                 acBlkTblRec.AppendEntity(bsc_tlo_txt812p52b)
@@ -1795,8 +1795,8 @@ Partial Module Module1_n
                                                 acTrans.AddNewlyCreatedDBObject(bsc_tlo_txt812p53b, True)
                                             End If
                                             If i = 19 Then
-                                                Dim time_net04 As Double = CDbl(bsc_dana18) - CDbl(bsc_dana20)
-                                                time_net04 = Math.Round(time_net04, 3)
+                                                Dim protok_oborinski As Double = CDbl(bsc_dana18) - CDbl(bsc_dana20)
+                                                protok_oborinski = Math.Round(protok_oborinski, 3)
                                                 Dim bsc_tlo_txt812p54 As New DBText
                                                 bsc_tlo_txt812p54.SetDatabaseDefaults(db)
                                                 bsc_tlo_txt812p54.HorizontalMode = TextHorizontalMode.TextLeft
@@ -1820,7 +1820,7 @@ Partial Module Module1_n
                                                 bsc_tlo_txt812p54b.Rotation = 0
                                                 bsc_tlo_txt812p54b.Height = 18
                                                 bsc_tlo_txt812p54b.WidthFactor = 0.8
-                                                bsc_tlo_txt812p54b.TextString = time_net04.ToString & " l/s"
+                                                bsc_tlo_txt812p54b.TextString = protok_oborinski.ToString & " l/s"
                                                 bsc_tlo_txt812p54b.Layer = "ISScad_PRORACUN"
                                                 bsc_tlo_txt812p54b.ColorIndex = 5
                                                 acBlkTblRec.AppendEntity(bsc_tlo_txt812p54b)
@@ -1887,7 +1887,7 @@ Partial Module Module1_n
                                                 acTrans.AddNewlyCreatedDBObject(bsc_tlo_txt812p56b, True)
                                             End If
                                         End If
-                                        issmp_flip = bsc_tlo81
+                                        red_gore_lijevo = bsc_tlo81
                                         bsc_tlo71 = bsc_tlo82
                                         bsc_tlo72 = bsc_tlo83
                                         bsc_tlo73 = bsc_tlo84
@@ -2006,7 +2006,7 @@ Partial Module Module1_n
                                 Next
                                 ' The P group gets the same separator rewrite, for the same
                                 ' culture reason.
-                                If Mid(jez.ToString, 2, 1) = "." Then
+                                If Mid(separator.ToString, 2, 1) = "." Then
                                     P0 = P0.Replace(",", ".")
                                     P1 = P1.Replace(",", ".")
                                     P2 = P2.Replace(",", ".")
@@ -2033,7 +2033,7 @@ Partial Module Module1_n
                                     P23 = P23.Replace(",", ".")
                                     P24 = P24.Replace(",", ".")
                                 End If
-                                If Mid(jez.ToString, 2, 1) = "," Then
+                                If Mid(separator.ToString, 2, 1) = "," Then
                                     P0 = P0.Replace(".", ",")
                                     P1 = P1.Replace(".", ",")
                                     P2 = P2.Replace(".", ",")
@@ -2178,7 +2178,7 @@ Partial Module Module1_n
                                     End If
                                     ci = ci + 1
                                 Next
-                                If Mid(jez.ToString, 2, 1) = "." Then
+                                If Mid(separator.ToString, 2, 1) = "." Then
                                     G0 = G0.Replace(",", ".")
                                     G1 = G1.Replace(",", ".")
                                     G2 = G2.Replace(",", ".")
@@ -2205,7 +2205,7 @@ Partial Module Module1_n
                                     G23 = G23.Replace(",", ".")
                                     G24 = G24.Replace(",", ".")
                                 End If
-                                If Mid(jez.ToString, 2, 1) = "," Then
+                                If Mid(separator.ToString, 2, 1) = "," Then
                                     G0 = G0.Replace(".", ",")
                                     G1 = G1.Replace(".", ",")
                                     G2 = G2.Replace(".", ",")
@@ -2251,44 +2251,44 @@ Partial Module Module1_n
                                 ' The insertion point is asked for only after all four records
                                 ' have been read and converted. A conversion failure therefore
                                 ' ends the command before the user picks anything.
-                                Dim peso As New PromptPointOptions("")
-                                peso.Message = vbLf & "Oznacite gornju lijevu tocku ubacaja izracuna: "
-                                peso.UseBasePoint = False
-                                Dim rezo As PromptPointResult = doc.Editor.GetPoint(peso)
-                                Dim pompom As Point3d = rezo.Value
-                                Dim pompom1 As Point3d = New Point3d(pompom.X, pompom.Y, 0)
+                                Dim ppo As New PromptPointOptions("")
+                                ppo.Message = vbLf & "Oznacite gornju lijevu tocku ubacaja izracuna: "
+                                ppo.UseBasePoint = False
+                                Dim ppr As PromptPointResult = doc.Editor.GetPoint(ppo)
+                                Dim odabrana_tocka As Point3d = ppr.Value
+                                Dim ishodiste As Point3d = New Point3d(odabrana_tocka.X, odabrana_tocka.Y, 0)
                                 ' Cancel leaves through the Using block without Commit, so no part
                                 ' of the SAMING table is drawn.
-                                If rezo.Status = PromptStatus.Cancel Then
+                                If ppr.Status = PromptStatus.Cancel Then
                                     Exit Sub
                                 End If
                                 ' The SAMING table is 2300 wide to fit seven columns; the title
                                 ' band is again 50 high.
-                                Dim issmp_flip As Point3d = PolarPoint(pompom1, kut270, 50)
-                                Dim issmp_flap As Point3d = PolarPoint(pompom1, kut0, 2300)
-                                Dim issmp_flop As Point3d = PolarPoint(issmp_flap, kut270, 50)
-                                Dim new_line_1 As Line = New Line(pompom1, issmp_flap)
+                                Dim red_gore_lijevo As Point3d = PolarPoint(ishodiste, kut270, 50)
+                                Dim naslov_gore_desno As Point3d = PolarPoint(ishodiste, kut0, 2300)
+                                Dim naslov_dolje_desno As Point3d = PolarPoint(naslov_gore_desno, kut270, 50)
+                                Dim new_line_1 As Line = New Line(ishodiste, naslov_gore_desno)
                                 new_line_1.SetDatabaseDefaults(db)
                                 new_line_1.Visible = True
                                 new_line_1.Layer = "ISScad_PRORACUN"
                                 new_line_1.ColorIndex = 7
                                 acBlkTblRec.AppendEntity(new_line_1)
                                 acTrans.AddNewlyCreatedDBObject(new_line_1, True)
-                                Dim new_line_2 As Line = New Line(pompom1, issmp_flip)
+                                Dim new_line_2 As Line = New Line(ishodiste, red_gore_lijevo)
                                 new_line_2.SetDatabaseDefaults(db)
                                 new_line_2.Visible = True
                                 new_line_2.Layer = "ISScad_PRORACUN"
                                 new_line_2.ColorIndex = 7
                                 acBlkTblRec.AppendEntity(new_line_2)
                                 acTrans.AddNewlyCreatedDBObject(new_line_2, True)
-                                Dim new_line_4 As Line = New Line(issmp_flop, issmp_flap)
+                                Dim new_line_4 As Line = New Line(naslov_dolje_desno, naslov_gore_desno)
                                 new_line_4.SetDatabaseDefaults(db)
                                 new_line_4.Visible = True
                                 new_line_4.Layer = "ISScad_PRORACUN"
                                 new_line_4.ColorIndex = 7
                                 acBlkTblRec.AppendEntity(new_line_4)
                                 acTrans.AddNewlyCreatedDBObject(new_line_4, True)
-                                Dim new_line_5 As Line = New Line(issmp_flip, issmp_flop)
+                                Dim new_line_5 As Line = New Line(red_gore_lijevo, naslov_dolje_desno)
                                 new_line_5.SetDatabaseDefaults(db)
                                 new_line_5.Visible = True
                                 new_line_5.Layer = "ISScad_PRORACUN"
@@ -2299,7 +2299,7 @@ Partial Module Module1_n
                                 ' Unlike the DIN and HRN EN titles, the SAMING title shows no q
                                 ' value.
                                 Dim bsc_tlo_naslov As String = "POZICIJA " + bsc_dana16 + " - PRORACUN ODVODNJE PREMA SAMINGU"
-                                Dim bsc_tlo_ins As New Point3d(pompom1.X + 10, pompom1.Y - 25, 0)
+                                Dim bsc_tlo_ins As New Point3d(ishodiste.X + 10, ishodiste.Y - 25, 0)
                                 Dim bsc_tlo_txt As New DBText
                                 bsc_tlo_txt.SetDatabaseDefaults(db)
                                 bsc_tlo_txt.HorizontalMode = TextHorizontalMode.TextLeft
@@ -2319,7 +2319,7 @@ Partial Module Module1_n
                                 ' the columns bounded by the dividers at 500, 800, 1100, 1400,
                                 ' 1700, 2000 and 2300.
                                 If tlo_zbir <> 0 Then
-                                    Dim bsc_tlo6 As New Point3d(pompom1.X + 250, pompom1.Y - 100, 0)
+                                    Dim bsc_tlo6 As New Point3d(ishodiste.X + 250, ishodiste.Y - 100, 0)
                                     Dim bsc_tlo_txt6 As New DBText
                                     bsc_tlo_txt6.SetDatabaseDefaults(db)
                                     bsc_tlo_txt6.HorizontalMode = TextHorizontalMode.TextCenter
@@ -2620,14 +2620,14 @@ Partial Module Module1_n
                                     If out_Fz <> 0 Then
                                         ' The dividers are at 500 and then every 300 up to 2300
                                         ' from the left edge, and the row bottom is 100 below.
-                                        Dim bsc_tlo71 As Point3d = PolarPoint(issmp_flip, kut0, 500)
+                                        Dim bsc_tlo71 As Point3d = PolarPoint(red_gore_lijevo, kut0, 500)
                                         Dim bsc_tlo72 As Point3d = PolarPoint(bsc_tlo71, kut0, 300)
                                         Dim bsc_tlo73 As Point3d = PolarPoint(bsc_tlo72, kut0, 300)
                                         Dim bsc_tlo74 As Point3d = PolarPoint(bsc_tlo73, kut0, 300)
                                         Dim bsc_tlo75 As Point3d = PolarPoint(bsc_tlo74, kut0, 300)
                                         Dim bsc_tlo76 As Point3d = PolarPoint(bsc_tlo75, kut0, 300)
                                         Dim bsc_tlo77 As Point3d = PolarPoint(bsc_tlo76, kut0, 300)
-                                        Dim bsc_tlo81 As Point3d = PolarPoint(issmp_flip, kut270, 100)
+                                        Dim bsc_tlo81 As Point3d = PolarPoint(red_gore_lijevo, kut270, 100)
                                         Dim bsc_tlo82 As Point3d = PolarPoint(bsc_tlo71, kut270, 100)
                                         Dim bsc_tlo83 As Point3d = PolarPoint(bsc_tlo72, kut270, 100)
                                         Dim bsc_tlo84 As Point3d = PolarPoint(bsc_tlo73, kut270, 100)
@@ -2643,7 +2643,7 @@ Partial Module Module1_n
                                         new_lineeee_1.ColorIndex = 7
                                         acBlkTblRec.AppendEntity(new_lineeee_1)
                                         acTrans.AddNewlyCreatedDBObject(new_lineeee_1, True)
-                                        Dim new_lineeee_2 As Line = New Line(issmp_flip, bsc_tlo81)
+                                        Dim new_lineeee_2 As Line = New Line(red_gore_lijevo, bsc_tlo81)
                                         new_lineeee_2.SetDatabaseDefaults(db)
                                         new_lineeee_2.Visible = True
                                         new_lineeee_2.Layer = "ISScad_PRORACUN"
@@ -2713,7 +2713,7 @@ Partial Module Module1_n
 
                                             ' Text row Y follows the same rule as in the other
                                             ' branches: 100 + 100 k below the picked point.
-                                            Dim bsc_tlo_red As New Point3d(pompom1.X + 250, pompom1.Y - 100 - 100 * bsc_tlo_sc4, 0)
+                                            Dim bsc_tlo_red As New Point3d(ishodiste.X + 250, ishodiste.Y - 100 - 100 * bsc_tlo_sc4, 0)
                                             If i < 15 Then
                                                 Dim bsc_tlo_txt81 As New DBText
                                                 bsc_tlo_txt81.SetDatabaseDefaults(db)
@@ -2861,10 +2861,10 @@ Partial Module Module1_n
                                             If i = 16 Then
                                                 ' This is the same intensity figure and zero-area
                                                 ' fallback as in the other branches.
-                                                Dim time_net As Double = Math.Round(CDbl(bsc_dana18) - CDbl(bsc_dana20), 3) / CDbl(bsc_dana24)
-                                                time_net = Math.Round(time_net, 3)
+                                                Dim intenzitet_oborina As Double = Math.Round(CDbl(bsc_dana18) - CDbl(bsc_dana20), 3) / CDbl(bsc_dana24)
+                                                intenzitet_oborina = Math.Round(intenzitet_oborina, 3)
                                                 If CDbl(bsc_dana24) = 0 Then
-                                                    time_net = 0
+                                                    intenzitet_oborina = 0
                                                 End If
                                                 Dim bsc_tlo_txt812p52 As New DBText
                                                 bsc_tlo_txt812p52.SetDatabaseDefaults(db)
@@ -2889,7 +2889,7 @@ Partial Module Module1_n
                                                 bsc_tlo_txt812p52b.Rotation = 0
                                                 bsc_tlo_txt812p52b.Height = 18
                                                 bsc_tlo_txt812p52b.WidthFactor = 0.8
-                                                bsc_tlo_txt812p52b.TextString = time_net & " l/s/ha"
+                                                bsc_tlo_txt812p52b.TextString = intenzitet_oborina & " l/s/ha"
                                                 bsc_tlo_txt812p52b.Layer = "ISScad_PRORACUN"
                                                 bsc_tlo_txt812p52b.ColorIndex = 7
                                                 acBlkTblRec.AppendEntity(bsc_tlo_txt812p52b)
@@ -2928,8 +2928,8 @@ Partial Module Module1_n
                                             If i = 18 Then
                                                 ' Rain flow is total minus sanitary, as in the other
                                                 ' branches.
-                                                Dim time_net04 As Double = CDbl(bsc_dana18) - CDbl(bsc_dana20)
-                                                time_net04 = Math.Round(time_net04, 3)
+                                                Dim protok_oborinski As Double = CDbl(bsc_dana18) - CDbl(bsc_dana20)
+                                                protok_oborinski = Math.Round(protok_oborinski, 3)
                                                 Dim bsc_tlo_txt812p54 As New DBText
                                                 bsc_tlo_txt812p54.SetDatabaseDefaults(db)
                                                 bsc_tlo_txt812p54.HorizontalMode = TextHorizontalMode.TextLeft
@@ -2953,7 +2953,7 @@ Partial Module Module1_n
                                                 bsc_tlo_txt812p54b.Rotation = 0
                                                 bsc_tlo_txt812p54b.Height = 18
                                                 bsc_tlo_txt812p54b.WidthFactor = 0.8
-                                                bsc_tlo_txt812p54b.TextString = time_net04.ToString & " l/s"
+                                                bsc_tlo_txt812p54b.TextString = protok_oborinski.ToString & " l/s"
                                                 bsc_tlo_txt812p54b.Layer = "ISScad_PRORACUN"
                                                 bsc_tlo_txt812p54b.ColorIndex = 5
                                                 acBlkTblRec.AppendEntity(bsc_tlo_txt812p54b)
@@ -3021,9 +3021,9 @@ Partial Module Module1_n
                                             End If
                                         End If
                                         ' Every grid point of the next row is derived from
-                                        ' issmp_flip, so advancing it by one row height moves the
+                                        ' red_gore_lijevo, so advancing it by one row height moves the
                                         ' table down.
-                                        issmp_flip = bsc_tlo81
+                                        red_gore_lijevo = bsc_tlo81
                                         bsc_tlo71 = bsc_tlo82
                                         bsc_tlo72 = bsc_tlo83
                                         bsc_tlo73 = bsc_tlo84

@@ -587,12 +587,12 @@ Partial Module Module1_n
 
 
                     If razlHH < 0 Then
-                        pp2 = CDbl(brojac1)
+                        pp2 = brojac1
                         i += 1
                     End If
 
                     If razlHH > 0 Then
-                        pp1 = CDbl(brojac1)
+                        pp1 = brojac1
                         i += 1
                     End If
                 End If
@@ -674,8 +674,8 @@ Partial Module Module1_n
 
 
             ' This is omjer times the diameter in millimetres, for example 0.5 * 200 = 100.
-            Dim brzina As Double = omjer * promjer * 1000
-            brzina = Math.Round(brzina, 3)
+            Dim dubina_vode As Double = omjer * promjer * 1000
+            dubina_vode = Math.Round(dubina_vode, 3)
 
 
             Dim omjer_H_D As Double = omjer

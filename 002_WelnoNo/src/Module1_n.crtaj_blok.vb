@@ -20,7 +20,7 @@ Partial Module Module1_n
         ' over and the rest still runs.
         On Error Resume Next
 
-        Dim ime_objekta As ObjectId
+        Dim id_objekta As ObjectId
         ' If the library call raises an error, the assignment is skipped and this default stays in
         ' place. The same applies to the defaults for the pipe type and manufacturer below.
         Mat_kan = "PVC"
@@ -156,10 +156,10 @@ Partial Module Module1_n
 
                 End If
 
-                ime_objekta = br.ObjectId
+                id_objekta = br.ObjectId
 
 
-                izmjena_lejera_u_objektu(ime_objekta)
+                izmjena_lejera_u_objektu(id_objekta)
 
                 ' Each fitting name maps to a code and a prefix. A name can match either
                 ' IME_OBJEKTA_3D or the "V1_" form in IME_OBJEKTA_3D_2, and a name that matches
@@ -168,31 +168,31 @@ Partial Module Module1_n
 
                     ' The diameter is stored as text. For example, if PROFIL_PUBLIC is "110", the
                     ' stored value is "DN 110".
-                    XDATA_(ime_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "L45", "ISSOe45_", "0", "IssObjekt", "IssObjekt")
+                    XDATA_(id_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "L45", "ISSOe45_", "0", "IssObjekt", "IssObjekt")
 
                 End If
 
                 If IME_OBJEKTA_3D = "Luk_901" Or IME_OBJEKTA_3D = "Luk_902" Or IME_OBJEKTA_3D_2 = "V1_Luk_901" Or IME_OBJEKTA_3D_2 = "V1_Luk_902" Then
 
-                    XDATA_(ime_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "L90", "ISSOe90_", "0", "IssObjekt", "IssObjekt")
+                    XDATA_(id_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "L90", "ISSOe90_", "0", "IssObjekt", "IssObjekt")
 
                 End If
 
                 If IME_OBJEKTA_3D = "Racva_451" Or IME_OBJEKTA_3D = "Racva_452" Or IME_OBJEKTA_3D_2 = "V1_Racva_451" Or IME_OBJEKTA_3D_2 = "V1_Racva_452" Then
 
-                    XDATA_(ime_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "R45", "ISSOb45_", "0", "IssObjekt", "IssObjekt")
+                    XDATA_(id_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "R45", "ISSOb45_", "0", "IssObjekt", "IssObjekt")
 
                 End If
 
                 If IME_OBJEKTA_3D = "Racva_901" Or IME_OBJEKTA_3D = "Racva_902" Or IME_OBJEKTA_3D_2 = "V1_Racva_901" Or IME_OBJEKTA_3D_2 = "V1_Racva_902" Then
 
-                    XDATA_(ime_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "R90", "ISSOb90_", "0", "IssObjekt", "IssObjekt")
+                    XDATA_(id_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "R90", "ISSOb90_", "0", "IssObjekt", "IssObjekt")
 
                 End If
 
                 If IME_OBJEKTA_3D = "Sifon_1" Then
 
-                    XDATA_(ime_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "SS", "ISSOsif_", "0", "IssObjekt", "IssObjekt")
+                    XDATA_(id_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "SS", "ISSOsif_", "0", "IssObjekt", "IssObjekt")
 
                 End If
 
@@ -200,57 +200,57 @@ Partial Module Module1_n
                 If IME_OBJEKTA_3D = "Sifon_2" Then
 
                     ' Sifon_2 to Sifon_5 share the code "S" and differ only in their prefix.
-                    XDATA_(ime_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "S", "ISSOsif1_", "0", "IssObjekt", "IssObjekt")
+                    XDATA_(id_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "S", "ISSOsif1_", "0", "IssObjekt", "IssObjekt")
 
                 End If
 
                 If IME_OBJEKTA_3D = "Sifon_3" Then
 
-                    XDATA_(ime_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "S", "ISSOsif2_", "0", "IssObjekt", "IssObjekt")
+                    XDATA_(id_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "S", "ISSOsif2_", "0", "IssObjekt", "IssObjekt")
 
                 End If
 
                 If IME_OBJEKTA_3D = "Sifon_4" Then
 
-                    XDATA_(ime_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "S", "ISSOsif3_", "0", "IssObjekt", "IssObjekt")
+                    XDATA_(id_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "S", "ISSOsif3_", "0", "IssObjekt", "IssObjekt")
 
                 End If
 
                 If IME_OBJEKTA_3D = "Sifon_5" Then
 
-                    XDATA_(ime_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "S", "ISSOsif4_", "0", "IssObjekt", "IssObjekt")
+                    XDATA_(id_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "S", "ISSOsif4_", "0", "IssObjekt", "IssObjekt")
 
                 End If
 
                 If IME_OBJEKTA_3D = "DRacva_90" Or IME_OBJEKTA_3D_2 = "V1_DRacva_90" Then
 
-                    XDATA_(ime_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "DR90", "ISSOdb90_", "0", "IssObjekt", "IssObjekt")
+                    XDATA_(id_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "DR90", "ISSOdb90_", "0", "IssObjekt", "IssObjekt")
 
                 End If
 
                 If IME_OBJEKTA_3D = "DRacva_45" Or IME_OBJEKTA_3D_2 = "V1_DRacva_45" Then
 
-                    XDATA_(ime_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "DR45", "ISSOdb45_", "0", "IssObjekt", "IssObjekt")
+                    XDATA_(id_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "DR45", "ISSOdb45_", "0", "IssObjekt", "IssObjekt")
 
                 End If
 
 
                 If IME_OBJEKTA_3D = "R_Luk_451" Or IME_OBJEKTA_3D = "R_Luk_452" Or IME_OBJEKTA_3D_2 = "V1_R_Luk_451" Or IME_OBJEKTA_3D_2 = "V1_R_Luk_452" Then
 
-                    XDATA_(ime_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "R45+L45", "ISSOrg_", "0", "IssObjekt", "IssObjekt")
+                    XDATA_(id_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "R45+L45", "ISSOrg_", "0", "IssObjekt", "IssObjekt")
 
                 End If
 
                 'Revizija
                 If IME_OBJEKTA_3D = "Revizija" Then
 
-                    XDATA_(ime_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "R", "ISSOrev_", "0", "IssObjekt", "IssObjekt")
+                    XDATA_(id_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "R", "ISSOrev_", "0", "IssObjekt", "IssObjekt")
 
                 End If
 
                 If IME_OBJEKTA_3D = "Redukcija" Then
 
-                    XDATA_(ime_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "Red", "ISSOred_", "0", "IssObjekt", "IssObjekt")
+                    XDATA_(id_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "Red", "ISSOred_", "0", "IssObjekt", "IssObjekt")
 
                 End If
 
@@ -259,7 +259,7 @@ Partial Module Module1_n
 
                     ' This uses the same prefix as the single 45° bend, but the code "L45+L45"
                     ' tells the two apart.
-                    XDATA_(ime_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "L45+L45", "ISSOe45_", "0", "IssObjekt", "IssObjekt")
+                    XDATA_(id_objekta, "ISSObjekt3D", "0", "0", "0", "0", "0", "0", "DN " + PROFIL_PUBLIC, Tip_kan, Mat_kan, Pro_kan, "L45+L45", "ISSOe45_", "0", "IssObjekt", "IssObjekt")
 
                 End If
 
@@ -304,7 +304,6 @@ Partial Module Module1_n
             For Each layerId As ObjectId In layerTbl
                 Dim layerTblRec As LayerTableRecord =
                     CType(trX.GetObject(layerId, OpenMode.ForWrite), LayerTableRecord)
-                Dim vrijednost2 As Object = current_layer
 
 
 

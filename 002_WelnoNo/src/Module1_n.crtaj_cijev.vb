@@ -80,10 +80,10 @@ Partial Friend Module Module1_n
             Dim y As Double = pt_2.Y - pt_1.Y
             Dim z As Double = pt_2.Z - pt_1.Z
 
-            Dim minDiff As Double = 2
-            ' minDiff is used only as the exponent, so this is the straight 3D distance between
+            Dim eksponent As Double = 2
+            ' eksponent is used only as the exponent, so this is the straight 3D distance between
             ' the picked points.
-            Dim distanc As Double = Math.Sqrt(Math.Pow(x, minDiff) + Math.Pow(y, minDiff) + Math.Pow(z, minDiff))
+            Dim distanc As Double = Math.Sqrt(Math.Pow(x, eksponent) + Math.Pow(y, eksponent) + Math.Pow(z, eksponent))
 
             Dim acCirc As Circle = New Circle()
             acCirc.SetDatabaseDefaults(db)

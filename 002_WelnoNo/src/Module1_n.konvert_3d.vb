@@ -57,9 +57,7 @@ Partial Module Module1_n
                 Dim sSet As SelectionSet
                 sSet = sSetPrompt.Value
 
-                Dim ss As ObjectIdCollection = New ObjectIdCollection
-
-                ss = New ObjectIdCollection(sSet.GetObjectIds)
+                Dim ss As New ObjectIdCollection(sSet.GetObjectIds)
 
                 For Each id As ObjectId In ss
 
@@ -68,10 +66,10 @@ Partial Module Module1_n
 
                     If TypeOf ent Is BlockReference Then
 
-                        Dim Ent_red_sifon_voda As BlockReference = ent
+                        Dim simbol_2d As BlockReference = ent
                         ' Flattens the insert to Z = 0. The pipe ends and every 3D block's
                         ' insertion point are taken from this position.
-                        Ent_red_sifon_voda.Position = New Point3d(Ent_red_sifon_voda.Position.X, Ent_red_sifon_voda.Position.Y, 0)
+                        simbol_2d.Position = New Point3d(simbol_2d.Position.X, simbol_2d.Position.Y, 0)
 
                         ' The application name has to be in the RegApp table before data can be
                         ' stored under it. The table is upgraded for write only when the name is
@@ -93,7 +91,7 @@ Partial Module Module1_n
                         ' GetXDataForApplication returns the application-name entry first, so
                         ' position 0 is skipped and the data fields start at position 1. Positions
                         ' past 15 are read but ignored.
-                        For Each xdataValue As TypedValue In Ent_red_sifon_voda.GetXDataForApplication("ISSObjekt")
+                        For Each xdataValue As TypedValue In simbol_2d.GetXDataForApplication("ISSObjekt")
                             If i = 1 Then
                                 Red_sifon_voda = xdataValue.Value.ToString
                             End If
@@ -142,14 +140,14 @@ Partial Module Module1_n
                             i = i + 1
                         Next
 
-                        Dim dec_teg As Double
-                        dec_teg = 0.6
+                        Dim separator As Double
+                        separator = 0.6
 
 
-                        ' dec_teg is only a probe. Converted with the current culture, 0.6 becomes
+                        ' separator is only a probe. Converted with the current culture, 0.6 becomes
                         ' "0.6" or "0,6", so its second character is the decimal separator that
                         ' the implicit string-to-Double conversions below will expect.
-                        If Mid(dec_teg.ToString, 2, 1) = "." Then
+                        If Mid(separator.ToString, 2, 1) = "." Then
                             ' The separator is '.', so every field has ',' turned into '.' before
                             ' anything is parsed. With any other separator neither block runs and
                             ' the fields stay exactly as read.
@@ -178,7 +176,7 @@ Partial Module Module1_n
                         ' The separator is ',', so '.' becomes ','. Text fields are rewritten too,
                         ' so a '.' or ',' inside a name is swapped before it is carried to the 3D
                         ' object.
-                        If Mid(dec_teg.ToString, 2, 1) = "," Then
+                        If Mid(separator.ToString, 2, 1) = "," Then
                             Red_sifon_voda = Red_sifon_voda.Replace(".", ",")
                             Line_layer = Line_layer.Replace(".", ",")
                             Red_sifon_otpad = Red_sifon_otpad.Replace(".", ",")
@@ -210,7 +208,7 @@ Partial Module Module1_n
                             ' normalised above. A non-numeric value throws here, outside any Try,
                             ' and ends the whole command with nothing committed.
                             Dim Rastojanje_tg As Double = Red_sifon_voda.Split(";")(0)
-                            Dim rotat As Double = Ent_red_sifon_voda.Rotation
+                            Dim rotat As Double = simbol_2d.Rotation
                             ' Drops the first three characters of ISSProfil and keeps the rest,
                             ' which must be a number such as "110". A profile shorter than three
                             ' characters gives Right a negative length and it throws.
@@ -222,8 +220,8 @@ Partial Module Module1_n
 
                             ' Pipe ends, each Rastojanje_tg from the insertion point: the upper
                             ' one along rotat and the lower one along rotat - kut180.
-                            Dim ToockaGornja3d As Point3d = PolarPoint(Ent_red_sifon_voda.Position, rotat, Rastojanje_tg)
-                            Dim ToockaDonja3d As Point3d = PolarPoint(Ent_red_sifon_voda.Position, rotat - kut180, Rastojanje_tg)
+                            Dim ToockaGornja3d As Point3d = PolarPoint(simbol_2d.Position, rotat, Rastojanje_tg)
+                            Dim ToockaDonja3d As Point3d = PolarPoint(simbol_2d.Position, rotat - kut180, Rastojanje_tg)
 
                             Dim dX As Double = ToockaDonja3d.X - ToockaGornja3d.X
                             Dim dY As Double = ToockaDonja3d.Y - ToockaGornja3d.Y
@@ -739,7 +737,7 @@ Partial Module Module1_n
 
                                             ' Set on every pass. The pipe solid ends up on the 2D
                                             ' symbol's layer.
-                                            solid_sibanje.Layer = Ent_red_sifon_voda.Layer
+                                            solid_sibanje.Layer = simbol_2d.Layer
                                             ' The helpers are erased whether or not the segment
                                             ' was merged.
                                             Krug_ISSCijevglava_tekuci.Erase()
@@ -773,7 +771,7 @@ Partial Module Module1_n
                         ' These two types share one profile mapping and differ only in the block
                         ' file.
                         If ISSNaziv = "ISSOe45_" Or ISSNaziv = "ISSOe451_" Then
-                            Dim rotat As Double = Ent_red_sifon_voda.Rotation
+                            Dim rotat As Double = simbol_2d.Rotation
                             Dim Profil_luk As String = Microsoft.VisualBasic.Right(ISSProfil, ISSProfil.Length - 3)
 
                             ' Maps the profile to a size the block library holds: 56→50, 70 and
@@ -805,7 +803,7 @@ Partial Module Module1_n
                                 ' Inserted at the flattened position, on the symbol's layer and
                                 ' with its rotation, passing the same fields as the pipe. NAZIVss
                                 ' and PROFILss are again replaced by "IssObjekt".
-                                Insert_blok_konverzija(putanja_bloka_ISSOe45_ & "_" & Profil_luk & ".dwg", Ent_red_sifon_voda.Position, Ent_red_sifon_voda.Layer, Ent_red_sifon_voda.Rotation,
+                                Insert_blok_konverzija(putanja_bloka_ISSOe45_ & "_" & Profil_luk & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                             End If
@@ -813,7 +811,7 @@ Partial Module Module1_n
                                 Dim gl As String = "Horizontalni_objekti"
                                 Dim ime_bloka3d As String = "Luk_452"
                                 Dim putanja_bloka_ISSOe45_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                                Insert_blok_konverzija(putanja_bloka_ISSOe45_ & "_" & Profil_luk & ".dwg", Ent_red_sifon_voda.Position, Ent_red_sifon_voda.Layer, Ent_red_sifon_voda.Rotation,
+                                Insert_blok_konverzija(putanja_bloka_ISSOe45_ & "_" & Profil_luk & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                             End If
@@ -824,7 +822,7 @@ Partial Module Module1_n
                         ' Two-size fitting: the profile after its first three characters holds two
                         ' sizes separated by '/'.
                         If ISSNaziv = "ISSOred_" Then
-                            Dim rotat As Double = Ent_red_sifon_voda.Rotation
+                            Dim rotat As Double = simbol_2d.Rotation
                             ' Without a '/' the array has one element, so index 1 throws. That is
                             ' outside any Try and rolls back the whole run.
                             Dim Profili_reduk As String() = Microsoft.VisualBasic.Right(ISSProfil, ISSProfil.Length - 3).Split("/")
@@ -871,14 +869,14 @@ Partial Module Module1_n
                             Dim putanja_bloka_ISSOred_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
                             ' The first size comes before the second in the file name, e.g.
                             ' "50/110" gives Redukcija_50_110.dwg.
-                            Insert_blok_konverzija(putanja_bloka_ISSOred_ & "_" & Profil_manji_reduk & "_" & Profil_veci_reduk & ".dwg", Ent_red_sifon_voda.Position, Ent_red_sifon_voda.Layer, Ent_red_sifon_voda.Rotation,
+                            Insert_blok_konverzija(putanja_bloka_ISSOred_ & "_" & Profil_manji_reduk & "_" & Profil_veci_reduk & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                         End If
 
                         ' Same scheme as the ISSOe45_ pair, with the Luk_901 and Luk_902 blocks.
                         If ISSNaziv = "ISSOe90_" Or ISSNaziv = "ISSOe901_" Then
-                            Dim rotat As Double = Ent_red_sifon_voda.Rotation
+                            Dim rotat As Double = simbol_2d.Rotation
                             Dim Profil_luk902 As String = Microsoft.VisualBasic.Right(ISSProfil, ISSProfil.Length - 3)
 
                             If Profil_luk902 = "32" Then Profil_luk902 = "32"
@@ -898,7 +896,7 @@ Partial Module Module1_n
                                 Dim gl As String = "Horizontalni_objekti"
                                 Dim ime_bloka3d As String = "Luk_901"
                                 Dim putanja_bloka_ISSOe90_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                                Insert_blok_konverzija(putanja_bloka_ISSOe90_ & "_" & Profil_luk902 & ".dwg", Ent_red_sifon_voda.Position, Ent_red_sifon_voda.Layer, Ent_red_sifon_voda.Rotation,
+                                Insert_blok_konverzija(putanja_bloka_ISSOe90_ & "_" & Profil_luk902 & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                             End If
@@ -906,7 +904,7 @@ Partial Module Module1_n
                                 Dim gl As String = "Horizontalni_objekti"
                                 Dim ime_bloka3d As String = "Luk_902"
                                 Dim putanja_bloka_ISSOe901_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                                Insert_blok_konverzija(putanja_bloka_ISSOe901_ & "_" & Profil_luk902 & ".dwg", Ent_red_sifon_voda.Position, Ent_red_sifon_voda.Layer, Ent_red_sifon_voda.Rotation,
+                                Insert_blok_konverzija(putanja_bloka_ISSOe901_ & "_" & Profil_luk902 & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                             End If
@@ -916,7 +914,7 @@ Partial Module Module1_n
                         ' Two-size types. A block file has to exist for the exact pair of mapped
                         ' sizes.
                         If ISSNaziv = "ISSOb45_" Or ISSNaziv = "ISSOb451_" Then
-                            Dim rotat As Double = Ent_red_sifon_voda.Rotation
+                            Dim rotat As Double = simbol_2d.Rotation
                             Dim Profili_racva As String() = Microsoft.VisualBasic.Right(ISSProfil, ISSProfil.Length - 3).Split("/")
 
 
@@ -954,7 +952,7 @@ Partial Module Module1_n
                                 Dim gl As String = "Horizontalni_objekti"
                                 Dim ime_bloka3d As String = "Racva_451"
                                 Dim putanja_bloka_ISSOb45_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                                Insert_blok_konverzija(putanja_bloka_ISSOb45_ & "_" & Profil_manji_racva & "_" & Profil_veci_racva & ".dwg", Ent_red_sifon_voda.Position, Ent_red_sifon_voda.Layer, Ent_red_sifon_voda.Rotation,
+                                Insert_blok_konverzija(putanja_bloka_ISSOb45_ & "_" & Profil_manji_racva & "_" & Profil_veci_racva & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                             End If
@@ -962,7 +960,7 @@ Partial Module Module1_n
                                 Dim gl As String = "Horizontalni_objekti"
                                 Dim ime_bloka3d As String = "Racva_452"
                                 Dim putanja_bloka_ISSOb451_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                                Insert_blok_konverzija(putanja_bloka_ISSOb451_ & "_" & Profil_manji_racva & "_" & Profil_veci_racva & ".dwg", Ent_red_sifon_voda.Position, Ent_red_sifon_voda.Layer, Ent_red_sifon_voda.Rotation,
+                                Insert_blok_konverzija(putanja_bloka_ISSOb451_ & "_" & Profil_manji_racva & "_" & Profil_veci_racva & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                             End If
@@ -971,7 +969,7 @@ Partial Module Module1_n
 
                         ' Two-size pair using the Racva_901 and Racva_902 blocks.
                         If ISSNaziv = "ISSOb90_" Or ISSNaziv = "ISSOb901_" Then
-                            Dim rotat As Double = Ent_red_sifon_voda.Rotation
+                            Dim rotat As Double = simbol_2d.Rotation
                             Dim Profili_racva901902 As String() = Microsoft.VisualBasic.Right(ISSProfil, ISSProfil.Length - 3).Split("/")
 
 
@@ -1009,7 +1007,7 @@ Partial Module Module1_n
                                 Dim gl As String = "Horizontalni_objekti"
                                 Dim ime_bloka3d As String = "Racva_901"
                                 Dim putanja_bloka_ISSOb90_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                                Insert_blok_konverzija(putanja_bloka_ISSOb90_ & "_" & Profil_manji_racva901902 & "_" & Profil_veci_racva901902 & ".dwg", Ent_red_sifon_voda.Position, Ent_red_sifon_voda.Layer, Ent_red_sifon_voda.Rotation,
+                                Insert_blok_konverzija(putanja_bloka_ISSOb90_ & "_" & Profil_manji_racva901902 & "_" & Profil_veci_racva901902 & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                             End If
@@ -1017,7 +1015,7 @@ Partial Module Module1_n
                                 Dim gl As String = "Horizontalni_objekti"
                                 Dim ime_bloka3d As String = "Racva_902"
                                 Dim putanja_bloka_ISSOb901_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                                Insert_blok_konverzija(putanja_bloka_ISSOb901_ & "_" & Profil_manji_racva901902 & "_" & Profil_veci_racva901902 & ".dwg", Ent_red_sifon_voda.Position, Ent_red_sifon_voda.Layer, Ent_red_sifon_voda.Rotation,
+                                Insert_blok_konverzija(putanja_bloka_ISSOb901_ & "_" & Profil_manji_racva901902 & "_" & Profil_veci_racva901902 & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                             End If
@@ -1026,7 +1024,7 @@ Partial Module Module1_n
 
                         ' Single type with two sizes, using the DRacva_90 block.
                         If ISSNaziv = "ISSOdb90_" Then
-                            Dim rotat As Double = Ent_red_sifon_voda.Rotation
+                            Dim rotat As Double = simbol_2d.Rotation
                             Dim Profili_dvostruke_racve As String() = Microsoft.VisualBasic.Right(ISSProfil, ISSProfil.Length - 3).Split("/")
 
                             Dim Profil_manji_dvostruke_racve As Double = Profili_dvostruke_racve(0)
@@ -1063,13 +1061,13 @@ Partial Module Module1_n
                             Dim gl As String = "Horizontalni_objekti"
                             Dim ime_bloka3d As String = "DRacva_90"
                             Dim putanja_bloka_ISSOdb90_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                            Insert_blok_konverzija(putanja_bloka_ISSOdb90_ & "_" & Profil_manji_dvostruke_racve & "_" & Profil_veci_dvostruke_racve & ".dwg", Ent_red_sifon_voda.Position, Ent_red_sifon_voda.Layer, Ent_red_sifon_voda.Rotation,
+                            Insert_blok_konverzija(putanja_bloka_ISSOdb90_ & "_" & Profil_manji_dvostruke_racve & "_" & Profil_veci_dvostruke_racve & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                         End If
                         ' Single type with two sizes, using the DRacva_45 block.
                         If ISSNaziv = "ISSOdb45_" Then
-                            Dim rotat As Double = Ent_red_sifon_voda.Rotation
+                            Dim rotat As Double = simbol_2d.Rotation
                             Dim Profili_db85 As String() = Microsoft.VisualBasic.Right(ISSProfil, ISSProfil.Length - 3).Split("/")
 
                             Dim Profil_manji_db85 As Double = Profili_db85(0)
@@ -1106,7 +1104,7 @@ Partial Module Module1_n
                             Dim gl As String = "Horizontalni_objekti"
                             Dim ime_bloka3d As String = "DRacva_45"
                             Dim putanja_bloka_ISSOdb45_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                            Insert_blok_konverzija(putanja_bloka_ISSOdb45_ & "_" & Profil_manji_db85 & "_" & Profil_veci_db85 & ".dwg", Ent_red_sifon_voda.Position, Ent_red_sifon_voda.Layer, Ent_red_sifon_voda.Rotation,
+                            Insert_blok_konverzija(putanja_bloka_ISSOdb45_ & "_" & Profil_manji_db85 & "_" & Profil_veci_db85 & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                         End If
@@ -1117,7 +1115,7 @@ Partial Module Module1_n
                             Dim gl As String = "Horizontalni_objekti"
                             Dim ime_bloka3d As String = "Sifon_1"
                             Dim putanja_bloka_ISSOsif_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                            Insert_blok_konverzija(putanja_bloka_ISSOsif_ & ".dwg", Ent_red_sifon_voda.Position, Ent_red_sifon_voda.Layer, Ent_red_sifon_voda.Rotation,
+                            Insert_blok_konverzija(putanja_bloka_ISSOsif_ & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                         End If
@@ -1127,14 +1125,14 @@ Partial Module Module1_n
                             Dim gl As String = "Horizontalni_objekti"
                             Dim ime_bloka3d As String = "Sifon_2"
                             Dim putanja_bloka_ISSOsif1_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                            Insert_blok_konverzija(putanja_bloka_ISSOsif1_ & ".dwg", Ent_red_sifon_voda.Position, Ent_red_sifon_voda.Layer, Ent_red_sifon_voda.Rotation,
+                            Insert_blok_konverzija(putanja_bloka_ISSOsif1_ & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                         End If
 
                         ' Fixed blocks, chosen by type only.
                         If ISSNaziv = "ISSOsif2_" Or ISSNaziv = "ISSOsif3_" Then
-                            Dim rotat As Double = Ent_red_sifon_voda.Rotation
+                            Dim rotat As Double = simbol_2d.Rotation
 
                             Dim rotat90_itotalis As Double = rotat + kut90
                             If ISSNaziv = "ISSOsif2_" Then
@@ -1142,7 +1140,7 @@ Partial Module Module1_n
 
                                 Dim ime_bloka3d As String = "Sifon_4"
                                 Dim putanja_bloka_ISSOsif2_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                                Insert_blok_konverzija(putanja_bloka_ISSOsif2_ & ".dwg", Ent_red_sifon_voda.Position, Ent_red_sifon_voda.Layer, Ent_red_sifon_voda.Rotation,
+                                Insert_blok_konverzija(putanja_bloka_ISSOsif2_ & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                             End If
@@ -1150,7 +1148,7 @@ Partial Module Module1_n
                                 Dim gl As String = "Horizontalni_objekti"
                                 Dim ime_bloka3d As String = "Sifon_3"
                                 Dim putanja_bloka_ISSOsif3_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                                Insert_blok_konverzija(putanja_bloka_ISSOsif3_ & ".dwg", Ent_red_sifon_voda.Position, Ent_red_sifon_voda.Layer, Ent_red_sifon_voda.Rotation,
+                                Insert_blok_konverzija(putanja_bloka_ISSOsif3_ & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                             End If
@@ -1161,14 +1159,14 @@ Partial Module Module1_n
                             Dim gl As String = "Horizontalni_objekti"
                             Dim ime_bloka3d As String = "Sifon_5"
                             Dim putanja_bloka_ISSOsif_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                            Insert_blok_konverzija(putanja_bloka_ISSOsif_ & ".dwg", Ent_red_sifon_voda.Position, Ent_red_sifon_voda.Layer, Ent_red_sifon_voda.Rotation,
+                            Insert_blok_konverzija(putanja_bloka_ISSOsif_ & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                         End If
 
                         ' Block taken from the Vertikalni_objekti folder, by mapped size.
                         If ISSNaziv = "ISSOdiz_" Then
-                            Dim rotat As Double = Ent_red_sifon_voda.Rotation
+                            Dim rotat As Double = simbol_2d.Rotation
                             Dim Profil_objekt As String = Microsoft.VisualBasic.Right(ISSProfil, ISSProfil.Length - 3)
 
                             If Profil_objekt = "32" Then Profil_objekt = "32"
@@ -1188,14 +1186,14 @@ Partial Module Module1_n
                             Dim gl As String = "Vertikalni_objekti"
                             Dim ime_bloka3d As String = "V1_Luk_902"
                             Dim putanja_bloka_ISSOdiz_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                            Insert_blok_konverzija(putanja_bloka_ISSOdiz_ & "_" & Profil_objekt & ".dwg", Ent_red_sifon_voda.Position, Ent_red_sifon_voda.Layer, Ent_red_sifon_voda.Rotation,
+                            Insert_blok_konverzija(putanja_bloka_ISSOdiz_ & "_" & Profil_objekt & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                         End If
 
                         ' Horizontal folder, single mapped size.
                         If ISSNaziv = "ISSOrev_" Then
-                            Dim rotat As Double = Ent_red_sifon_voda.Rotation
+                            Dim rotat As Double = simbol_2d.Rotation
                             Dim Profil_revizija As String = Microsoft.VisualBasic.Right(ISSProfil, ISSProfil.Length - 3)
 
                             If Profil_revizija = "32" Then Profil_revizija = "32"
@@ -1215,14 +1213,14 @@ Partial Module Module1_n
                             Dim gl As String = "Horizontalni_objekti"
                             Dim ime_bloka3d As String = "Revizija"
                             Dim putanja_bloka_ISSOrev_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                            Insert_blok_konverzija(putanja_bloka_ISSOrev_ & "_" & Profil_revizija & ".dwg", Ent_red_sifon_voda.Position, Ent_red_sifon_voda.Layer, Ent_red_sifon_voda.Rotation,
+                            Insert_blok_konverzija(putanja_bloka_ISSOrev_ & "_" & Profil_revizija & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                         End If
 
                         ' Vertical folder, single mapped size.
                         If ISSNaziv = "ISSOrc1_" Then
-                            Dim rotat As Double = Ent_red_sifon_voda.Rotation
+                            Dim rotat As Double = simbol_2d.Rotation
                             Dim Profil_revizija As String = Microsoft.VisualBasic.Right(ISSProfil, ISSProfil.Length - 3)
 
                             If Profil_revizija = "32" Then Profil_revizija = "32"
@@ -1242,7 +1240,7 @@ Partial Module Module1_n
                             Dim gl As String = "Vertikalni_objekti"
                             Dim ime_bloka3d As String = "V1_Luk_901"
                             Dim putanja_bloka_ISSOrc1_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                            Insert_blok_konverzija(putanja_bloka_ISSOrc1_ & "_" & Profil_revizija & ".dwg", Ent_red_sifon_voda.Position, Ent_red_sifon_voda.Layer, Ent_red_sifon_voda.Rotation,
+                            Insert_blok_konverzija(putanja_bloka_ISSOrc1_ & "_" & Profil_revizija & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
 
@@ -1250,7 +1248,7 @@ Partial Module Module1_n
 
                         ' Two sizes, vertical folder.
                         If ISSNaziv = "ISSOrt_" Then
-                            Dim rotat As Double = Ent_red_sifon_voda.Rotation
+                            Dim rotat As Double = simbol_2d.Rotation
                             Dim Profili_dvostruke_racve_2 As String() = Microsoft.VisualBasic.Right(ISSProfil, ISSProfil.Length - 3).Split("/")
 
                             Dim Profil_manji_dvostruke_racve_2 As Double = Profili_dvostruke_racve_2(0)
@@ -1287,14 +1285,14 @@ Partial Module Module1_n
                             Dim gl As String = "Vertikalni_objekti"
                             Dim ime_bloka3d As String = "V1_Racva_901"
                             Dim putanja_bloka_ISSOrt_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                            Insert_blok_konverzija(putanja_bloka_ISSOrt_ & "_" & Profil_manji_dvostruke_racve_2 & "_" & Profil_veci_dvostruke_racve_2 & ".dwg", Ent_red_sifon_voda.Position, Ent_red_sifon_voda.Layer, Ent_red_sifon_voda.Rotation,
+                            Insert_blok_konverzija(putanja_bloka_ISSOrt_ & "_" & Profil_manji_dvostruke_racve_2 & "_" & Profil_veci_dvostruke_racve_2 & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                         End If
 
                         ' Two sizes, vertical folder, using the V1_R_Luk_451 block.
                         If ISSNaziv = "ISSOrg_" Then
-                            Dim rotat As Double = Ent_red_sifon_voda.Rotation
+                            Dim rotat As Double = simbol_2d.Rotation
                             Dim Profili_dvostruke_racve_3 As String() = Microsoft.VisualBasic.Right(ISSProfil, ISSProfil.Length - 3).Split("/")
 
                             Dim Profil_manji_dvostruke_racve_3 As Double = Profili_dvostruke_racve_3(0)
@@ -1331,14 +1329,14 @@ Partial Module Module1_n
                             Dim gl As String = "Vertikalni_objekti"
                             Dim ime_bloka3d As String = "V1_R_Luk_451"
                             Dim putanja_bloka_ISSOrg_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                            Insert_blok_konverzija(putanja_bloka_ISSOrg_ & "_" & Profil_manji_dvostruke_racve_3 & "_" & Profil_veci_dvostruke_racve_3 & ".dwg", Ent_red_sifon_voda.Position, Ent_red_sifon_voda.Layer, Ent_red_sifon_voda.Rotation,
+                            Insert_blok_konverzija(putanja_bloka_ISSOrg_ & "_" & Profil_manji_dvostruke_racve_3 & "_" & Profil_veci_dvostruke_racve_3 & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                         End If
 
                         ' Two sizes, vertical folder, using the V1_Racva_902 block.
                         If ISSNaziv = "ISSOb902_" Then
-                            Dim rotat As Double = Ent_red_sifon_voda.Rotation
+                            Dim rotat As Double = simbol_2d.Rotation
                             Dim Profili_dvostruke_racve_4 As String() = Microsoft.VisualBasic.Right(ISSProfil, ISSProfil.Length - 3).Split("/")
 
                             Dim Profil_manji_dvostruke_racve_4 As Double = Profili_dvostruke_racve_4(0)
@@ -1375,7 +1373,7 @@ Partial Module Module1_n
                             Dim gl As String = "Vertikalni_objekti"
                             Dim ime_bloka3d As String = "V1_Racva_902"
                             Dim putanja_bloka_ISSOrg_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                            Insert_blok_konverzija(putanja_bloka_ISSOrg_ & "_" & Profil_manji_dvostruke_racve_4 & "_" & Profil_veci_dvostruke_racve_4 & ".dwg", Ent_red_sifon_voda.Position, Ent_red_sifon_voda.Layer, Ent_red_sifon_voda.Rotation,
+                            Insert_blok_konverzija(putanja_bloka_ISSOrg_ & "_" & Profil_manji_dvostruke_racve_4 & "_" & Profil_veci_dvostruke_racve_4 & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                         End If
@@ -1383,7 +1381,7 @@ Partial Module Module1_n
                         ' Runs for every selected insert, whichever branch ran. An insert whose
                         ' type matched no branch is removed with nothing put in its place. It is
                         ' erased only after its position and data were used above.
-                        Ent_red_sifon_voda.Erase()
+                        simbol_2d.Erase()
 
                     End If
                 Next

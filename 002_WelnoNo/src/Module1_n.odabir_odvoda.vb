@@ -71,13 +71,10 @@ Partial Friend Module Module1_n
 
         If objek = PromptStatus.OK Then
             Using acTrans1 As Transaction = acCurDb.TransactionManager.StartTransaction()
-                Dim tip_objekta As Object
-
                 Dim ent As Entity
                 ent = acSSPReset.ObjectId.GetObject(OpenMode.ForWrite)
-                tip_objekta = ent
 
-                If TypeOf (tip_objekta) Is BlockReference Then
+                If TypeOf ent Is BlockReference Then
 
                     odabir_odvoda_id = ent.ObjectId
 
@@ -208,15 +205,15 @@ Partial Friend Module Module1_n
                         brojac = brojac + 1
                     Loop
                     '-------------------------------------provera decimalnog separatora radi lakseg sabiranja u spreadsheet-u u slucaju da korisnik koristi zarez umesto tacke
-                    Dim test_test As Double
+                    Dim separator As Double
                     ' The current culture formats 0.6 as "0.6" or "0,6", so the second character
                     ' is the system's decimal separator. Mid is 1-based.
-                    test_test = 0.6
+                    separator = 0.6
                     ' Every stored string is rewritten to that separator so that CDbl, which
                     ' parses with the current culture, reads it correctly. For example, a stored
                     ' "1.5" becomes "1,5" under a comma culture and parses as 1.5. Any other
                     ' character in a value is replaced too.
-                    If Mid(test_test.ToString, 2, 1) = "." Then
+                    If Mid(separator.ToString, 2, 1) = "." Then
                         status1 = status1.Replace(",", ".")
                         status2 = status2.Replace(",", ".")
                         status3 = status3.Replace(",", ".")
@@ -245,7 +242,7 @@ Partial Friend Module Module1_n
 
                     End If
 
-                    If Mid(test_test.ToString, 2, 1) = "," Then
+                    If Mid(separator.ToString, 2, 1) = "," Then
                         status1 = status1.Replace(".", ",")
                         status2 = status2.Replace(".", ",")
                         status3 = status3.Replace(".", ",")

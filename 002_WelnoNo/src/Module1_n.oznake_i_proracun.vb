@@ -306,8 +306,8 @@ Partial Module Module1_n
     ''' Reads a number stored with either decimal separator, as ISPIS_PODATKA_PRORACUNA does.
     ''' </summary>
     Function u_broj(ByVal tekst As String) As Double
-        Dim jez As Double = 0.6
-        If Mid(jez.ToString, 2, 1) = "." Then Return CDbl(tekst.Replace(",", "."))
+        Dim separator As Double = 0.6
+        If Mid(separator.ToString, 2, 1) = "." Then Return CDbl(tekst.Replace(",", "."))
         Return CDbl(tekst.Replace(".", ","))
     End Function
 

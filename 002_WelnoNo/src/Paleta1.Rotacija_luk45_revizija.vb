@@ -364,7 +364,7 @@ Partial Public Class Paleta1
         If mypalleteWD.CheckBox2.Checked = True Then
             ' The vertical mode draws the plan preview at a fixed 270 with no offset, the same
             ' angle Button47 uses for V1 variant 1.
-            rotacija_PICTUREBOX1(mypalleteWD.ImageList1.Images(0), CInt(270))
+            rotacija_PICTUREBOX1(mypalleteWD.ImageList1.Images(0), 270)
 
             mypalleteWD.PictureBox2.Visible = True
             IME_OBJEKTA_3D_2 = "V1_Luk_451"
@@ -462,7 +462,7 @@ Partial Public Class Paleta1
         ISPUNI_LISTVIEW_SA_PROFILIMA("LUK")
 
         If mypalleteWD.CheckBox2.Checked = True Then
-            rotacija_PICTUREBOX1(mypalleteWD.ImageList1.Images(0), CInt(270))
+            rotacija_PICTUREBOX1(mypalleteWD.ImageList1.Images(0), 270)
 
             mypalleteWD.PictureBox2.Visible = True
             IME_OBJEKTA_3D_2 = "V1_Revizija"

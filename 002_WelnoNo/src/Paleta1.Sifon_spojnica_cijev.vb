@@ -267,13 +267,13 @@ Partial Public Class Paleta1
 
         Dim docCAD = Core.Application.DocumentManager.MdiActiveDocument
         Dim dbCAD = docCAD.Database
-        Dim getEntOptions As Editor = docCAD.Editor
+        Dim ed As Editor = docCAD.Editor
         Dim EntOpts As PromptEntityOptions = New PromptEntityOptions(vbLf & "Oznacite liniju:")
         EntOpts.SetRejectMessage("Morate oznaciti liniju:" & vbCrLf)
         EntOpts.AddAllowedClass(GetType(Autodesk.AutoCAD.DatabaseServices.Line), True)
         ' The result is held as Object, so Status and ObjectId are resolved late-bound at run
         ' time.
-        Dim GetRes As Object = getEntOptions.GetEntity(EntOpts)
+        Dim GetRes As Object = ed.GetEntity(EntOpts)
 
         Dim obj = GetRes.status
 
