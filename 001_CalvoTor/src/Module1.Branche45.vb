@@ -396,9 +396,9 @@ Partial Public Module Module1
             Else
                 ' The definition already exists, so only a new reference is created. Its geometry
                 ' is whatever was stored when the definition was first built.
-                Dim bref As String = "ISSOb45_REAL" & imeLejera & sdn
-                Dim blref As ObjectId = bt.Item(bref)
-                Dim blockRef As New BlockReference(tocka1, blref)
+                Dim blockName As String = "ISSOb45_REAL" & imeLejera & sdn
+                Dim blockId As ObjectId = bt.Item(blockName)
+                Dim blockRef As New BlockReference(tocka1, blockId)
 
                 identifikator = 0
                 blockRef.Rotation = dbRot

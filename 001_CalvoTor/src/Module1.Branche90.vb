@@ -382,8 +382,8 @@ Partial Public Module Module1
 
                 br.Rotation = dbRot
 
-                Dim br1 As New insertBlock(br)
-                doc.Editor.Drag(br1)
+                Dim jig As New insertBlock(br)
+                doc.Editor.Drag(jig)
 
                 If identifikator = 1 Then
 
@@ -501,10 +501,10 @@ Partial Public Module Module1
 
                 br.Rotation = dbRot
 
-                Dim br1 As New insertBlock(br)
+                Dim jig As New insertBlock(br)
                 ' Same placement and xdata as in the branch above, but reusing the existing
                 ' definition, so a cancelled drag leaves the drawing unchanged.
-                doc.Editor.Drag(br1)
+                doc.Editor.Drag(jig)
 
                 If identifikator = 1 Then
 

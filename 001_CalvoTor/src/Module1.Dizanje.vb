@@ -58,7 +58,7 @@ Partial Public Module Module1
                 ' There is one block definition per layer and size combination. The same name is
                 ' rebuilt in the Else branch and must match this one exactly.
                 acBlkTblRec.Name = "ISSOdiz_REAL" + imeLejera + "_" + strOznakaDN
-                ' Kreiranje linijh (LineObject) i upisivanje u objekt BlockTableRecord 
+                ' Kreiranje linijh (Line) i upisivanje u objekt BlockTableRecord 
                 ' promjenjiva acBlkTblRec na dizalici 1.6*sirinaDN
                 Dim acCirc1 As New Circle()
                 acCirc1.SetDatabaseDefaults(acCurDb)

@@ -561,27 +561,27 @@ Partial Public Module Module1
                     ' Tip_kan, Mat_kan and Pro_kan, and 11 to 15 fixed tags. Reordering or
                     ' inserting entries shifts every later index. The array is sized 16 (indices 0
                     ' to 15), so a new entry also needs a larger bound.
-                    Dim Type() As TypedValue = New TypedValue(15) {}
-                    Type.SetValue(New TypedValue(1001, "ISSObjekt"), 0)
+                    Dim xdataValues() As TypedValue = New TypedValue(15) {}
+                    xdataValues.SetValue(New TypedValue(1001, "ISSObjekt"), 0)
                     ' Double.ToString follows the current culture, so the decimal separator
                     ' depends on machine settings (for example "6,4375" under a comma locale). The
                     ' ";" keeps the two numbers separable either way.
-                    Type.SetValue(New TypedValue(1000, data1.ToString + ";" + data2.ToString), 1)
-                    Type.SetValue(New TypedValue(1000, data5.ToString + ";" + data6.ToString), 2)
-                    Type.SetValue(New TypedValue(1000, "0" + ";" + "0"), 3)
-                    Type.SetValue(New TypedValue(1000, data3.ToString + ";" + data4.ToString), 4)
-                    Type.SetValue(New TypedValue(1000, "0" + ";" + "0"), 5)
-                    Type.SetValue(New TypedValue(1000, data5.ToString + ";" + data6.ToString), 6)
-                    Type.SetValue(New TypedValue(1000, "DN " + dn90), 7)
-                    Type.SetValue(New TypedValue(1000, Tip_kan), 8)
-                    Type.SetValue(New TypedValue(1000, Mat_kan), 9)
-                    Type.SetValue(New TypedValue(1000, Pro_kan), 10)
-                    Type.SetValue(New TypedValue(1000, "DR90"), 11)
-                    Type.SetValue(New TypedValue(1000, "ISSOdb90_"), 12)
-                    Type.SetValue(New TypedValue(1000, "0"), 13)
-                    Type.SetValue(New TypedValue(1000, "IssObjekt"), 14)
-                    Type.SetValue(New TypedValue(1000, "IssObjekt"), 15)
-                    Dim RB As ResultBuffer = New ResultBuffer(Type)
+                    xdataValues.SetValue(New TypedValue(1000, data1.ToString + ";" + data2.ToString), 1)
+                    xdataValues.SetValue(New TypedValue(1000, data5.ToString + ";" + data6.ToString), 2)
+                    xdataValues.SetValue(New TypedValue(1000, "0" + ";" + "0"), 3)
+                    xdataValues.SetValue(New TypedValue(1000, data3.ToString + ";" + data4.ToString), 4)
+                    xdataValues.SetValue(New TypedValue(1000, "0" + ";" + "0"), 5)
+                    xdataValues.SetValue(New TypedValue(1000, data5.ToString + ";" + data6.ToString), 6)
+                    xdataValues.SetValue(New TypedValue(1000, "DN " + dn90), 7)
+                    xdataValues.SetValue(New TypedValue(1000, Tip_kan), 8)
+                    xdataValues.SetValue(New TypedValue(1000, Mat_kan), 9)
+                    xdataValues.SetValue(New TypedValue(1000, Pro_kan), 10)
+                    xdataValues.SetValue(New TypedValue(1000, "DR90"), 11)
+                    xdataValues.SetValue(New TypedValue(1000, "ISSOdb90_"), 12)
+                    xdataValues.SetValue(New TypedValue(1000, "0"), 13)
+                    xdataValues.SetValue(New TypedValue(1000, "IssObjekt"), 14)
+                    xdataValues.SetValue(New TypedValue(1000, "IssObjekt"), 15)
+                    Dim RB As ResultBuffer = New ResultBuffer(xdataValues)
 
                     acBlkRef.XData = RB
                     ' Z is forced to 0, so the fitting lies in the XY plane whatever elevation the
@@ -670,24 +670,24 @@ Partial Public Module Module1
                     Dim data4 As Double = (2.4 * decDNveciJD * kf1) + (0.4 * decDNveciJD)
                     Dim data5 As Double = (1.6 * decDNveciJD) + ((4.4 * decDNmanjiJD) * kf2) + (0.4 * decDNmanjiJD)
                     Dim data6 As Double = (2.4 * decDNmanjiJD * kf2) + (0.4 * decDNmanjiJD)
-                    Dim Type() As TypedValue = New TypedValue(15) {}
-                    Type.SetValue(New TypedValue(1001, "ISSObjekt"), 0)
-                    Type.SetValue(New TypedValue(1000, data1.ToString + ";" + data2.ToString), 1)
-                    Type.SetValue(New TypedValue(1000, data5.ToString + ";" + data6.ToString), 2)
-                    Type.SetValue(New TypedValue(1000, "0" + ";" + "0"), 3)
-                    Type.SetValue(New TypedValue(1000, data3.ToString + ";" + data4.ToString), 4)
-                    Type.SetValue(New TypedValue(1000, "0" + ";" + "0"), 5)
-                    Type.SetValue(New TypedValue(1000, data5.ToString + ";" + data6.ToString), 6)
-                    Type.SetValue(New TypedValue(1000, "DN " + dn90), 7)
-                    Type.SetValue(New TypedValue(1000, Tip_kan), 8)
-                    Type.SetValue(New TypedValue(1000, Mat_kan), 9)
-                    Type.SetValue(New TypedValue(1000, Pro_kan), 10)
-                    Type.SetValue(New TypedValue(1000, "DR90"), 11)
-                    Type.SetValue(New TypedValue(1000, "ISSOdb90_"), 12)
-                    Type.SetValue(New TypedValue(1000, "0"), 13)
-                    Type.SetValue(New TypedValue(1000, "IssObjekt"), 14)
-                    Type.SetValue(New TypedValue(1000, "IssObjekt"), 15)
-                    Dim RB As ResultBuffer = New ResultBuffer(Type)
+                    Dim xdataValues() As TypedValue = New TypedValue(15) {}
+                    xdataValues.SetValue(New TypedValue(1001, "ISSObjekt"), 0)
+                    xdataValues.SetValue(New TypedValue(1000, data1.ToString + ";" + data2.ToString), 1)
+                    xdataValues.SetValue(New TypedValue(1000, data5.ToString + ";" + data6.ToString), 2)
+                    xdataValues.SetValue(New TypedValue(1000, "0" + ";" + "0"), 3)
+                    xdataValues.SetValue(New TypedValue(1000, data3.ToString + ";" + data4.ToString), 4)
+                    xdataValues.SetValue(New TypedValue(1000, "0" + ";" + "0"), 5)
+                    xdataValues.SetValue(New TypedValue(1000, data5.ToString + ";" + data6.ToString), 6)
+                    xdataValues.SetValue(New TypedValue(1000, "DN " + dn90), 7)
+                    xdataValues.SetValue(New TypedValue(1000, Tip_kan), 8)
+                    xdataValues.SetValue(New TypedValue(1000, Mat_kan), 9)
+                    xdataValues.SetValue(New TypedValue(1000, Pro_kan), 10)
+                    xdataValues.SetValue(New TypedValue(1000, "DR90"), 11)
+                    xdataValues.SetValue(New TypedValue(1000, "ISSOdb90_"), 12)
+                    xdataValues.SetValue(New TypedValue(1000, "0"), 13)
+                    xdataValues.SetValue(New TypedValue(1000, "IssObjekt"), 14)
+                    xdataValues.SetValue(New TypedValue(1000, "IssObjekt"), 15)
+                    Dim RB As ResultBuffer = New ResultBuffer(xdataValues)
 
                     acBlkRef.XData = RB
                     acBlkRef.Position = New Point3d(acBlkRef.Position.X, acBlkRef.Position.Y, 0)

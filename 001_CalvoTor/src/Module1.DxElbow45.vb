@@ -280,8 +280,8 @@ Partial Public Module Module1
 
             Else
                 ' The definition already exists, so only the drag and commit steps run.
-                Dim btr2 As String = "ISSOdxe45_REAL" & imeLejera & "_" & dn
-                Dim blockId As ObjectId = bt.Item(btr2)
+                Dim blockName As String = "ISSOdxe45_REAL" & imeLejera & "_" & dn
+                Dim blockId As ObjectId = bt.Item(blockName)
                 Dim br As BlockReference = New BlockReference(tocka0, blockId)
                 identifikator = 0
                 br.Rotation = dbRot

@@ -174,11 +174,10 @@ Partial Public Module Module1
                 btr.Explodable = False
                 bt.Add(btr)
                 tran.AddNewlyCreatedDBObject(btr, True)
-                Dim insPt1 As Point3d = insPt
                 Dim btrid1 As ObjectId
 
                 btrid1 = bt(btr.Name)
-                Dim br As BlockReference = New BlockReference(insPt1, btrid1)
+                Dim br As BlockReference = New BlockReference(insPt, btrid1)
 
                 ' Reset before every drag, because only a value of 1 afterwards lets the reference
                 ' be stored. If it is not 1, the Using block disposes the transaction uncommitted.
@@ -279,8 +278,7 @@ Partial Public Module Module1
                 Dim strBlockName As String
                 strBlockName = "ISSOe45_REAL" & imeLejera & "_" & strDN2
                 Dim btrid As ObjectId = bt(strBlockName)
-                Dim insPt1 As Point3d = insPt
-                Dim br As BlockReference = New BlockReference(insPt1, btrid)
+                Dim br As BlockReference = New BlockReference(insPt, btrid)
                 ' Same rule as above: without a 1 after the drag, nothing in this transaction is
                 ' committed.
                 identifikator = 0

@@ -34,8 +34,8 @@ Partial Public Module Module1
             If Not bt.Has("ISSOe90_REAL" & imeLejera & "_" & _SelDN) Then
                 ' The table was opened for read, and bt.Add below needs write access.
                 bt.UpgradeOpen()
-                Dim btrForMeasurement As BlockTableRecord = New BlockTableRecord()
-                btrForMeasurement.Name = "ISSOe90_REAL" & imeLejera & "_" & _SelDN
+                Dim blockDef As BlockTableRecord = New BlockTableRecord()
+                blockDef.Name = "ISSOe90_REAL" & imeLejera & "_" & _SelDN
                 Dim ll As Line
                 ' The angles are radians: 1.57079633 = π/2, 3.14159265 = π, 4.71238898 = 3π/2,
                 ' 2.35619449 = 3π/4, 3.92699082 = 5π/4, 5.49778714 = 7π/4. The pipe is
@@ -52,10 +52,10 @@ Partial Public Module Module1
                 ' The outer arc (r 132) ends at G = (-116,16) and Z = (16,-116).
                 Dim arcK As Arc = New Autodesk.AutoCAD.DatabaseServices.Arc(FPoint, (2 * decRad) * kf, 0, 1.57079633)
                 arcK.SetDatabaseDefaults(db)
-                btrForMeasurement.AppendEntity(arcK)
+                blockDef.AppendEntity(arcK)
                 Dim arcL As Arc = New Autodesk.AutoCAD.DatabaseServices.Arc(FPoint, ((2 * decRad) * kf + 3.2 * sirinaDN), 0, 1.57079633)
                 arcL.SetDatabaseDefaults(db)
-                btrForMeasurement.AppendEntity(arcL)
+                blockDef.AppendEntity(arcL)
                 Dim GPoint As Point3d = PolarPoint(EPoint, 1.57079633, 3.2 * sirinaDN)
                 ' At the E–G end, H and N stand 0.7·sirinaDN beyond each wall. They form a band
                 ' 0.4·decRad·kf long, which steps back in by 0.3·sirinaDN. A 2·decRad·kf run
@@ -76,43 +76,43 @@ Partial Public Module Module1
                 ll = New Line(HPoint, NPoint)
                 ll.SetDatabaseDefaults(db)
                 ll.ColorIndex = 50
-                btrForMeasurement.AppendEntity(ll)
+                blockDef.AppendEntity(ll)
                 ll = New Line(HPoint, IPoint)
                 ll.SetDatabaseDefaults(db)
                 ll.ColorIndex = 50
-                btrForMeasurement.AppendEntity(ll)
+                blockDef.AppendEntity(ll)
                 ll = New Line(NPoint, OPoint)
                 ll.SetDatabaseDefaults(db)
                 ll.ColorIndex = 50
-                btrForMeasurement.AppendEntity(ll)
+                blockDef.AppendEntity(ll)
                 ll = New Line(OPoint, IPoint)
                 ll.SetDatabaseDefaults(db)
                 ll.ColorIndex = 50
-                btrForMeasurement.AppendEntity(ll)
+                blockDef.AppendEntity(ll)
                 ll = New Line(JPoint, KPoint)
                 ll.SetDatabaseDefaults(db)
                 ll.ColorIndex = 50
-                btrForMeasurement.AppendEntity(ll)
+                blockDef.AppendEntity(ll)
                 ll = New Line(PPoint, RPoint)
                 ll.SetDatabaseDefaults(db)
                 ll.ColorIndex = 50
-                btrForMeasurement.AppendEntity(ll)
+                blockDef.AppendEntity(ll)
                 ll = New Line(KPoint, RPoint)
                 ll.SetDatabaseDefaults(db)
                 ll.ColorIndex = 50
-                btrForMeasurement.AppendEntity(ll)
+                blockDef.AppendEntity(ll)
                 ll = New Line(RPoint, SPoint)
                 ll.SetDatabaseDefaults(db)
                 ll.ColorIndex = 50
-                btrForMeasurement.AppendEntity(ll)
+                blockDef.AppendEntity(ll)
                 ll = New Line(KPoint, LPoint)
                 ll.SetDatabaseDefaults(db)
                 ll.ColorIndex = 50
-                btrForMeasurement.AppendEntity(ll)
+                blockDef.AppendEntity(ll)
                 ll = New Line(LPoint, SPoint)
                 ll.SetDatabaseDefaults(db)
                 ll.ColorIndex = 50
-                btrForMeasurement.AppendEntity(ll)
+                blockDef.AppendEntity(ll)
                 ' The Y–Z end reverses the order. A 0.4·sirinaDN chamfer widens each side first,
                 ' then comes a 2·decRad·kf run, then a 0.3·sirinaDN step and a band 0.4·decRad·kf
                 ' long.
@@ -130,51 +130,51 @@ Partial Public Module Module1
                 ll = New Line(YPoint, ZPoint)
                 ll.SetDatabaseDefaults(db)
                 ll.ColorIndex = 50
-                btrForMeasurement.AppendEntity(ll)
+                blockDef.AppendEntity(ll)
                 ll = New Line(YPoint, ADPoint)
                 ll.SetDatabaseDefaults(db)
                 ll.ColorIndex = 50
-                btrForMeasurement.AppendEntity(ll)
+                blockDef.AppendEntity(ll)
                 ll = New Line(ZPoint, ACPoint)
                 ll.SetDatabaseDefaults(db)
                 ll.ColorIndex = 50
-                btrForMeasurement.AppendEntity(ll)
+                blockDef.AppendEntity(ll)
                 ll = New Line(ADPoint, ACPoint)
                 ll.SetDatabaseDefaults(db)
                 ll.ColorIndex = 50
-                btrForMeasurement.AppendEntity(ll)
+                blockDef.AppendEntity(ll)
                 ll = New Line(ADPoint, AEPoint)
                 ll.SetDatabaseDefaults(db)
                 ll.ColorIndex = 50
-                btrForMeasurement.AppendEntity(ll)
+                blockDef.AppendEntity(ll)
                 ll = New Line(ACPoint, ABPoint)
                 ll.SetDatabaseDefaults(db)
                 ll.ColorIndex = 50
-                btrForMeasurement.AppendEntity(ll)
+                blockDef.AppendEntity(ll)
                 ll = New Line(AGPoint, AFPoint)
                 ll.SetDatabaseDefaults(db)
                 ll.ColorIndex = 50
-                btrForMeasurement.AppendEntity(ll)
+                blockDef.AppendEntity(ll)
                 ll = New Line(AGPoint, AHPoint)
                 ll.SetDatabaseDefaults(db)
                 ll.ColorIndex = 50
-                btrForMeasurement.AppendEntity(ll)
+                blockDef.AppendEntity(ll)
                 ll = New Line(AFPoint, AIPoint)
                 ll.SetDatabaseDefaults(db)
                 ll.ColorIndex = 50
-                btrForMeasurement.AppendEntity(ll)
+                blockDef.AppendEntity(ll)
                 ll = New Line(AHPoint, AIPoint)
                 ll.SetDatabaseDefaults(db)
                 ll.ColorIndex = 50
-                btrForMeasurement.AppendEntity(ll)
+                blockDef.AppendEntity(ll)
                 ' References to this block cannot be exploded in the editor.
-                btrForMeasurement.Explodable = False
-                bt.Add(btrForMeasurement)
-                tr.AddNewlyCreatedDBObject(btrForMeasurement, True)
+                blockDef.Explodable = False
+                bt.Add(blockDef)
+                tr.AddNewlyCreatedDBObject(blockDef, True)
                 ' Deklaracija blok recorda
-                Dim TransformationSymbolblockTableRecordCnt As ObjectId = bt(btrForMeasurement.Name)
+                Dim blockId As ObjectId = bt(blockDef.Name)
                 Dim blockRefCnt As BlockReference
-                blockRefCnt = New BlockReference(pointCnt, TransformationSymbolblockTableRecordCnt)
+                blockRefCnt = New BlockReference(pointCnt, blockId)
                 Dim insertBlockObj As insertBlock
                 ' Reset before the drag so a value left by an earlier call cannot count as a
                 ' placement now; only 1 afterwards adds the reference.
@@ -220,33 +220,33 @@ Partial Public Module Module1
 
                     ' Sixteen slots (0–15), all filled. The entries carry no keys, so their
                     ' meaning rests only on position and the order must be kept.
-                    Dim xDataForARowCnt(15) As TypedValue
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ISSObjekt"), 0)
+                    Dim xdataValues(15) As TypedValue
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ISSObjekt"), 0)
                     ' ToString uses the current culture, so the decimal separator inside
                     ' "length;width" follows the machine settings.
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, duzina.ToString() & ";" & sirina.ToString()), 1)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, duzina.ToString() & ";" & sirina.ToString()), 2)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 3)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 4)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 5)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 6)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, _SelDNRed), 7)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Tip_kan), 8)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Mat_kan), 9)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Pro_kan), 10)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "L90"), 11)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "ISSOe90_"), 12)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0"), 13)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 14) 'sifra1
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 15) 'sifra2
-                    Dim xDataCnt As ResultBuffer = New ResultBuffer(xDataForARowCnt)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, duzina.ToString() & ";" & sirina.ToString()), 1)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, duzina.ToString() & ";" & sirina.ToString()), 2)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 3)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 4)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 5)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 6)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, _SelDNRed), 7)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Tip_kan), 8)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Mat_kan), 9)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Pro_kan), 10)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "L90"), 11)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "ISSOe90_"), 12)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0"), 13)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 14) 'sifra1
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 15) 'sifra2
+                    Dim xDataCnt As ResultBuffer = New ResultBuffer(xdataValues)
                     blockRefCnt.XData = xDataCnt
                     ' Forces elevation to 0 whatever Z the dragged position carries.
                     blockRefCnt.Position = New Point3d(blockRefCnt.Position.X, blockRefCnt.Position.Y, 0)
                     ' Always appended to model space, whichever space is current.
-                    Dim activeBlockTableRecord As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                    activeBlockTableRecord.Origin = pointCnt
-                    activeBlockTableRecord.AppendEntity(blockRefCnt)
+                    Dim modelSpace As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+                    modelSpace.Origin = pointCnt
+                    modelSpace.AppendEntity(blockRefCnt)
                     tr.AddNewlyCreatedDBObject(blockRefCnt, True)
                     regTable.Dispose()
                     tr.Commit()
@@ -258,9 +258,9 @@ Partial Public Module Module1
                 Dim BlockTabeleRecordName As String = "ISSOe90_REAL" & imeLejera & "_" & _SelDN
                 ' The block already exists, so no geometry is drawn here and decRad has no effect
                 ' on its shape.
-                Dim TransformationSymbolblockTableRecordCnt As ObjectId = bt(BlockTabeleRecordName)
+                Dim blockId As ObjectId = bt(BlockTabeleRecordName)
                 Dim blockRefCnt As BlockReference
-                blockRefCnt = New BlockReference(pointCnt, TransformationSymbolblockTableRecordCnt)
+                blockRefCnt = New BlockReference(pointCnt, blockId)
                 Dim insertBlockObj As insertBlock
                 identifikator = 0
                 blockRefCnt.Rotation = dbRot
@@ -294,28 +294,28 @@ Partial Public Module Module1
                     duzina = (4.4 * decRazlika * kf + 2 * sirinaDN)
                     sirina = (2.4 * decRazlika * kf + 0.4 * sirinaDN)
 
-                    Dim xDataForARowCnt(15) As TypedValue
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ISSObjekt"), 0)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, duzina.ToString() & ";" & sirina.ToString()), 1)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, duzina.ToString() & ";" & sirina.ToString()), 2)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 3)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 4)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 5)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 6)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, _SelDNRed), 7)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Tip_kan), 8)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Mat_kan), 9)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Pro_kan), 10)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "L90"), 11)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "ISSOe90_"), 12)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0"), 13)
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 14) 'sifra1
-                    xDataForARowCnt.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 15) 'sifra2
-                    Dim xDataCnt As ResultBuffer = New ResultBuffer(xDataForARowCnt)
+                    Dim xdataValues(15) As TypedValue
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ISSObjekt"), 0)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, duzina.ToString() & ";" & sirina.ToString()), 1)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, duzina.ToString() & ";" & sirina.ToString()), 2)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 3)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 4)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 5)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 6)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, _SelDNRed), 7)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Tip_kan), 8)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Mat_kan), 9)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Pro_kan), 10)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "L90"), 11)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "ISSOe90_"), 12)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0"), 13)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 14) 'sifra1
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 15) 'sifra2
+                    Dim xDataCnt As ResultBuffer = New ResultBuffer(xdataValues)
                     blockRefCnt.XData = xDataCnt
                     blockRefCnt.Position = New Point3d(blockRefCnt.Position.X, blockRefCnt.Position.Y, 0)
-                    Dim activeBlockTableRecord As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                    activeBlockTableRecord.AppendEntity(blockRefCnt)
+                    Dim modelSpace As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+                    modelSpace.AppendEntity(blockRefCnt)
                     tr.AddNewlyCreatedDBObject(blockRefCnt, True)
                     regTable.Dispose()
                     tr.Commit()

@@ -258,8 +258,8 @@ Partial Public Module Module1
                 identifikator = 0
                 ' Setting the rotation before Drag makes the jig start at dbRot.
                 blokRef1.Rotation = dbRot
-                Dim lineJig As insertBlock = New insertBlock(blokRef1)
-                doc.Editor.Drag(lineJig)
+                Dim jig As insertBlock = New insertBlock(blokRef1)
+                doc.Editor.Drag(jig)
 
                 ' If this is not 1, Commit is never reached. The Using block then disposes the
                 ' transaction uncommitted, which rolls back the new definition and the RegApp
@@ -387,8 +387,8 @@ Partial Public Module Module1
                 ' The same acceptance rule applies as in the branch above.
                 identifikator = 0
                 blokRef1.Rotation = dbRot
-                Dim lineJig As insertBlock = New insertBlock(blokRef1)
-                doc.Editor.Drag(lineJig)
+                Dim jig As insertBlock = New insertBlock(blokRef1)
+                doc.Editor.Drag(jig)
 
                 If identifikator = 1 Then
 

@@ -70,7 +70,7 @@ Partial Public Module Module1
         Dim d As String()
 
         d = strdn.Split("/")
-        Dim strDNspojeno As String = d(0).ToString + d(1).ToString
+        Dim strDNspojeno As String = d(0) + d(1)
 
         ' Both coefficients start at zero, so a pair not listed below leaves kf3 and kf4 at 0.
         ' Equal-diameter pairs set only kf4, which leaves kf3 at 0 and puts no offset on the base

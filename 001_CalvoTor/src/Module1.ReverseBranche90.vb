@@ -530,12 +530,12 @@ Partial Public Module Module1
 
             Else
                 ' OVO JE POČETAK LEPLJENJA BLOKA--------------------------
-                Dim bsnLib As String
+                Dim blockName As String
                 ' This is the same name as in the Has check, so the lookup always finds an
                 ' existing definition.
-                bsnLib = "ISSOb901_REAL" & imeLejera & strDN_blok
+                blockName = "ISSOb901_REAL" & imeLejera & strDN_blok
                 Dim blkObjId As ObjectId
-                blkObjId = objBlkTbl(bsnLib)  ' dobijem njen Object Id
+                blkObjId = objBlkTbl(blockName)  ' dobijem njen Object Id
                 Dim blkObjRef As New BlockReference(objPtStart, blkObjId)
 
                 identifikator = 0

@@ -25,18 +25,18 @@ Partial Public Module Module1
         Dim ptIns As New Point3d(0.0, 0.0, 0)
         ' Drops the first three characters, so "DN 110" gives "110" for the block name. If strdn
         ' is shorter than three characters, the length is negative and Mid throws.
-        Dim empty_dnJIG As String = Mid(strdn, 4, Len(strdn) - 3)
+        Dim dnSuffix As String = Mid(strdn, 4, Len(strdn) - 3)
 
         Using myT As Transaction = db.TransactionManager.StartTransaction
             Dim bt As BlockTable = DirectCast(myT.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)
 
             ' One definition per layer name and size. An existing one is reused as stored, so
             ' geometry edits below reach only combinations not yet defined in the drawing.
-            If Not (bt.Has("ISSOe451_REAL" & imeLejera & "_" & empty_dnJIG)) Then
+            If Not (bt.Has("ISSOe451_REAL" & imeLejera & "_" & dnSuffix)) Then
                 bt.UpgradeOpen()
 
                 Dim btRecord As New BlockTableRecord
-                btRecord.Name = "ISSOe451_REAL" & imeLejera & "_" & empty_dnJIG
+                btRecord.Name = "ISSOe451_REAL" & imeLejera & "_" & dnSuffix
 
 
                 ' Angles are radians in steps of pi/4: 1.57079633 is pi/2, 3.14159265 is pi,
@@ -263,24 +263,24 @@ Partial Public Module Module1
                     ' to 6 the computed dimensions, 7 nominal label, 8 pipe type, 9 material, 10
                     ' producer, then fixed tags. Code reading this data by position depends on
                     ' this order.
-                    Dim aPoints(15) As TypedValue
-                    aPoints.SetValue(New TypedValue(1001, sSplit(0)), 0)
-                    aPoints.SetValue(New TypedValue(1000, sSplit(1)), 1)
-                    aPoints.SetValue(New TypedValue(1000, sSplit(2)), 2)
-                    aPoints.SetValue(New TypedValue(1000, sSplit(3)), 3)
-                    aPoints.SetValue(New TypedValue(1000, sSplit(4)), 4)
-                    aPoints.SetValue(New TypedValue(1000, sSplit(5)), 5)
-                    aPoints.SetValue(New TypedValue(1000, sSplit(6)), 6)
-                    aPoints.SetValue(New TypedValue(1000, odabrano_nazivDN), 7)
-                    aPoints.SetValue(New TypedValue(1000, Tip_kan), 8)
-                    aPoints.SetValue(New TypedValue(1000, Mat_kan), 9)
-                    aPoints.SetValue(New TypedValue(1000, Pro_kan), 10)
-                    aPoints.SetValue(New TypedValue(1000, "L45"), 11)
-                    aPoints.SetValue(New TypedValue(1000, "ISSOe451_"), 12)
-                    aPoints.SetValue(New TypedValue(1000, "0"), 13)
-                    aPoints.SetValue(New TypedValue(1000, "IssObjekt"), 14)
-                    aPoints.SetValue(New TypedValue(1000, "IssObjekt"), 15)
-                    Dim collection As New ResultBuffer(aPoints)
+                    Dim xdataValues(15) As TypedValue
+                    xdataValues.SetValue(New TypedValue(1001, sSplit(0)), 0)
+                    xdataValues.SetValue(New TypedValue(1000, sSplit(1)), 1)
+                    xdataValues.SetValue(New TypedValue(1000, sSplit(2)), 2)
+                    xdataValues.SetValue(New TypedValue(1000, sSplit(3)), 3)
+                    xdataValues.SetValue(New TypedValue(1000, sSplit(4)), 4)
+                    xdataValues.SetValue(New TypedValue(1000, sSplit(5)), 5)
+                    xdataValues.SetValue(New TypedValue(1000, sSplit(6)), 6)
+                    xdataValues.SetValue(New TypedValue(1000, odabrano_nazivDN), 7)
+                    xdataValues.SetValue(New TypedValue(1000, Tip_kan), 8)
+                    xdataValues.SetValue(New TypedValue(1000, Mat_kan), 9)
+                    xdataValues.SetValue(New TypedValue(1000, Pro_kan), 10)
+                    xdataValues.SetValue(New TypedValue(1000, "L45"), 11)
+                    xdataValues.SetValue(New TypedValue(1000, "ISSOe451_"), 12)
+                    xdataValues.SetValue(New TypedValue(1000, "0"), 13)
+                    xdataValues.SetValue(New TypedValue(1000, "IssObjekt"), 14)
+                    xdataValues.SetValue(New TypedValue(1000, "IssObjekt"), 15)
+                    Dim collection As New ResultBuffer(xdataValues)
                     bkRef2.XData = collection
 
                     ' Forces Z to 0 so the placed fitting lies in the XY plane whatever elevation
@@ -305,14 +305,14 @@ Partial Public Module Module1
             Else
 
                 ' The existing definition is reused; no geometry is drawn in this branch.
-                Dim btrdnname As String = "ISSOe451_REAL" & imeLejera & "_" & empty_dnJIG
-                Dim acObjIdRadhole As ObjectId = bt(btrdnname)
-                Dim bkRefId As New BlockReference(ptIns, acObjIdRadhole)
+                Dim btrdnname As String = "ISSOe451_REAL" & imeLejera & "_" & dnSuffix
+                Dim blockId As ObjectId = bt(btrdnname)
+                Dim bkRef As New BlockReference(ptIns, blockId)
                 identifikator = 0
-                bkRefId.Rotation = dbRot
+                bkRef.Rotation = dbRot
 
 
-                Dim dinBlocku As New insertBlock(bkRefId)
+                Dim dinBlocku As New insertBlock(bkRef)
                 doc.Editor.Drag(dinBlocku)
                 If identifikator = 1 Then
                     Dim rat As RegAppTable = DirectCast(myT.GetObject(db.RegAppTableId, OpenMode.ForRead), RegAppTable)
@@ -362,31 +362,31 @@ Partial Public Module Module1
 
                     Dim sSplit() As String = result.Split("/"c)
 
-                    Dim aPoints(15) As TypedValue
-                    aPoints.SetValue(New TypedValue(1001, sSplit(0)), 0)
-                    aPoints.SetValue(New TypedValue(1000, sSplit(1)), 1)
-                    aPoints.SetValue(New TypedValue(1000, sSplit(2)), 2)
-                    aPoints.SetValue(New TypedValue(1000, sSplit(3)), 3)
-                    aPoints.SetValue(New TypedValue(1000, sSplit(4)), 4)
-                    aPoints.SetValue(New TypedValue(1000, sSplit(5)), 5)
-                    aPoints.SetValue(New TypedValue(1000, sSplit(6)), 6)
-                    aPoints.SetValue(New TypedValue(1000, odabrano_nazivDN), 7)
-                    aPoints.SetValue(New TypedValue(1000, Tip_kan), 8)
-                    aPoints.SetValue(New TypedValue(1000, Mat_kan), 9)
-                    aPoints.SetValue(New TypedValue(1000, Pro_kan), 10)
-                    aPoints.SetValue(New TypedValue(1000, "L45"), 11)
-                    aPoints.SetValue(New TypedValue(1000, "ISSOe451_"), 12)
-                    aPoints.SetValue(New TypedValue(1000, "0"), 13)
-                    aPoints.SetValue(New TypedValue(1000, "IssObjekt"), 14)
-                    aPoints.SetValue(New TypedValue(1000, "IssObjekt"), 15)
-                    Dim collection As New ResultBuffer(aPoints)
-                    bkRefId.XData = collection
+                    Dim xdataValues(15) As TypedValue
+                    xdataValues.SetValue(New TypedValue(1001, sSplit(0)), 0)
+                    xdataValues.SetValue(New TypedValue(1000, sSplit(1)), 1)
+                    xdataValues.SetValue(New TypedValue(1000, sSplit(2)), 2)
+                    xdataValues.SetValue(New TypedValue(1000, sSplit(3)), 3)
+                    xdataValues.SetValue(New TypedValue(1000, sSplit(4)), 4)
+                    xdataValues.SetValue(New TypedValue(1000, sSplit(5)), 5)
+                    xdataValues.SetValue(New TypedValue(1000, sSplit(6)), 6)
+                    xdataValues.SetValue(New TypedValue(1000, odabrano_nazivDN), 7)
+                    xdataValues.SetValue(New TypedValue(1000, Tip_kan), 8)
+                    xdataValues.SetValue(New TypedValue(1000, Mat_kan), 9)
+                    xdataValues.SetValue(New TypedValue(1000, Pro_kan), 10)
+                    xdataValues.SetValue(New TypedValue(1000, "L45"), 11)
+                    xdataValues.SetValue(New TypedValue(1000, "ISSOe451_"), 12)
+                    xdataValues.SetValue(New TypedValue(1000, "0"), 13)
+                    xdataValues.SetValue(New TypedValue(1000, "IssObjekt"), 14)
+                    xdataValues.SetValue(New TypedValue(1000, "IssObjekt"), 15)
+                    Dim collection As New ResultBuffer(xdataValues)
+                    bkRef.XData = collection
 
-                    bkRefId.Position = New Point3d(bkRefId.Position.X, bkRefId.Position.Y, 0)
+                    bkRef.Position = New Point3d(bkRef.Position.X, bkRef.Position.Y, 0)
                     Dim btr As BlockTableRecord = DirectCast(myT.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord)
 
-                    btr.AppendEntity(bkRefId)
-                    myT.AddNewlyCreatedDBObject(bkRefId, True)
+                    btr.AppendEntity(bkRef)
+                    myT.AddNewlyCreatedDBObject(bkRef, True)
                     rat.Dispose()
                     myT.Commit()
                     myT.Dispose()

@@ -380,29 +380,29 @@ Partial Public Module Module1
                     ' Element 0 must be the 1001 application name, and every later element is a
                     ' 1000 string. Readers of this XData depend on the index of each field, so
                     ' keep the order fixed.
-                    Dim typedArraySeffix(0 To 15) As TypedValue
-                    typedArraySeffix.SetValue(New TypedValue(1001, "ISSObjekt"), 0)
+                    Dim xdataValues(0 To 15) As TypedValue
+                    xdataValues.SetValue(New TypedValue(1001, "ISSObjekt"), 0)
                     ' ToString uses the current culture, so the decimal separator can be a comma.
                     ' The ";" keeps the two numbers apart either way.
-                    typedArraySeffix.SetValue(New TypedValue(1000, ISSt1.ToString & ";" & ISSt1_.ToString), 1)
-                    typedArraySeffix.SetValue(New TypedValue(1000, "0;0"), 2)
-                    typedArraySeffix.SetValue(New TypedValue(1000, "0;0"), 3)
-                    typedArraySeffix.SetValue(New TypedValue(1000, ISSt2.ToString & ";" & ISSt2_.ToString), 4)
-                    typedArraySeffix.SetValue(New TypedValue(1000, "0;0"), 5)
-                    typedArraySeffix.SetValue(New TypedValue(1000, "0;0"), 6)
-                    typedArraySeffix.SetValue(New TypedValue(1000, "DN " & strDN6), 7)
-                    typedArraySeffix.SetValue(New TypedValue(1000, Tip_kan), 8)
-                    typedArraySeffix.SetValue(New TypedValue(1000, Mat_kan), 9)
-                    typedArraySeffix.SetValue(New TypedValue(1000, Pro_kan), 10)
-                    typedArraySeffix.SetValue(New TypedValue(1000, "R90"), 11)
-                    typedArraySeffix.SetValue(New TypedValue(1000, "ISSOb902_"), 12)
-                    typedArraySeffix.SetValue(New TypedValue(1000, "0"), 13)
-                    typedArraySeffix.SetValue(New TypedValue(1000, "IssObjekt"), 14)
-                    typedArraySeffix.SetValue(New TypedValue(1000, "IssObjekt"), 15)
+                    xdataValues.SetValue(New TypedValue(1000, ISSt1.ToString & ";" & ISSt1_.ToString), 1)
+                    xdataValues.SetValue(New TypedValue(1000, "0;0"), 2)
+                    xdataValues.SetValue(New TypedValue(1000, "0;0"), 3)
+                    xdataValues.SetValue(New TypedValue(1000, ISSt2.ToString & ";" & ISSt2_.ToString), 4)
+                    xdataValues.SetValue(New TypedValue(1000, "0;0"), 5)
+                    xdataValues.SetValue(New TypedValue(1000, "0;0"), 6)
+                    xdataValues.SetValue(New TypedValue(1000, "DN " & strDN6), 7)
+                    xdataValues.SetValue(New TypedValue(1000, Tip_kan), 8)
+                    xdataValues.SetValue(New TypedValue(1000, Mat_kan), 9)
+                    xdataValues.SetValue(New TypedValue(1000, Pro_kan), 10)
+                    xdataValues.SetValue(New TypedValue(1000, "R90"), 11)
+                    xdataValues.SetValue(New TypedValue(1000, "ISSOb902_"), 12)
+                    xdataValues.SetValue(New TypedValue(1000, "0"), 13)
+                    xdataValues.SetValue(New TypedValue(1000, "IssObjekt"), 14)
+                    xdataValues.SetValue(New TypedValue(1000, "IssObjekt"), 15)
 
-                    Dim resbufSeffix As Autodesk.AutoCAD.DatabaseServices.ResultBuffer = New ResultBuffer(typedArraySeffix)
+                    Dim xdataBuffer As Autodesk.AutoCAD.DatabaseServices.ResultBuffer = New ResultBuffer(xdataValues)
 
-                    blkRef.XData = resbufSeffix
+                    blkRef.XData = xdataBuffer
                     ' Z is forced to 0, so the fitting lies in the XY plane whatever elevation the
                     ' picked point had.
                     blkRef.Position = New Point3d(blkRef.Position.X, blkRef.Position.Y, 0)
@@ -526,27 +526,27 @@ Partial Public Module Module1
                     Dim ISSt2 As Double = 4.4 * moduo * kf1 + 2.3 * moduo_manji + 0.4 * moduo
                     Dim ISSt2_ As Double = 2.4 * moduo * kf1 + 0.4 * moduo
 
-                    Dim typedArraySeffix(0 To 15) As TypedValue
-                    typedArraySeffix.SetValue(New TypedValue(1001, "ISSObjekt"), 0)
-                    typedArraySeffix.SetValue(New TypedValue(1000, ISSt1.ToString & ";" & ISSt1_.ToString), 1)
-                    typedArraySeffix.SetValue(New TypedValue(1000, "0;0"), 2)
-                    typedArraySeffix.SetValue(New TypedValue(1000, "0;0"), 3)
-                    typedArraySeffix.SetValue(New TypedValue(1000, ISSt2.ToString & ";" & ISSt2_.ToString), 4)
-                    typedArraySeffix.SetValue(New TypedValue(1000, "0;0"), 5)
-                    typedArraySeffix.SetValue(New TypedValue(1000, "0;0"), 6)
-                    typedArraySeffix.SetValue(New TypedValue(1000, "DN " & strDN6), 7)
-                    typedArraySeffix.SetValue(New TypedValue(1000, Tip_kan), 8)
-                    typedArraySeffix.SetValue(New TypedValue(1000, Mat_kan), 9)
-                    typedArraySeffix.SetValue(New TypedValue(1000, Pro_kan), 10)
-                    typedArraySeffix.SetValue(New TypedValue(1000, "R90"), 11)
-                    typedArraySeffix.SetValue(New TypedValue(1000, "ISSOb902_"), 12)
-                    typedArraySeffix.SetValue(New TypedValue(1000, "0"), 13)
-                    typedArraySeffix.SetValue(New TypedValue(1000, "IssObjekt"), 14)
-                    typedArraySeffix.SetValue(New TypedValue(1000, "IssObjekt"), 15)
+                    Dim xdataValues(0 To 15) As TypedValue
+                    xdataValues.SetValue(New TypedValue(1001, "ISSObjekt"), 0)
+                    xdataValues.SetValue(New TypedValue(1000, ISSt1.ToString & ";" & ISSt1_.ToString), 1)
+                    xdataValues.SetValue(New TypedValue(1000, "0;0"), 2)
+                    xdataValues.SetValue(New TypedValue(1000, "0;0"), 3)
+                    xdataValues.SetValue(New TypedValue(1000, ISSt2.ToString & ";" & ISSt2_.ToString), 4)
+                    xdataValues.SetValue(New TypedValue(1000, "0;0"), 5)
+                    xdataValues.SetValue(New TypedValue(1000, "0;0"), 6)
+                    xdataValues.SetValue(New TypedValue(1000, "DN " & strDN6), 7)
+                    xdataValues.SetValue(New TypedValue(1000, Tip_kan), 8)
+                    xdataValues.SetValue(New TypedValue(1000, Mat_kan), 9)
+                    xdataValues.SetValue(New TypedValue(1000, Pro_kan), 10)
+                    xdataValues.SetValue(New TypedValue(1000, "R90"), 11)
+                    xdataValues.SetValue(New TypedValue(1000, "ISSOb902_"), 12)
+                    xdataValues.SetValue(New TypedValue(1000, "0"), 13)
+                    xdataValues.SetValue(New TypedValue(1000, "IssObjekt"), 14)
+                    xdataValues.SetValue(New TypedValue(1000, "IssObjekt"), 15)
 
-                    Dim resbufSeffix As Autodesk.AutoCAD.DatabaseServices.ResultBuffer = New ResultBuffer(typedArraySeffix)
+                    Dim xdataBuffer As Autodesk.AutoCAD.DatabaseServices.ResultBuffer = New ResultBuffer(xdataValues)
 
-                    blkRef.XData = resbufSeffix
+                    blkRef.XData = xdataBuffer
 
                     blkRef.Position = New Point3d(blkRef.Position.X, blkRef.Position.Y, 0)
 

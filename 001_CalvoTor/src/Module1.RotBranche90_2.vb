@@ -19,10 +19,10 @@ Partial Public Module Module1
     ''' offsets and for the block rotation.
     ''' </summary>
     Public Sub RotBranche90_2(ByVal strdn As String, ByVal decDNveci As Integer, ByVal decDNmanji As Integer, ByVal dbRot As Double, ByVal strTocka As String, ByVal imeLejera As String)
-        Dim aw As Document
-        Dim ab As Database
-        aw = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-        ab = aw.Database
+        Dim doc As Document
+        Dim db As Database
+        doc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        db = doc.Database
         Dim DT As String
         Dim sat As String
         Dim minut As String
@@ -41,7 +41,7 @@ Partial Public Module Module1
         Dim PPR As PromptPointResult
         Dim ppo As New PromptPointOptions("")
         ppo.Message = vbLf & "Enter insertion point of the object: "
-        PPR = aw.Editor.GetPoint(ppo)
+        PPR = doc.Editor.GetPoint(ppo)
         Dim pr As Point3d
         pr = PPR.Value
 
@@ -72,30 +72,30 @@ Partial Public Module Module1
         If strTocka = "M" Then ptt = ptlevo
         If strTocka = "G" Then ptt = ptdesno
         Dim pp As New Point3d(0, 0, 0)
-        Using trans As Transaction = ab.TransactionManager.StartTransaction
-            Dim lt As BlockTable
-            lt = trans.GetObject(ab.BlockTableId, OpenMode.ForRead)
+        Using trans As Transaction = db.TransactionManager.StartTransaction
+            Dim bt As BlockTable
+            bt = trans.GetObject(db.BlockTableId, OpenMode.ForRead)
             ' The name joins the layer with both sizes, and Str puts a leading space before a
             ' non-negative number, so layer "P" with sizes 4 and 2 gives "ISSOb903_REALP 4 2".
             ' Each layer and size pair is defined once, and every later call reuses that
             ' definition.
-            If Not lt.Has("ISSOb903_REAL" & imeLejera & Str(decDNveci) & Str(decDNmanji)) Then
-                lt.UpgradeOpen()
-                Dim ltr As BlockTableRecord
-                ltr = New BlockTableRecord
-                ltr.Name = "ISSOb903_REAL" & imeLejera & Str(decDNveci) & Str(decDNmanji)
+            If Not bt.Has("ISSOb903_REAL" & imeLejera & Str(decDNveci) & Str(decDNmanji)) Then
+                bt.UpgradeOpen()
+                Dim btr As BlockTableRecord
+                btr = New BlockTableRecord
+                btr.Name = "ISSOb903_REAL" & imeLejera & Str(decDNveci) & Str(decDNmanji)
                 Dim acCrc As Circle
                 acCrc = New Circle
-                acCrc.SetDatabaseDefaults(ab)
+                acCrc.SetDatabaseDefaults(db)
                 acCrc.Center = pp
                 acCrc.Radius = 1.6 * prz
-                ltr.AppendEntity(acCrc)
+                btr.AppendEntity(acCrc)
                 Dim acCrc2 As Circle
                 acCrc2 = New Circle
-                acCrc2.SetDatabaseDefaults(ab)
+                acCrc2.SetDatabaseDefaults(db)
                 acCrc2.Center = pp
                 acCrc2.Radius = 2.3 * prz
-                ltr.AppendEntity(acCrc2)
+                btr.AppendEntity(acCrc2)
                 Dim pt0 As Point3d
                 Dim pt1 As Point3d
                 Dim pt2 As Point3d
@@ -127,56 +127,56 @@ Partial Public Module Module1
                 pt1 = PolarPoint(pt0, 4.71238898, 1.6 * prm)
                 pt2 = PolarPoint(pt1, 1.57079633, 3.2 * prm)
                 linija = New Line(pt1, pt2)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
 
                 ' 0.5657 is 0.4 times the square root of 2, so each 45 degree chamfer moves
                 ' 0.4*prm in both x and y.
                 pt3 = PolarPoint(pt1, 5.49778714, 0.5657 * prm)
                 linija = New Line(pt1, pt3)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
                 pt4 = PolarPoint(pt3, 0, 2 * prm)
                 linija = New Line(pt3, pt4)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
                 pt5 = PolarPoint(pt4, 4.71238898, 0.3 * prm)
                 linija = New Line(pt4, pt5)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
                 ptt1 = PolarPoint(pt5, 0, 0.4 * prm)
                 linija = New Line(pt5, ptt1)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
 
                 pt11 = PolarPoint(pt2, 0.78539816, 0.5657 * prm)
                 linija = New Line(pt2, pt11)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
                 pt12 = PolarPoint(pt11, 0, 2 * prm)
                 linija = New Line(pt11, pt12)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
                 pt13 = PolarPoint(pt12, 1.57079633, 0.3 * prm)
                 linija = New Line(pt12, pt13)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
                 pt14 = PolarPoint(pt13, 0, 0.4 * prm)
                 linija = New Line(pt13, pt14)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
 
                 linija = New Line(pt5, pt13)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
 
                 linija = New Line(pt3, pt11)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
 
                 linija = New Line(ptt1, pt14)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
 
                 Dim ptk1 As Point3d
                 Dim ptk2 As Point3d
@@ -193,72 +193,72 @@ Partial Public Module Module1
                 ptk2 = PolarPoint(ptk1, 4.71238898, 2.3 * prm)
                 ptk3 = PolarPoint(ptk2, 1.57079633, 4.6 * prm)
                 linija = New Line(ptk2, ptk3)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
                 ptk4 = PolarPoint(ptk2, 3.14159265, 0.4 * prm)
                 linija = New Line(ptk2, ptk4)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
                 pt15 = PolarPoint(ptk4, 1.57079633, 0.3 * prm)
                 linija = New Line(ptk4, pt15)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
 
                 pt16 = PolarPoint(pt15, 3.14159265, 2 * prm)
                 linija = New Line(pt15, pt16)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
                 pt17 = PolarPoint(pt16, 2.35619449, 0.5657 * prm)
                 linija = New Line(pt16, pt17)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
                 pt18 = PolarPoint(ptk3, 3.14159265, 0.4 * prm)
                 linija = New Line(ptk3, pt18)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
                 pt19 = PolarPoint(pt18, 4.71238898, 0.3 * prm)
                 linija = New Line(pt18, ptk4)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
 
                 pt20 = PolarPoint(pt19, 3.14159265, 2 * prm)
                 linija = New Line(pt19, pt20)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
                 ptt2 = PolarPoint(pt20, 3.92699082, 0.5657 * prm)
                 linija = New Line(pt20, ptt2)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
 
                 linija = New Line(pt16, pt20)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
                 linija = New Line(pt17, ptt2)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
 
                 linija = New Line(ptk5, ptt2)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
                 linija = New Line(ptk6, pt17)
-                linija.SetDatabaseDefaults(ab)
-                ltr.AppendEntity(linija)
+                linija.SetDatabaseDefaults(db)
+                btr.AppendEntity(linija)
 
 
                 ' The record must be added to the table and registered with the transaction before
-                ' lt(ltr.Name) can find it. The entities already appended go into the database
+                ' bt(btr.Name) can find it. The entities already appended go into the database
                 ' with it.
-                lt.Add(ltr)
-                trans.AddNewlyCreatedDBObject(ltr, True)
+                bt.Add(btr)
+                trans.AddNewlyCreatedDBObject(btr, True)
 
                 Dim idbtr As ObjectId
-                idbtr = lt(ltr.Name)
+                idbtr = bt(btr.Name)
                 Dim br As BlockReference
                 ' The reference is placed at ptt, so the "M" and "G" shifts apply to new and
                 ' existing definitions alike.
                 br = New BlockReference(ptt, idbtr)
                 Dim model As BlockTableRecord
-                model = trans.GetObject(lt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+                model = trans.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
                 model.Origin = pp
                 model.AppendEntity(br)
                 br.Rotation = dbRot
@@ -268,10 +268,10 @@ Partial Public Module Module1
                 trans.Commit()
             Else
                 Dim blockName As String = "ISSOb903_REAL" & imeLejera & Str(decDNveci) & Str(decDNmanji)
-                Dim bt1 As ObjectId = lt(blockName)
-                Dim br As BlockReference = New BlockReference(ptt, bt1)
+                Dim blockId As ObjectId = bt(blockName)
+                Dim br As BlockReference = New BlockReference(ptt, blockId)
 
-                Dim model As BlockTableRecord = trans.GetObject(lt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+                Dim model As BlockTableRecord = trans.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
                 model.AppendEntity(br)
                 br.Rotation = dbRot
                 trans.AddNewlyCreatedDBObject(br, True)

@@ -53,9 +53,9 @@ Partial Public Module Module1
 
                 Dim acCircle As Circle
 
-                Dim ptUp As Point3d
-                Dim ptDown As Point3d
-                Dim ptLeft As Point3d
+                Dim ptSquareLeft As Point3d
+                Dim ptSquareTopLeft As Point3d
+                Dim ptSquareBottomLeft As Point3d
                 Dim ptRight As Point3d
                 Dim ptRight2 As Point3d
 
@@ -179,11 +179,11 @@ Partial Public Module Module1
                 acBlkTblRec.AppendEntity(acCircle)
 
 
-                ' ptUp lies 4 * G to the left of the origin. ptDown and ptLeft are 4 * G above and
-                ' below ptUp.
-                ptUp = PolarPoint(ptStart, 3.14159265, 4 * G)
-                ptDown = PolarPoint(ptUp, 1.57079633, 4 * G)
-                ptLeft = PolarPoint(ptUp, 4.71238898, 4 * G)
+                ' ptSquareLeft lies 4 * G to the left of the origin. ptSquareTopLeft and
+                ' ptSquareBottomLeft are 4 * G above and below ptSquareLeft.
+                ptSquareLeft = PolarPoint(ptStart, 3.14159265, 4 * G)
+                ptSquareTopLeft = PolarPoint(ptSquareLeft, 1.57079633, 4 * G)
+                ptSquareBottomLeft = PolarPoint(ptSquareLeft, 4.71238898, 4 * G)
 
                 ' acPointUp1 is reassigned here. Its earlier value was needed only for the lines
                 ' already appended.
@@ -191,10 +191,10 @@ Partial Public Module Module1
                 acPointDown1_1 = PolarPoint(acPointUp1, 1.57079633, 4 * G)
                 acPointDown1_2 = PolarPoint(acPointUp1, 4.71238898, 4 * G)
 
-                ptRight = PolarPoint(ptUp, 1.57079633, 1.6 * G)
-                ptRight2 = PolarPoint(ptUp, 4.71238898, 1.6 * G)
+                ptRight = PolarPoint(ptSquareLeft, 1.57079633, 1.6 * G)
+                ptRight2 = PolarPoint(ptSquareLeft, 4.71238898, 1.6 * G)
 
-                acLine1 = New Line(ptDown, ptLeft)
+                acLine1 = New Line(ptSquareTopLeft, ptSquareBottomLeft)
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine1)
@@ -205,19 +205,19 @@ Partial Public Module Module1
                 acLine1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine1)
 
-                acLine1 = New Line(ptLeft, acPointDown1_2)
+                acLine1 = New Line(ptSquareBottomLeft, acPointDown1_2)
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine1)
 
-                acLine1 = New Line(ptDown, acPointDown1_1)
+                acLine1 = New Line(ptSquareTopLeft, acPointDown1_1)
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine1)
 
 
                 'DEFINIRANJE TRECE - DONJE USPOREDNICE
-                acPointDown1_1 = PolarPoint(ptUp, 3.14159265, 4.4 * G * kf1 + 0.4 * G)
+                acPointDown1_1 = PolarPoint(ptSquareLeft, 3.14159265, 4.4 * G * kf1 + 0.4 * G)
                 acPointDown1_2 = PolarPoint(acPointDown1_1, 4.71238898, 1.6 * G)
 
                 acPointUp2_1 = PolarPoint(acPointDown1_2, 1.57079633, 3.2 * G)

@@ -295,36 +295,36 @@ Partial Public Module Module1
                     Dim koordy As Double = 0
                     ' Sixteen slots, indexes 0 to 15. Slot 0 (code 1001) names the application and
                     ' must come first; the other slots are strings (code 1000).
-                    Dim kollApp As Autodesk.AutoCAD.DatabaseServices.TypedValue() = New Autodesk.AutoCAD.DatabaseServices.TypedValue(15) {}
-                    kollApp.SetValue(New TypedValue(1001, "ISSObjekt"), 0)
+                    Dim xdataValues As Autodesk.AutoCAD.DatabaseServices.TypedValue() = New Autodesk.AutoCAD.DatabaseServices.TypedValue(15) {}
+                    xdataValues.SetValue(New TypedValue(1001, "ISSObjekt"), 0)
                     ' ToString uses the current culture, so the decimal separator follows the
                     ' machine settings (7.5 may be written 7,5). Code reading the value back must
                     ' parse it the same way.
-                    kollApp.SetValue(New TypedValue(1000, koordx.ToString + ";" + koordy.ToString), 1)
-                    kollApp.SetValue(New TypedValue(1000, "0" + ";" + "0"), 2)
-                    kollApp.SetValue(New TypedValue(1000, "0" + ";" + "0"), 3)
-                    kollApp.SetValue(New TypedValue(1000, "0" + ";" + "0"), 4)
-                    kollApp.SetValue(New TypedValue(1000, "0" + ";" + "0"), 5)
-                    kollApp.SetValue(New TypedValue(1000, "0" + ";" + "0"), 6)
-                    kollApp.SetValue(New TypedValue(1000, strdn1), 7)
-                    kollApp.SetValue(New TypedValue(1000, Tip_kan), 8)
-                    kollApp.SetValue(New TypedValue(1000, Mat_kan), 9)
-                    kollApp.SetValue(New TypedValue(1000, Pro_kan), 10)
-                    kollApp.SetValue(New TypedValue(1000, "S"), 11)
-                    kollApp.SetValue(New TypedValue(1000, "ISSOsif2_"), 12)
-                    kollApp.SetValue(New TypedValue(1000, "0"), 13)
-                    kollApp.SetValue(New TypedValue(1000, "IssObjekt"), 14)
-                    kollApp.SetValue(New TypedValue(1000, "IssObjekt"), 15)
-                    Dim rb As New ResultBuffer(kollApp)
+                    xdataValues.SetValue(New TypedValue(1000, koordx.ToString + ";" + koordy.ToString), 1)
+                    xdataValues.SetValue(New TypedValue(1000, "0" + ";" + "0"), 2)
+                    xdataValues.SetValue(New TypedValue(1000, "0" + ";" + "0"), 3)
+                    xdataValues.SetValue(New TypedValue(1000, "0" + ";" + "0"), 4)
+                    xdataValues.SetValue(New TypedValue(1000, "0" + ";" + "0"), 5)
+                    xdataValues.SetValue(New TypedValue(1000, "0" + ";" + "0"), 6)
+                    xdataValues.SetValue(New TypedValue(1000, strdn1), 7)
+                    xdataValues.SetValue(New TypedValue(1000, Tip_kan), 8)
+                    xdataValues.SetValue(New TypedValue(1000, Mat_kan), 9)
+                    xdataValues.SetValue(New TypedValue(1000, Pro_kan), 10)
+                    xdataValues.SetValue(New TypedValue(1000, "S"), 11)
+                    xdataValues.SetValue(New TypedValue(1000, "ISSOsif2_"), 12)
+                    xdataValues.SetValue(New TypedValue(1000, "0"), 13)
+                    xdataValues.SetValue(New TypedValue(1000, "IssObjekt"), 14)
+                    xdataValues.SetValue(New TypedValue(1000, "IssObjekt"), 15)
+                    Dim rb As New ResultBuffer(xdataValues)
 
                     br.XData = rb
 
                     ' Drops any Z from the dragged position so the symbol lies in the XY plane.
                     br.Position = New Autodesk.AutoCAD.Geometry.Point3d(br.Position.X, br.Position.Y, 0)
-                    Dim btrTemp As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                    btrTemp.Origin = ptZero
+                    Dim modelSpace As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+                    modelSpace.Origin = ptZero
 
-                    btrTemp.AppendEntity(br)
+                    modelSpace.AppendEntity(br)
                     tr.AddNewlyCreatedDBObject(br, True)
                     rat.Dispose()
                     tr.Commit()
@@ -363,31 +363,31 @@ Partial Public Module Module1
 
                     Dim koordx As Double = 4.4 * dblsirdelj * kf1 + 0.4 * dblsirdelj
                     Dim koordy As Double = 0
-                    Dim kollApp As Autodesk.AutoCAD.DatabaseServices.TypedValue() = New Autodesk.AutoCAD.DatabaseServices.TypedValue(15) {}
-                    kollApp.SetValue(New TypedValue(1001, "ISSObjekt"), 0)
-                    kollApp.SetValue(New TypedValue(1000, koordx.ToString + ";" + koordy.ToString), 1)
-                    kollApp.SetValue(New TypedValue(1000, "0" + ";" + "0"), 2)
-                    kollApp.SetValue(New TypedValue(1000, "0" + ";" + "0"), 3)
-                    kollApp.SetValue(New TypedValue(1000, "0" + ";" + "0"), 4)
-                    kollApp.SetValue(New TypedValue(1000, "0" + ";" + "0"), 5)
-                    kollApp.SetValue(New TypedValue(1000, "0" + ";" + "0"), 6)
-                    kollApp.SetValue(New TypedValue(1000, strdn1), 7)
-                    kollApp.SetValue(New TypedValue(1000, Tip_kan), 8)
-                    kollApp.SetValue(New TypedValue(1000, Mat_kan), 9)
-                    kollApp.SetValue(New TypedValue(1000, Pro_kan), 10)
-                    kollApp.SetValue(New TypedValue(1000, "S"), 11)
-                    kollApp.SetValue(New TypedValue(1000, "ISSOsif2_"), 12)
-                    kollApp.SetValue(New TypedValue(1000, "0"), 13)
-                    kollApp.SetValue(New TypedValue(1000, "IssObjekt"), 14)
-                    kollApp.SetValue(New TypedValue(1000, "IssObjekt"), 15)
-                    Dim rb As New ResultBuffer(kollApp)
+                    Dim xdataValues As Autodesk.AutoCAD.DatabaseServices.TypedValue() = New Autodesk.AutoCAD.DatabaseServices.TypedValue(15) {}
+                    xdataValues.SetValue(New TypedValue(1001, "ISSObjekt"), 0)
+                    xdataValues.SetValue(New TypedValue(1000, koordx.ToString + ";" + koordy.ToString), 1)
+                    xdataValues.SetValue(New TypedValue(1000, "0" + ";" + "0"), 2)
+                    xdataValues.SetValue(New TypedValue(1000, "0" + ";" + "0"), 3)
+                    xdataValues.SetValue(New TypedValue(1000, "0" + ";" + "0"), 4)
+                    xdataValues.SetValue(New TypedValue(1000, "0" + ";" + "0"), 5)
+                    xdataValues.SetValue(New TypedValue(1000, "0" + ";" + "0"), 6)
+                    xdataValues.SetValue(New TypedValue(1000, strdn1), 7)
+                    xdataValues.SetValue(New TypedValue(1000, Tip_kan), 8)
+                    xdataValues.SetValue(New TypedValue(1000, Mat_kan), 9)
+                    xdataValues.SetValue(New TypedValue(1000, Pro_kan), 10)
+                    xdataValues.SetValue(New TypedValue(1000, "S"), 11)
+                    xdataValues.SetValue(New TypedValue(1000, "ISSOsif2_"), 12)
+                    xdataValues.SetValue(New TypedValue(1000, "0"), 13)
+                    xdataValues.SetValue(New TypedValue(1000, "IssObjekt"), 14)
+                    xdataValues.SetValue(New TypedValue(1000, "IssObjekt"), 15)
+                    Dim rb As New ResultBuffer(xdataValues)
 
                     br.XData = rb
 
                     br.Position = New Autodesk.AutoCAD.Geometry.Point3d(br.Position.X, br.Position.Y, 0)
 
-                    Dim btrTemp As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                    btrTemp.AppendEntity(br)
+                    Dim modelSpace As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+                    modelSpace.AppendEntity(br)
                     tr.AddNewlyCreatedDBObject(br, True)
                     rat.Dispose()
                     tr.Commit()

@@ -246,8 +246,8 @@ Partial Public Module Module1
                 identifikator = 0
                 br.Rotation = dbRot
 
-                Dim insertierenPlus4 As New insertBlock(br)
-                doc.Editor.Drag(insertierenPlus4)
+                Dim jig As New insertBlock(br)
+                doc.Editor.Drag(jig)
 
                 ' If the drag does not end with identifikator = 1, the transaction is never
                 ' committed. Disposing it at End Using then also discards the block definition
@@ -274,30 +274,30 @@ Partial Public Module Module1
                     ' Same length as the p1-p2 and p16-p24 segments. With kf1 = 1 this gives 7.5.
                     dblKotaEV = 4.4 * dblMerilo * kf1 + 0.4 * dblMerilo
                     dblKotaEVunos = 0
-                    ' rb1(15) holds 16 entries, indices 0 to 15. Index 0 must be the registered
-                    ' application name. Readers depend on the fixed position of each field (7
-                    ' diameter, 8 type, 9 material, 10 profile).
-                    Dim rb1(15) As TypedValue
+                    ' xdataValues(15) holds 16 entries, indices 0 to 15. Index 0 must be the
+                    ' registered application name. Readers depend on the fixed position of each
+                    ' field (7 diameter, 8 type, 9 material, 10 profile).
+                    Dim xdataValues(15) As TypedValue
 
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ISSObjekt"), 0)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ISSObjekt"), 0)
                     ' Double.ToString uses the current culture, so the decimal separator may be a
                     ' comma. Readers must split on ";" and parse with the same culture.
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, dblKotaEV.ToString + ";" + dblKotaEVunos.ToString), 1)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 2)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 3)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 4)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 5)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 6)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, string1), 7)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Tip_kan), 8)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Mat_kan), 9)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Pro_kan), 10)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "S"), 11)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "ISSOsif3_"), 12)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0"), 13)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 14)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 15)
-                    Dim rb As New ResultBuffer(rb1)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, dblKotaEV.ToString + ";" + dblKotaEVunos.ToString), 1)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 2)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 3)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 4)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 5)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 6)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, string1), 7)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Tip_kan), 8)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Mat_kan), 9)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Pro_kan), 10)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "S"), 11)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "ISSOsif3_"), 12)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0"), 13)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 14)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 15)
+                    Dim rb As New ResultBuffer(xdataValues)
                     br.XData = rb
                     ' Forces the inserted reference onto Z = 0 wherever the jig left it.
                     br.Position = New Point3d(br.Position.X, br.Position.Y, 0)
@@ -310,16 +310,16 @@ Partial Public Module Module1
                     tr.Dispose()
                 End If
             Else
-                Dim strTtemp As String
-                strTtemp = "ISSOsif3_REAL" + imeLejera + decDNveci.ToString
+                Dim blockName As String
+                blockName = "ISSOsif3_REAL" + imeLejera + decDNveci.ToString
                 Dim objectID As ObjectId
-                objectID = bt.Item(strTtemp)
+                objectID = bt.Item(blockName)
                 Dim br As New BlockReference(point0, objectID)
                 identifikator = 0
                 br.Rotation = dbRot
-                Dim insertiren4a As New insertBlock(br)
+                Dim jig As New insertBlock(br)
 
-                doc.Editor.Drag(insertiren4a)
+                doc.Editor.Drag(jig)
 
                 ' As in the first branch, nothing is added unless the drag ends with identifikator
                 ' = 1. Here only the reference is at stake, because the block already exists.
@@ -343,25 +343,25 @@ Partial Public Module Module1
                     dblKotaEVunos = 0
                     ' This XData layout must stay identical to the one written in the first
                     ' branch, or references of the same block would carry different fields.
-                    Dim rb1(15) As TypedValue
+                    Dim xdataValues(15) As TypedValue
 
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ISSObjekt"), 0)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, dblKotaEV.ToString + ";" + dblKotaEVunos.ToString), 1)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 2)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 3)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 4)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 5)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 6)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, string1), 7)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Tip_kan), 8)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Mat_kan), 9)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Pro_kan), 10)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "S"), 11)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "ISSOsif3_"), 12)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0"), 13)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 14)
-                    rb1.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 15)
-                    Dim rb As New ResultBuffer(rb1)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "ISSObjekt"), 0)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, dblKotaEV.ToString + ";" + dblKotaEVunos.ToString), 1)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 2)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 3)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 4)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 5)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0;0"), 6)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, string1), 7)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Tip_kan), 8)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Mat_kan), 9)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, Pro_kan), 10)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "S"), 11)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "ISSOsif3_"), 12)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "0"), 13)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 14)
+                    xdataValues.SetValue(New TypedValue(DxfCode.ExtendedDataAsciiString, "IssObjekt"), 15)
+                    Dim rb As New ResultBuffer(xdataValues)
                     br.XData = rb
                     br.Position = New Point3d(br.Position.X, br.Position.Y, 0)
                     Dim btr5 As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)

@@ -178,7 +178,7 @@ Partial Public Module Module1
                     br.XData = resBuf
                     ' Sets Z to zero whatever elevation the drag left.
                     br.Position = New Point3d(br.Position.X, br.Position.Y, 0)
-                    Dim btr As BlockTableRecord = tr.GetObject(CType(bt(BlockTableRecord.ModelSpace), ObjectId), OpenMode.ForWrite)
+                    Dim btr As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
 
                     btr.Origin = Tacka
                     btr.AppendEntity(br)
@@ -192,8 +192,8 @@ Partial Public Module Module1
             Else
                 ' The existing definition keeps the geometry it was first built with. Later
                 ' changes to sirinaDN, decRazlika or kf only affect the lengths written to XData.
-                Dim newBtrId As String = "ISSOrc1_REAL" & imeLejera & "_" & strDNBlok
-                Dim btrObjId As ObjectId = bt(newBtrId)
+                Dim blockName As String = "ISSOrc1_REAL" & imeLejera & "_" & strDNBlok
+                Dim btrObjId As ObjectId = bt(blockName)
                 Dim br As BlockReference = New BlockReference(Tacka, btrObjId)
                 identifikator = 0
                 br.Rotation = dbRot
@@ -241,7 +241,7 @@ Partial Public Module Module1
                     Dim resBuf As New ResultBuffer(acTypValAr)
                     br.XData = resBuf
                     br.Position = New Point3d(br.Position.X, br.Position.Y, 0)
-                    Dim btr As BlockTableRecord = tr.GetObject(CType(bt(BlockTableRecord.ModelSpace), ObjectId), OpenMode.ForWrite)
+                    Dim btr As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
                     btr.AppendEntity(br)
                     tr.AddNewlyCreatedDBObject(br, True)
 
