@@ -31,10 +31,10 @@ Partial Public Module Module1
 
         Dim ThisDrawing As Database = Application.DocumentManager.MdiActiveDocument.Database
         ' strdn must contain a "/", otherwise komad(1) throws before anything is drawn.
-        Dim komad() As String = strdn.Split(CChar("/"))
+        Dim komad() As String = strdn.Split("/"c)
         ' The two sizes are joined without a separator to key the block name, e.g. "110/75" gives
         ' "11075".
-        Dim räc As String = komad(0) & komad(1)
+        Dim strBlokNaziv As String = komad(0) & komad(1)
 
         ' kf3 and kf4 are module-level, so they are reset here. A size pair not listed below then
         ' gets 0 for both rather than values left over from an earlier call.
@@ -88,13 +88,13 @@ Partial Public Module Module1
             ' and the sizes but not kf1, kf2, kfb1 or kfb2. A later call with the same name but
             ' other factors reuses the old geometry, and changes to the drawing code below do not
             ' reach drawings that already hold the block.
-            If bt.Has("MELREMEXOb45_REAL" & imeLejera & räc) = False Then
+            If bt.Has("MELREMEXOb45_REAL" & imeLejera & strBlokNaziv) = False Then
 
                 ' The block table is opened for read, so it must be upgraded before Add.
                 bt.UpgradeOpen()
 
                 btr = New BlockTableRecord
-                btr.Name = "MELREMEXOb45_REAL" & imeLejera & räc
+                btr.Name = "MELREMEXOb45_REAL" & imeLejera & strBlokNaziv
 
                 ' tocka1 is the origin moved kf3 along X; for equal sizes it stays at 0,0,0.
                 Dim tocka1 As Point3d = CType(PolarPoint(nultocka, 0, kf3), Point3d)
@@ -512,7 +512,7 @@ Partial Public Module Module1
                     linija = linija.Replace(".", ",")
                 End If
 
-                Dim komadi() As String = linija.Split(CChar("/"))
+                Dim komadi() As String = linija.Split("/"c)
 
                 'create the xdata and assign it to a resbuf
 
@@ -557,7 +557,7 @@ Partial Public Module Module1
                 ' This branch repeats the xdata and placement of the first one for an existing
                 ' definition. Any change to the DN mapping or the xdata layout must be made in
                 ' both branches.
-                Dim imeBloka As String = "MELREMEXOb45_REAL" & imeLejera & räc
+                Dim imeBloka As String = "MELREMEXOb45_REAL" & imeLejera & strBlokNaziv
                 Dim bo As ObjectId = bt(imeBloka)
                 Dim br As New BlockReference(tocka_smanji, bo)
 
@@ -661,7 +661,7 @@ Partial Public Module Module1
                     linija = linija.Replace(".", ",")
                 End If
 
-                Dim komadi() As String = linija.Split(CChar("/"))
+                Dim komadi() As String = linija.Split("/"c)
 
                 'create the xdata and assign it to a resbuf
 

@@ -118,12 +118,11 @@ Partial Public Module Module1
         pom1 = decDNveci / 32.0
         pom2 = decDNveci / decDNmanji
         'MEstavi tacku
-        Dim Ulazna_Rasterska_tacka = New Point3d(0, 0, 0)
+        Dim nulta_tocka = New Point3d(0, 0, 0)
         ' The insertion point comes from the module-level centralna_tocka, rotacija and
         ' udaljenost5, taken at rotacija + pi, the opposite direction. It is the same whether the
         ' block is new or already exists.
-        Dim tocka_zaProvjeru = PolarPoint(centralna_tocka, rotacija + 3.14159265, udaljenost5)
-        Dim dTacka As Point3d = tocka_zaProvjeru
+        Dim dTacka As Point3d = PolarPoint(centralna_tocka, rotacija + 3.14159265, udaljenost5)
 
         Dim mjenja3 As Double = 0
         ' mjenja3 scales the branch the same way but uses the smaller size: DN 75 gives 75 / 32 =
@@ -148,7 +147,7 @@ Partial Public Module Module1
                 ' The geometry is built around the origin, which becomes the block base point.
                 ' Angles are radians: 1.57079633 = pi/2, 0.785398164 = pi/4, 2.35619449 = 3pi/4,
                 ' 3.14159265 = pi, 3.92699082 = 5pi/4, 4.71238898 = 3pi/2, 5.49778714 = 7pi/4.
-                Dim ptTacka1 As Point3d = PolarPoint(Ulazna_Rasterska_tacka, 0, kf3) 'Tacka
+                Dim ptTacka1 As Point3d = PolarPoint(nulta_tocka, 0, kf3) 'Tacka
                 Dim ptTacka2 As Point3d = PolarPoint(ptTacka1, 1.57079633, 1.6 * pom1) 'DO
                 Dim ptTacka3 As Point3d = PolarPoint(ptTacka2, 0, 1.6 * mjenja3) 'Tacka1
                 ' ptTacka_4 and ptTacka_5 are the left and right limits of the edge at height 1.6
@@ -584,7 +583,7 @@ Partial Public Module Module1
 
 
                 Dim model_space As BlockTableRecord = t.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                model_space.Origin = Ulazna_Rasterska_tacka
+                model_space.Origin = nulta_tocka
 
                 ' The reference is appended to model space before AddNewlyCreatedDBObject.
                 ' Rotation is in radians, so dbRot must be given in radians.

@@ -102,7 +102,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object19, Point3d)
                 End If
-                Dim M As Point3d = CType(tom, Point3d)
+                Dim M As Point3d = tom
 
                 Dim object19a = PolarPoint(ORIGINAL, 1.57079633 * (1), udaljenost6)
                 If object19a Is Nothing Then
@@ -110,7 +110,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object19a, Point3d)
                 End If
-                Dim Mb As Point3d = CType(tom, Point3d)
+                Dim Mb As Point3d = tom
 
                 ' Ma is the common reference for the larger-size body. Both Oa and AN are measured
                 ' from it.
@@ -120,7 +120,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object1Ab, Point3d)
                 End If
-                Dim Ma As Point3d = CType(tom, Point3d)
+                Dim Ma As Point3d = tom
 
                 ' 1.6 * fkdn is half of the 3.2 * fkdn drawn width of the larger pipe. For DN 110
                 ' that is 5.5 of 11.
@@ -130,7 +130,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object1A, Point3d)
                 End If
-                Dim A As Point3d = CType(tom, Point3d)
+                Dim A As Point3d = tom
 
                 Dim object2 = PolarPoint(A, 0 * (1), 1.6 * oznakamanji)
                 If object2 Is Nothing Then
@@ -138,7 +138,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object2, Point3d)
                 End If
-                Dim B As Point3d = CType(tom, Point3d)
+                Dim B As Point3d = tom
 
                 ' pt1 and pt0 lie on A's horizontal line, on either side of the smaller-size span.
                 ' The uncoloured connecting lines end at them.
@@ -148,7 +148,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object2A, Point3d)
                 End If
-                Dim pt1 As Point3d = CType(tom, Point3d)
+                Dim pt1 As Point3d = tom
 
                 Dim object3 = PolarPoint(A, 0 * (1), 3.2 * oznakamanji + 0.6627 * oznakamanji * kf2)
                 If object3 Is Nothing Then
@@ -156,7 +156,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object3, Point3d)
                 End If
-                Dim pt0 As Point3d = CType(tom, Point3d)
+                Dim pt0 As Point3d = tom
 
                 ' The angled branch starts here. EC is offset from B along 45 degrees, and the
                 ' following points are built perpendicular to and along that axis, all scaled by
@@ -167,7 +167,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object2C, Point3d)
                 End If
-                Dim EC As Point3d = CType(tom, Point3d)
+                Dim EC As Point3d = tom
 
                 ' G is 2.3 units back along 315 degrees and H is 4.6 along 135 degrees. EC is
                 ' therefore the midpoint of G–H. For DN 75 the line is 4.6 * 2.34375, about 10.78
@@ -178,7 +178,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object3A, Point3d)
                 End If
-                Dim G As Point3d = CType(tom, Point3d)
+                Dim G As Point3d = tom
 
                 Dim object4 = PolarPoint(G, 2.35619449 * (1), 4.6 * oznakamanji)
                 If object4 Is Nothing Then
@@ -186,7 +186,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object4, Point3d)
                 End If
-                Dim H As Point3d = CType(tom, Point3d)
+                Dim H As Point3d = tom
 
                 Dim object4A = PolarPoint(G, 3.92699082 * (1), 0.4 * oznakamanji * kf2)
                 If object4A Is Nothing Then
@@ -194,7 +194,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object4A, Point3d)
                 End If
-                Dim I1 As Point3d = CType(tom, Point3d)
+                Dim I1 As Point3d = tom
 
                 Dim object5 = PolarPoint(I1, 2.35619449 * (1), 0.3 * oznakamanji)
                 If object5 Is Nothing Then
@@ -202,7 +202,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object5, Point3d)
                 End If
-                Dim J As Point3d = CType(tom, Point3d)
+                Dim J As Point3d = tom
 
                 Dim object5A = PolarPoint(J, 3.92699082 * (1), 2.0 * oznakamanji * kf2)
                 If object5A Is Nothing Then
@@ -210,7 +210,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object5A, Point3d)
                 End If
-                Dim K As Point3d = CType(tom, Point3d)
+                Dim K As Point3d = tom
 
                 Dim object5B = PolarPoint(K, 3.14159265 * (1), 0.5657 * oznakamanji)
                 If object5B Is Nothing Then
@@ -218,7 +218,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object5B, Point3d)
                 End If
-                Dim L As Point3d = CType(tom, Point3d)
+                Dim L As Point3d = tom
 
                 Dim object5C = PolarPoint(H, 3.92699082 * (1), 0.4 * oznakamanji * kf2)
                 If object5C Is Nothing Then
@@ -226,7 +226,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object5C, Point3d)
                 End If
-                Dim Na As Point3d = CType(tom, Point3d)
+                Dim Na As Point3d = tom
 
                 Dim object5D = PolarPoint(Na, 5.49778714 * (1), 0.3 * oznakamanji)
                 If object5D Is Nothing Then
@@ -234,7 +234,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object5D, Point3d)
                 End If
-                Dim O As Point3d = CType(tom, Point3d)
+                Dim O As Point3d = tom
 
                 Dim object5E = PolarPoint(O, 3.92699082 * (1), 2.0 * oznakamanji * kf2)
                 If object5E Is Nothing Then
@@ -242,7 +242,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object5E, Point3d)
                 End If
-                Dim P As Point3d = CType(tom, Point3d)
+                Dim P As Point3d = tom
 
                 Dim object5F = PolarPoint(P, 4.71238898 * (1), 0.5657 * oznakamanji)
                 If object5F Is Nothing Then
@@ -250,7 +250,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object5F, Point3d)
                 End If
-                Dim R As Point3d = CType(tom, Point3d)
+                Dim R As Point3d = tom
 
                 ' Outline lines get colour index 50. The two connectors to pt0 and pt1 skip
                 ' ColorIndex and keep the database's current colour from SetDatabaseDefaults.
@@ -309,7 +309,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object14a, Point3d)
                 End If
-                Dim Oa As Point3d = CType(tom, Point3d)
+                Dim Oa As Point3d = tom
 
                 ' S is 1.6 * fkdn below Oa and T is 3.2 * fkdn above S, so Oa is the midpoint of
                 ' S–T.
@@ -319,7 +319,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object14, Point3d)
                 End If
-                Dim S As Point3d = CType(tom, Point3d)
+                Dim S As Point3d = tom
 
                 Dim object15 = PolarPoint(S, 1.57079633 * (1), 3.2 * fkdn)
                 If object15 Is Nothing Then
@@ -327,7 +327,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object15, Point3d)
                 End If
-                Dim T As Point3d = CType(tom, Point3d)
+                Dim T As Point3d = tom
 
                 seg = New Line(S, T)
                 seg.SetDatabaseDefaults(acCurDb)
@@ -342,7 +342,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object16, Point3d)
                 End If
-                Dim U As Point3d = CType(tom, Point3d)
+                Dim U As Point3d = tom
 
                 seg = New Line(S, U)
                 seg.SetDatabaseDefaults(acCurDb)
@@ -355,7 +355,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object17, Point3d)
                 End If
-                Dim V As Point3d = CType(tom, Point3d)
+                Dim V As Point3d = tom
 
                 seg = New Line(U, V)
                 seg.SetDatabaseDefaults(acCurDb)
@@ -368,7 +368,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object17a, Point3d)
                 End If
-                Dim W As Point3d = CType(tom, Point3d)
+                Dim W As Point3d = tom
 
                 seg = New Line(V, W)
                 seg.SetDatabaseDefaults(acCurDb)
@@ -381,7 +381,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object17b, Point3d)
                 End If
-                Dim X As Point3d = CType(tom, Point3d)
+                Dim X As Point3d = tom
 
                 seg = New Line(W, X)
                 seg.SetDatabaseDefaults(acCurDb)
@@ -394,7 +394,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object17c, Point3d)
                 End If
-                Dim YY As Point3d = CType(tom, Point3d)
+                Dim YY As Point3d = tom
 
                 seg = New Line(T, YY)
                 seg.SetDatabaseDefaults(acCurDb)
@@ -407,7 +407,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object18, Point3d)
                 End If
-                Dim Z As Point3d = CType(tom, Point3d)
+                Dim Z As Point3d = tom
 
                 seg = New Line(YY, Z)
                 seg.SetDatabaseDefaults(acCurDb)
@@ -420,7 +420,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object19b, Point3d)
                 End If
-                Dim AA As Point3d = CType(tom, Point3d)
+                Dim AA As Point3d = tom
 
                 seg = New Line(Z, AA)
                 seg.SetDatabaseDefaults(acCurDb)
@@ -433,7 +433,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object19c, Point3d)
                 End If
-                Dim AB As Point3d = CType(tom, Point3d)
+                Dim AB As Point3d = tom
 
                 seg = New Line(AA, AB)
                 seg.SetDatabaseDefaults(acCurDb)
@@ -463,7 +463,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object17e, Point3d)
                 End If
-                Dim AC As Point3d = CType(tom, Point3d)
+                Dim AC As Point3d = tom
 
                 Dim AM As Point3d
                 Dim object14ir = PolarPoint(X, 1.57079633 * (1), 0.7 * fkdn)
@@ -472,7 +472,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object14ir, Point3d)
                 End If
-                AM = CType(tom, Point3d)
+                AM = tom
 
                 ' AN is the right end of the larger-size body, measured from Ma like Oa on the
                 ' left.
@@ -482,7 +482,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object15ir, Point3d)
                 End If
-                Dim AN As Point3d = CType(tom, Point3d)
+                Dim AN As Point3d = tom
 
                 ' AO is 2.3 * fkdn below AN and AP is 4.6 * fkdn above AO, so AN is the midpoint
                 ' of AO–AP.
@@ -492,7 +492,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object15ica, Point3d)
                 End If
-                Dim AO As Point3d = CType(tom, Point3d)
+                Dim AO As Point3d = tom
 
                 Dim object15ird = PolarPoint(AO, 1.57079633 * (1), 4.6 * fkdn)
                 If object15ird Is Nothing Then
@@ -500,7 +500,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object15ird, Point3d)
                 End If
-                Dim AP As Point3d = CType(tom, Point3d)
+                Dim AP As Point3d = tom
 
                 seg = New Line(AO, AP)
                 seg.SetDatabaseDefaults(acCurDb)
@@ -515,7 +515,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object15a, Point3d)
                 End If
-                Dim AR As Point3d = CType(tom, Point3d)
+                Dim AR As Point3d = tom
 
                 seg = New Line(AO, AR)
                 seg.SetDatabaseDefaults(acCurDb)
@@ -528,7 +528,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object15b, Point3d)
                 End If
-                Dim [AS] As Point3d = CType(tom, Point3d)
+                Dim [AS] As Point3d = tom
 
                 seg = New Line(AR, [AS])
                 seg.SetDatabaseDefaults(acCurDb)
@@ -541,7 +541,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object15c, Point3d)
                 End If
-                Dim AT As Point3d = CType(tom, Point3d)
+                Dim AT As Point3d = tom
 
                 seg = New Line([AS], AT)
                 seg.SetDatabaseDefaults(acCurDb)
@@ -554,7 +554,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object15d, Point3d)
                 End If
-                Dim AU As Point3d = CType(tom, Point3d)
+                Dim AU As Point3d = tom
 
                 seg = New Line(AT, AU)
                 seg.SetDatabaseDefaults(acCurDb)
@@ -567,7 +567,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object15e, Point3d)
                 End If
-                Dim AV As Point3d = CType(tom, Point3d)
+                Dim AV As Point3d = tom
 
                 seg = New Line(AP, AV)
                 seg.SetDatabaseDefaults(acCurDb)
@@ -580,7 +580,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object15f, Point3d)
                 End If
-                Dim AW As Point3d = CType(tom, Point3d)
+                Dim AW As Point3d = tom
 
                 seg = New Line(AV, AR)
                 seg.SetDatabaseDefaults(acCurDb)
@@ -593,7 +593,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object16el, Point3d)
                 End If
-                Dim AX As Point3d = CType(tom, Point3d)
+                Dim AX As Point3d = tom
 
                 seg = New Line(AW, AX)
                 seg.SetDatabaseDefaults(acCurDb)
@@ -606,7 +606,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object16f, Point3d)
                 End If
-                Dim AY As Point3d = CType(tom, Point3d)
+                Dim AY As Point3d = tom
 
                 seg = New Line(AX, AY)
                 seg.SetDatabaseDefaults(acCurDb)
@@ -644,7 +644,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object01a, Point3d)
                 End If
-                Dim ED11 As Point3d = CType(tom, Point3d)
+                Dim ED11 As Point3d = tom
 
                 Dim object2A1 = PolarPoint(Mb, 3.14159265 * (1), 1.6 * kfdn)
                 If object2A1 Is Nothing Then
@@ -652,7 +652,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object2A1, Point3d)
                 End If
-                Dim ED10 As Point3d = CType(tom, Point3d)
+                Dim ED10 As Point3d = tom
 
                 Dim object02a = PolarPoint(ED11, 4.71238898 * (1), 0.6627 * kfdn)
                 If object02a Is Nothing Then
@@ -660,7 +660,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object02a, Point3d)
                 End If
-                Dim ED12 As Point3d = CType(tom, Point3d)
+                Dim ED12 As Point3d = tom
 
                 Dim object2B = PolarPoint(ED10, 1.57079633 * (1), 0.6627 * kfdn)
                 If object2B Is Nothing Then
@@ -668,7 +668,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object2B, Point3d)
                 End If
-                Dim ED As Point3d = CType(tom, Point3d)
+                Dim ED As Point3d = tom
 
                 ' ED–ED1 and ED12–ED2 run along 225 and 315 degrees and keep the default colour.
                 ' The coloured ED lines below form the socket above ED8.
@@ -678,7 +678,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object0c, Point3d)
                 End If
-                Dim ED1 As Point3d = CType(tom, Point3d)
+                Dim ED1 As Point3d = tom
 
                 seg = New Line(ED, ED1)
                 seg.SetDatabaseDefaults(acCurDb)
@@ -690,7 +690,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object0d, Point3d)
                 End If
-                Dim ED2 As Point3d = CType(tom, Point3d)
+                Dim ED2 As Point3d = tom
 
                 seg = New Line(ED12, ED2)
                 seg.SetDatabaseDefaults(acCurDb)
@@ -702,7 +702,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object1F, Point3d)
                 End If
-                Dim ED8 As Point3d = CType(tom, Point3d)
+                Dim ED8 As Point3d = tom
 
                 seg = New Line(ED, ED8)
                 seg.SetDatabaseDefaults(acCurDb)
@@ -714,7 +714,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object00d, Point3d)
                 End If
-                Dim ED6 As Point3d = CType(tom, Point3d)
+                Dim ED6 As Point3d = tom
 
                 seg = New Line(ED12, ED6)
                 seg.SetDatabaseDefaults(acCurDb)
@@ -726,7 +726,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object00e, Point3d)
                 End If
-                Dim ED7 As Point3d = CType(tom, Point3d)
+                Dim ED7 As Point3d = tom
 
                 Dim object00f = PolarPoint(ED7, 1.57079633 * (1), 2 * kfdn * kf2)
                 If object00f Is Nothing Then
@@ -734,7 +734,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object00f, Point3d)
                 End If
-                Dim ED13 As Point3d = CType(tom, Point3d)
+                Dim ED13 As Point3d = tom
 
                 Dim object01f = PolarPoint(ED13, 0 * (1), 0.3 * kfdn)
                 If object01f Is Nothing Then
@@ -742,7 +742,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object01f, Point3d)
                 End If
-                Dim ED14 As Point3d = CType(tom, Point3d)
+                Dim ED14 As Point3d = tom
 
                 Dim object10f = PolarPoint(ED14, 1.57079633 * (1), 0.4 * kfdn * kf2)
                 If object10f Is Nothing Then
@@ -750,7 +750,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object10f, Point3d)
                 End If
-                Dim ED15 As Point3d = CType(tom, Point3d)
+                Dim ED15 As Point3d = tom
 
                 Dim object02f = PolarPoint(ED8, 2.35619449 * (1), 0.5657 * kfdn)
                 If object02f Is Nothing Then
@@ -758,7 +758,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object02f, Point3d)
                 End If
-                Dim ED3 As Point3d = CType(tom, Point3d)
+                Dim ED3 As Point3d = tom
 
                 Dim object03f = PolarPoint(ED3, 1.57079633 * (1), 2 * kfdn * kf2)
                 If object03f Is Nothing Then
@@ -766,7 +766,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object03f, Point3d)
                 End If
-                Dim ED4 As Point3d = CType(tom, Point3d)
+                Dim ED4 As Point3d = tom
 
                 Dim object05f = PolarPoint(ED4, 3.14159265 * (1), 0.3 * kfdn)
                 If object05f Is Nothing Then
@@ -774,7 +774,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object05f, Point3d)
                 End If
-                Dim ED5 As Point3d = CType(tom, Point3d)
+                Dim ED5 As Point3d = tom
 
                 Dim object06f = PolarPoint(ED5, 1.57079633 * (1), 0.4 * kfdn * kf2)
                 If object06f Is Nothing Then
@@ -782,7 +782,7 @@ Partial Public Module Module1
                 Else
                     tom = DirectCast(object06f, Point3d)
                 End If
-                Dim ED9 As Point3d = CType(tom, Point3d)
+                Dim ED9 As Point3d = tom
 
                 seg = New Line(ED6, ED8)
                 seg.SetDatabaseDefaults(acCurDb)

@@ -81,8 +81,6 @@ Partial Public Module Module1
                     acEnt = acTrans.GetObject(id, OpenMode.ForRead)
 
                     If TypeOf acEnt Is BlockReference Or TypeOf acEnt Is Solid3d Then
-                        Dim objekt As Entity
-                        objekt = acEnt
                         'Setting a RegAppId is done using the following form of code
                         Dim regAppTbl As RegAppTable = acTrans.GetObject(acCurDb.RegAppTableId, OpenMode.ForRead)
                         ' The ISSObjekt and ISSObjekt3D application names are registered if the
@@ -108,10 +106,10 @@ Partial Public Module Module1
                         ' ISSObjekt data is preferred; ISSObjekt3D is read only when the entity
                         ' has no ISSObjekt data. The selection filter admits only entities
                         ' carrying one of the two, so rb is set.
-                        Dim rb As ResultBuffer = objekt.GetXDataForApplication("ISSObjekt")
+                        Dim rb As ResultBuffer = acEnt.GetXDataForApplication("ISSObjekt")
 
                         If rb Is Nothing Then
-                            rb = objekt.GetXDataForApplication("ISSObjekt3D")
+                            rb = acEnt.GetXDataForApplication("ISSObjekt3D")
                         End If
 
                         ' The first value of an xdata buffer is the application name, so counting

@@ -20,9 +20,9 @@ Partial Public Module Module1
         Dim bide1 As String = "0"
         Dim tus_kada1 As String = "0"
         Dim lezeca_kada1 As String = "0"
-        Dim jacuzzi1 As String = "0"
+        Dim oznakaBloka As String = "0"
         Dim umivaonik1 As String = "0"
-        Dim perilica_rublja1 As String = "0"
+        Dim vrstaSanitarije As String = "0"
         Dim perilica_suda1 As String = "0"
 
         frm11_b.DataGridView1.Rows.Clear()
@@ -90,9 +90,9 @@ Partial Public Module Module1
                         If indeks = 9 Then bide1 = tv.Value.ToString
                         If indeks = 10 Then tus_kada1 = tv.Value.ToString
                         If indeks = 11 Then lezeca_kada1 = tv.Value.ToString
-                        If indeks = 12 Then jacuzzi1 = tv.Value.ToString
+                        If indeks = 12 Then oznakaBloka = tv.Value.ToString
                         If indeks = 13 Then umivaonik1 = tv.Value.ToString
-                        If indeks = 14 Then perilica_rublja1 = tv.Value.ToString
+                        If indeks = 14 Then vrstaSanitarije = tv.Value.ToString
                         If indeks = 15 Then perilica_suda1 = tv.Value.ToString
 
                         indeks = indeks + 1
@@ -120,9 +120,9 @@ Partial Public Module Module1
                         bide1 = bide1.Replace(",", ".")
                         tus_kada1 = tus_kada1.Replace(",", ".")
                         lezeca_kada1 = lezeca_kada1.Replace(",", ".")
-                        jacuzzi1 = jacuzzi1.Replace(",", ".")
+                        oznakaBloka = oznakaBloka.Replace(",", ".")
                         umivaonik1 = umivaonik1.Replace(",", ".")
-                        perilica_rublja1 = perilica_rublja1.Replace(",", ".")
+                        vrstaSanitarije = vrstaSanitarije.Replace(",", ".")
                         perilica_suda1 = perilica_suda1.Replace(",", ".")
 
                     End If
@@ -138,19 +138,19 @@ Partial Public Module Module1
                         bide1 = bide1.Replace(".", ",")
                         tus_kada1 = tus_kada1.Replace(".", ",")
                         lezeca_kada1 = lezeca_kada1.Replace(".", ",")
-                        jacuzzi1 = jacuzzi1.Replace(".", ",")
+                        oznakaBloka = oznakaBloka.Replace(".", ",")
                         umivaonik1 = umivaonik1.Replace(".", ",")
-                        perilica_rublja1 = perilica_rublja1.Replace(".", ",")
+                        vrstaSanitarije = vrstaSanitarije.Replace(".", ",")
                         perilica_suda1 = perilica_suda1.Replace(".", ",")
                     End If
 
 
                     ' Only blocks whose item 12 starts with "ISS" are counted. Continue For also
                     ' skips the brojac increment, so the next block reuses this slot.
-                    If Left(jacuzzi1, 3) <> "ISS" Then Continue For
+                    If Left(oznakaBloka, 3) <> "ISS" Then Continue For
 
                     ' The fixture type name is read from item 14.
-                    dodano1(brojac) = perilica_rublja1
+                    dodano1(brojac) = vrstaSanitarije
                     dodano2(brojac) = perilica_suda1
 
                     If dodano1(brojac) <> "IssObjekt" Then

@@ -24,8 +24,7 @@ Partial Module Module1
         Using trans As Autodesk.AutoCAD.DatabaseServices.Transaction = db.TransactionManager.StartTransaction
 
 
-            Dim symTable = trans.GetObject(db.BlockTableId, OpenMode.ForRead)
-            Dim blockTable = CType(symTable, Autodesk.AutoCAD.DatabaseServices.BlockTable)
+            Dim blockTable = CType(trans.GetObject(db.BlockTableId, OpenMode.ForRead), Autodesk.AutoCAD.DatabaseServices.BlockTable)
 
 
             ' The name is keyed only on the layer and the size part of strdn, so the first build

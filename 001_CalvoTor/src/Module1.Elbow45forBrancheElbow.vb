@@ -18,11 +18,10 @@ Partial Public Module Module1
         Dim centralna_tocka2 = New Point3d(0, 0, 0)
         ' The insertion point lies udaljenost6 from centralna_tocka, 90° clockwise from rotacija
         ' (4.71238898 rad is 270°).
-        Dim odmik = Module1.PolarPoint(centralna_tocka, rotacija + 4.71238898, udaljenost6)
-        Dim centralnatocka As Point3d = odmik
+        Dim centralnatocka As Point3d = Module1.PolarPoint(centralna_tocka, rotacija + 4.71238898, udaljenost6)
         ' Drops the first three characters, so "DN 110" gives "110" for the block name. A strdn
         ' shorter than three characters makes Mid throw.
-        Dim promenljiva1 As String = Mid(strdn, 4, Len(strdn) - 3)
+        Dim dnBroj As String = Mid(strdn, 4, Len(strdn) - 3)
         Using acTrans As Transaction = acCurDb.TransactionManager.StartTransaction()
 
             Dim acBlkTbl As BlockTable = acTrans.GetObject(acCurDb.BlockTableId, OpenMode.ForRead)
@@ -30,12 +29,12 @@ Partial Public Module Module1
             ' The definition is keyed only on layer and size, so it is drawn once with the decRad
             ' and kf2 of the first call. Later calls for the same name reuse that outline
             ' unchanged.
-            If acBlkTbl.Has("ISSOe45_REAL" + imeLejera + "_" + promenljiva1) = False Then
+            If acBlkTbl.Has("ISSOe45_REAL" + imeLejera + "_" + dnBroj) = False Then
 
                 acBlkTbl.UpgradeOpen()
 
                 Dim acBlkTblRec As New BlockTableRecord
-                acBlkTblRec.Name = "ISSOe45_REAL" + imeLejera + "_" + promenljiva1
+                acBlkTblRec.Name = "ISSOe45_REAL" + imeLejera + "_" + dnBroj
 
                 ' The pipe edges sit 1.6·decRad either side of the axis (1.57079633 rad is 90°).
                 ' With decRad = 50 the body is 160 wide and the mitre offset is 0.6627·50 ≈ 33.1.
@@ -305,7 +304,7 @@ Partial Public Module Module1
             Else
                 ' Only the attached dimension text follows the current decRad and kf2. The outline
                 ' is the one built by the first call for this layer and size.
-                Dim blokPrikaz = "ISSOe45_REAL" + imeLejera + "_" + promenljiva1
+                Dim blokPrikaz = "ISSOe45_REAL" + imeLejera + "_" + dnBroj
 
                 Dim acblkId As ObjectId
 

@@ -101,57 +101,57 @@ Partial Public Module Module1
                         Exit Sub
                     End If
 
-                    Dim p_ainstance As Integer
+                    Dim indeks As Integer
                     ' The buffer begins with the registered application name, so item 0 is
                     ' skipped. Items 1 to 15 go to podatak1 to podatak15, anything past item 15 is
                     ' ignored, and missing items keep "0".
-                    For Each rb As TypedValue In rb_ent
-                        If p_ainstance = 1 Then
-                            podatak1 = rb.Value.ToString
+                    For Each tv As TypedValue In rb_ent
+                        If indeks = 1 Then
+                            podatak1 = tv.Value.ToString
                         End If
-                        If p_ainstance = 2 Then
-                            podatak2 = rb.Value.ToString
+                        If indeks = 2 Then
+                            podatak2 = tv.Value.ToString
                         End If
-                        If p_ainstance = 3 Then
-                            podatak3 = rb.Value.ToString
+                        If indeks = 3 Then
+                            podatak3 = tv.Value.ToString
                         End If
-                        If p_ainstance = 4 Then
-                            podatak4 = rb.Value.ToString
+                        If indeks = 4 Then
+                            podatak4 = tv.Value.ToString
                         End If
-                        If p_ainstance = 5 Then
-                            podatak5 = rb.Value.ToString
+                        If indeks = 5 Then
+                            podatak5 = tv.Value.ToString
                         End If
-                        If p_ainstance = 6 Then
-                            podatak6 = rb.Value.ToString
+                        If indeks = 6 Then
+                            podatak6 = tv.Value.ToString
                         End If
-                        If p_ainstance = 7 Then
-                            podatak7 = rb.Value.ToString
+                        If indeks = 7 Then
+                            podatak7 = tv.Value.ToString
                         End If
-                        If p_ainstance = 8 Then
-                            podatak8 = rb.Value.ToString
+                        If indeks = 8 Then
+                            podatak8 = tv.Value.ToString
                         End If
-                        If p_ainstance = 9 Then
-                            podatak9 = rb.Value.ToString
+                        If indeks = 9 Then
+                            podatak9 = tv.Value.ToString
                         End If
-                        If p_ainstance = 10 Then
-                            podatak10 = rb.Value.ToString
+                        If indeks = 10 Then
+                            podatak10 = tv.Value.ToString
                         End If
-                        If p_ainstance = 11 Then
-                            podatak11 = rb.Value.ToString
+                        If indeks = 11 Then
+                            podatak11 = tv.Value.ToString
                         End If
-                        If p_ainstance = 12 Then
-                            podatak12 = rb.Value.ToString
+                        If indeks = 12 Then
+                            podatak12 = tv.Value.ToString
                         End If
-                        If p_ainstance = 13 Then
-                            podatak13 = rb.Value.ToString
+                        If indeks = 13 Then
+                            podatak13 = tv.Value.ToString
                         End If
-                        If p_ainstance = 14 Then
-                            podatak14 = rb.Value.ToString
+                        If indeks = 14 Then
+                            podatak14 = tv.Value.ToString
                         End If
-                        If p_ainstance = 15 Then
-                            podatak15 = rb.Value.ToString
+                        If indeks = 15 Then
+                            podatak15 = tv.Value.ToString
                         End If
-                        p_ainstance = p_ainstance + 1
+                        indeks = indeks + 1
                     Next
 
                     ' The separator is found by formatting 0.6 in the current culture and taking
@@ -296,54 +296,54 @@ Partial Public Module Module1
                         Exit Sub
                     End If
 
-                    Dim p_ainstance As Integer
-                    For Each rb As TypedValue In rb_ent
-                        If p_ainstance = 1 Then
-                            podatak1 = rb.Value.ToString
+                    Dim indeks As Integer
+                    For Each tv As TypedValue In rb_ent
+                        If indeks = 1 Then
+                            podatak1 = tv.Value.ToString
                         End If
-                        If p_ainstance = 2 Then
-                            podatak2 = rb.Value.ToString
+                        If indeks = 2 Then
+                            podatak2 = tv.Value.ToString
                         End If
-                        If p_ainstance = 3 Then
-                            podatak3 = rb.Value.ToString
+                        If indeks = 3 Then
+                            podatak3 = tv.Value.ToString
                         End If
-                        If p_ainstance = 4 Then
-                            podatak4 = rb.Value.ToString
+                        If indeks = 4 Then
+                            podatak4 = tv.Value.ToString
                         End If
-                        If p_ainstance = 5 Then
-                            podatak5 = rb.Value.ToString
+                        If indeks = 5 Then
+                            podatak5 = tv.Value.ToString
                         End If
-                        If p_ainstance = 6 Then
-                            podatak6 = rb.Value.ToString
+                        If indeks = 6 Then
+                            podatak6 = tv.Value.ToString
                         End If
-                        If p_ainstance = 7 Then
-                            podatak7 = rb.Value.ToString
+                        If indeks = 7 Then
+                            podatak7 = tv.Value.ToString
                         End If
-                        If p_ainstance = 8 Then
-                            podatak8 = rb.Value.ToString
+                        If indeks = 8 Then
+                            podatak8 = tv.Value.ToString
                         End If
-                        If p_ainstance = 9 Then
-                            podatak9 = rb.Value.ToString
+                        If indeks = 9 Then
+                            podatak9 = tv.Value.ToString
                         End If
-                        If p_ainstance = 10 Then
-                            podatak10 = rb.Value.ToString
+                        If indeks = 10 Then
+                            podatak10 = tv.Value.ToString
                         End If
-                        If p_ainstance = 11 Then
-                            podatak11 = rb.Value.ToString
+                        If indeks = 11 Then
+                            podatak11 = tv.Value.ToString
                         End If
-                        If p_ainstance = 12 Then
-                            podatak12 = rb.Value.ToString
+                        If indeks = 12 Then
+                            podatak12 = tv.Value.ToString
                         End If
-                        If p_ainstance = 13 Then
-                            podatak13 = rb.Value.ToString
+                        If indeks = 13 Then
+                            podatak13 = tv.Value.ToString
                         End If
-                        If p_ainstance = 14 Then
-                            podatak14 = rb.Value.ToString
+                        If indeks = 14 Then
+                            podatak14 = tv.Value.ToString
                         End If
-                        If p_ainstance = 15 Then
-                            podatak15 = rb.Value.ToString
+                        If indeks = 15 Then
+                            podatak15 = tv.Value.ToString
                         End If
-                        p_ainstance = p_ainstance + 1
+                        indeks = indeks + 1
                     Next
 
                     Dim vrednost As Double = 0.6
@@ -476,54 +476,54 @@ Partial Public Module Module1
                         Exit Sub
                     End If
 
-                    Dim p_ainstance As Integer
-                    For Each rb As TypedValue In rb_ent
-                        If p_ainstance = 1 Then
-                            podatak1 = rb.Value.ToString
+                    Dim indeks As Integer
+                    For Each tv As TypedValue In rb_ent
+                        If indeks = 1 Then
+                            podatak1 = tv.Value.ToString
                         End If
-                        If p_ainstance = 2 Then
-                            podatak2 = rb.Value.ToString
+                        If indeks = 2 Then
+                            podatak2 = tv.Value.ToString
                         End If
-                        If p_ainstance = 3 Then
-                            podatak3 = rb.Value.ToString
+                        If indeks = 3 Then
+                            podatak3 = tv.Value.ToString
                         End If
-                        If p_ainstance = 4 Then
-                            podatak4 = rb.Value.ToString
+                        If indeks = 4 Then
+                            podatak4 = tv.Value.ToString
                         End If
-                        If p_ainstance = 5 Then
-                            podatak5 = rb.Value.ToString
+                        If indeks = 5 Then
+                            podatak5 = tv.Value.ToString
                         End If
-                        If p_ainstance = 6 Then
-                            podatak6 = rb.Value.ToString
+                        If indeks = 6 Then
+                            podatak6 = tv.Value.ToString
                         End If
-                        If p_ainstance = 7 Then
-                            podatak7 = rb.Value.ToString
+                        If indeks = 7 Then
+                            podatak7 = tv.Value.ToString
                         End If
-                        If p_ainstance = 8 Then
-                            podatak8 = rb.Value.ToString
+                        If indeks = 8 Then
+                            podatak8 = tv.Value.ToString
                         End If
-                        If p_ainstance = 9 Then
-                            podatak9 = rb.Value.ToString
+                        If indeks = 9 Then
+                            podatak9 = tv.Value.ToString
                         End If
-                        If p_ainstance = 10 Then
-                            podatak10 = rb.Value.ToString
+                        If indeks = 10 Then
+                            podatak10 = tv.Value.ToString
                         End If
-                        If p_ainstance = 11 Then
-                            podatak11 = rb.Value.ToString
+                        If indeks = 11 Then
+                            podatak11 = tv.Value.ToString
                         End If
-                        If p_ainstance = 12 Then
-                            podatak12 = rb.Value.ToString
+                        If indeks = 12 Then
+                            podatak12 = tv.Value.ToString
                         End If
-                        If p_ainstance = 13 Then
-                            podatak13 = rb.Value.ToString
+                        If indeks = 13 Then
+                            podatak13 = tv.Value.ToString
                         End If
-                        If p_ainstance = 14 Then
-                            podatak14 = rb.Value.ToString
+                        If indeks = 14 Then
+                            podatak14 = tv.Value.ToString
                         End If
-                        If p_ainstance = 15 Then
-                            podatak15 = rb.Value.ToString
+                        If indeks = 15 Then
+                            podatak15 = tv.Value.ToString
                         End If
-                        p_ainstance = p_ainstance + 1
+                        indeks = indeks + 1
                     Next
 
                     Dim vrednost As Double = 0.6

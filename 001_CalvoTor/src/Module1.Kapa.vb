@@ -122,11 +122,10 @@ Partial Public Module Module1
                 br1.Rotation = dbRot
                 Dim m As New insertBlock(br1)
                 ed.Drag(m)
-                Dim da As Integer = identifikator
                 ' Nothing is committed unless identifikator reads 1. Leaving the Using then aborts
                 ' the transaction, so a definition created above is discarded and will be built
                 ' again on the next call.
-                If da = 1 Then
+                If identifikator = 1 Then
 
                     Dim acRegAppTbl As RegAppTable
                     acRegAppTbl = myT.GetObject(db.RegAppTableId,
@@ -245,10 +244,9 @@ Partial Public Module Module1
                 ' This matches the creation branch, except that entry 12 below is "sISSOk_REAL".
                 Dim m As New insertBlock(br1)
                 doc.Editor.Drag(m)
-                Dim da As Integer = identifikator
                 ' Nothing is committed unless identifikator reads 1. Otherwise the transaction is
                 ' aborted when the Using ends.
-                If da = 1 Then
+                If identifikator = 1 Then
 
                     Dim acRegAppTbl As RegAppTable
                     acRegAppTbl = myT.GetObject(db.RegAppTableId,

@@ -258,8 +258,7 @@ Partial Public Module Module1
         Dim newWidth = newHeight
 
         ' Resize the image to the new dimensions
-        Dim resizedImage As New Bitmap(original, New Size(newWidth, newHeight))
-        Return resizedImage
+        Return New Bitmap(original, New Size(newWidth, newHeight))
     End Function
 
 End Module

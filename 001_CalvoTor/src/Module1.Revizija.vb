@@ -54,7 +54,6 @@ Partial Public Module Module1
                 acLin.SetDatabaseDefaults(db)
                 acLin.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLin)
-                'Story 2'
                 tk4 = PolarPoint(tk2, 5.49778714, 0.5657 * sirinaDN)
                 acLin = New Line(tk2, tk4)
                 acLin.SetDatabaseDefaults(db)
@@ -79,7 +78,6 @@ Partial Public Module Module1
                 acLin.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLin)
 
-                'Story 3'
                 tk8 = PolarPoint(tk3, 0.78539816, 0.5657 * sirinaDN)
                 acLin = New Line(tk3, tk8)
                 acLin.SetDatabaseDefaults(db)
@@ -130,7 +128,6 @@ Partial Public Module Module1
                 acLin.SetDatabaseDefaults(db)
                 acLin.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLin)
-                'Story 1'
                 tk17 = PolarPoint(tk15, 3.14159265, 0.4 * decRad * kf)
                 acLin = New Line(tk15, tk17)
                 acLin.SetDatabaseDefaults(db)

@@ -31,21 +31,18 @@ Partial Public Module Module1
 
         'BLOK PRIPREME PREDEFINISANIH VARIJABLI PROSIRENE RG
         'deo koji sadrzi nabrajanje naziva novog bloka
-        Dim strDn1 As String
         Dim strDn2() As String
         Dim strsDn As String
-        strDn1 = strdn
         ' strdn must contain "/", or strDn2(1) fails on the next line. The separator is dropped
         ' from the name, so "110/75" gives "11075".
-        strDn2 = strDn1.Split(CType("/", Char))
+        strDn2 = strdn.Split("/"c)
         strsDn = strDn2(0) + strDn2(1) ' naziv bloka
 
         ' "/" on Integers is floating division in Visual Basic. Example DN 160/110: dbOrg = 5 and
         ' dbOrgm = 3.4375, so the circles get radii 8 and 11.5.
         Dim dbOrg As Double = decDNveci / 32 'osnovni modul
         Dim dbODnOV As Double = decDNveci / decDNmanji
-        Dim dbDnm As Double = decDNmanji
-        Dim dbOrgm As Double = dbDnm / 32 'osnovni modul manji Precnik
+        Dim dbOrgm As Double = decDNmanji / 32 'osnovni modul manji Precnik
 
         ' tacka za pocetak bloka i umetanja
         Dim insPt As New Point3d(0, 0, 0)

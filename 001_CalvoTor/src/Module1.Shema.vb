@@ -470,19 +470,19 @@ Partial Public Module Module1
 
                                                 Dim qq As Integer
                                                 qq = q + 1
-                                                Dim X_dubina, Y_dubina, ratio As Double
+                                                Dim X_dubina, Y_dubina, udaljenostUPlanu As Double
                                                 X_dubina = (Xa - Xe) ^ 2
                                                 Y_dubina = (Ya - Ye) ^ 2
-                                                ' ratio is the real plan distance between parent and
-                                                ' child. The schematic keeps this distance but takes
-                                                ' its direction from Pr_kuta_shema, not from the
-                                                ' real layout.
-                                                ratio = Math.Sqrt(X_dubina + Y_dubina)
+                                                ' udaljenostUPlanu is the real plan distance
+                                                ' between parent and child. The schematic keeps
+                                                ' this distance but takes its direction from
+                                                ' Pr_kuta_shema, not from the real layout.
+                                                udaljenostUPlanu = Math.Sqrt(X_dubina + Y_dubina)
                                                 imeOz(qq, k) = ime(k)
                                                 Rotk(qq, k) = razm(k)
                                                 Poz_x_2(qq, k) = Poz_x(k)
                                                 Poz_y_2(qq, k) = Poz_y(k)
-                                                Razmk(qq, k) = ratio
+                                                Razmk(qq, k) = udaljenostUPlanu
                                                 Dn1Oz(qq, k) = Dn1(k)
                                                 Dn2Oz(qq, k) = Dn2(k)
                                                 Dn3Oz(qq, k) = Dn3(k)

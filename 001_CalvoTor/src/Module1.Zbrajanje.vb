@@ -23,9 +23,9 @@ Partial Public Module Module1
     ''' </summary>
     Function zbrajanje_dn1_1(ByVal strpodatak15 As String) As Double
         Dim dubUCIJEV As Double = 0
-        Dim intDNcijev As Integer
+        Dim idxTip As Integer
         Dim strPrekontrola As String
-        Dim i, intT As Integer
+        Dim i, idxDN As Integer
         Dim dblDNprvi, dblDNdrugi, dblDNzadnji As Double
         Dim dblDUZ_ENERG As Double
 
@@ -33,11 +33,8 @@ Partial Public Module Module1
         ' element, so the loop runs zero times.
         If strpodatak15 <> "IssObjekt" Then
 
-            Dim separators As String
-            separators = ";"
-
             Dim words() As String
-            words = strpodatak15.Split(Convert.ToChar(separators))
+            words = strpodatak15.Split(";"c)
 
             'broj DN za odredivanje duljine cijevi i kapa projektiranja
             dblDNprvi = 2.5
@@ -50,48 +47,48 @@ Partial Public Module Module1
             For i = 1 To (UBound(words) + 1) / 3
                 ' For item i counted from the end: the type is at UBound-3i+1, the size at
                 ' UBound-3i+2 and the length at UBound-3i+3.
-                intDNcijev = UBound(words) - (i - 1) * 3 - 2
-                strPrekontrola = words(intDNcijev)
-                intT = UBound(words) - (i - 1) * 3 - 1
+                idxTip = UBound(words) - (i - 1) * 3 - 2
+                strPrekontrola = words(idxTip)
+                idxDN = UBound(words) - (i - 1) * 3 - 1
                 ' A size string not in this table leaves the previous value in place. Items run
                 ' from the end of the list, so an unlisted size takes the value of the next item
                 ' in the list, or 2.5 if none matched yet.
-                If words(intT) = "DN 32" Then dblDNprvi = 2.5
-                If words(intT) = "DN 50" Or words(intT) = "DN 56" Then dblDNprvi = 2.8125
-                If words(intT) = "DN 70" Or words(intT) = "DN 75" Or words(intT) = "DN 80" Then dblDNprvi = 3.125
-                If words(intT) = "DN 100" Or words(intT) = "DN 110" Then dblDNprvi = 3.4375
-                If words(intT) = "DN 125" Then dblDNprvi = 3.90625
-                If words(intT) = "DN 150" Or words(intT) = "DN 160" Then dblDNprvi = 5
-                If words(intT) = "DN 200" Then dblDNprvi = 6.25
-                If words(intT) = "DN 250" Then dblDNprvi = 7.8125
+                If words(idxDN) = "DN 32" Then dblDNprvi = 2.5
+                If words(idxDN) = "DN 50" Or words(idxDN) = "DN 56" Then dblDNprvi = 2.8125
+                If words(idxDN) = "DN 70" Or words(idxDN) = "DN 75" Or words(idxDN) = "DN 80" Then dblDNprvi = 3.125
+                If words(idxDN) = "DN 100" Or words(idxDN) = "DN 110" Then dblDNprvi = 3.4375
+                If words(idxDN) = "DN 125" Then dblDNprvi = 3.90625
+                If words(idxDN) = "DN 150" Or words(idxDN) = "DN 160" Then dblDNprvi = 5
+                If words(idxDN) = "DN 200" Then dblDNprvi = 6.25
+                If words(idxDN) = "DN 250" Then dblDNprvi = 7.8125
 
                 ' Reducer sizes set only the two reducer values and never change the plain-pipe
                 ' value, and the reverse also holds.
-                If words(intT) = "DN 40/32" Then dblDNdrugi = 2.65625 : dblDNzadnji = 2.5
-                If words(intT) = "DN 50/40" Or words(intT) = "DN 56/40" Then dblDNdrugi = 2.8125 : dblDNzadnji = 2.65625
-                If words(intT) = "DN 70/56" Or words(intT) = "DN 75/50" Or words(intT) = "DN 80/50" Then dblDNdrugi = 3.125 : dblDNzadnji = 2.8125
-                If words(intT) = "DN 100/70" Or words(intT) = "DN 110/75" Or words(intT) = "DN 100/80" Then dblDNdrugi = 3.4375 : dblDNzadnji = 3.125
-                If words(intT) = "DN 125/100" Or words(intT) = "DN 125/110" Then dblDNdrugi = 3.90625 : dblDNzadnji = 3.4375
-                If words(intT) = "DN 150/125" Or words(intT) = "DN 160/125" Then dblDNdrugi = 5 : dblDNzadnji = 3.90625
-                If words(intT) = "DN 200/150" Or words(intT) = "DN 200/160" Then dblDNdrugi = 6.25 : dblDNzadnji = 5
-                If words(intT) = "DN 250/200" Then dblDNdrugi = 7.8125 : dblDNzadnji = 6.25
+                If words(idxDN) = "DN 40/32" Then dblDNdrugi = 2.65625 : dblDNzadnji = 2.5
+                If words(idxDN) = "DN 50/40" Or words(idxDN) = "DN 56/40" Then dblDNdrugi = 2.8125 : dblDNzadnji = 2.65625
+                If words(idxDN) = "DN 70/56" Or words(idxDN) = "DN 75/50" Or words(idxDN) = "DN 80/50" Then dblDNdrugi = 3.125 : dblDNzadnji = 2.8125
+                If words(idxDN) = "DN 100/70" Or words(idxDN) = "DN 110/75" Or words(idxDN) = "DN 100/80" Then dblDNdrugi = 3.4375 : dblDNzadnji = 3.125
+                If words(idxDN) = "DN 125/100" Or words(idxDN) = "DN 125/110" Then dblDNdrugi = 3.90625 : dblDNzadnji = 3.4375
+                If words(idxDN) = "DN 150/125" Or words(idxDN) = "DN 160/125" Then dblDNdrugi = 5 : dblDNzadnji = 3.90625
+                If words(idxDN) = "DN 200/150" Or words(idxDN) = "DN 200/160" Then dblDNdrugi = 6.25 : dblDNzadnji = 5
+                If words(idxDN) = "DN 250/200" Then dblDNdrugi = 7.8125 : dblDNzadnji = 6.25
 
-                If words(intDNcijev) = "Cijev" Then
+                If words(idxTip) = "Cijev" Then
                     ' Worked example: Cijev;DN 100;1.5 gives 150 + 4.95 + 1.375 = 156.325. The
                     ' length is parsed with the current culture's decimal separator, and text that
                     ' does not parse throws InvalidCastException.
                     dubUCIJEV = dubUCIJEV + CType(words(UBound(words) - (i - 1) * 3), Double) * 100 + 2.4 * dblDNprvi * dblDUZ_ENERG + 0.4 * dblDNprvi
                 End If
-                If words(intDNcijev) = "Revizija" Then
+                If words(idxTip) = "Revizija" Then
                     ' The terms reduce to 8.84 × size and ignore the item's length field. For DN
                     ' 100 this is 8.84 × 3.4375 = 30.3875.
                     dubUCIJEV = dubUCIJEV + 4.4 * dblDNprvi * dblDUZ_ENERG + 2.3 * dblDNprvi + 0.4 * dblDNprvi - (2.4 * dblDNprvi * dblDUZ_ENERG + 0.4 * dblDNprvi) + 4.4 * dblDNprvi * dblDUZ_ENERG + 2.3 * dblDNprvi + 0.4 * dblDNprvi
                 End If
-                If words(intDNcijev) = "Z_kapa" Then
+                If words(idxTip) = "Z_kapa" Then
                     ' This is 0.24 × size, so DN 100 adds 0.825. The length field is ignored.
                     dubUCIJEV = dubUCIJEV + 0.4 * dblDNprvi * dblDUZ_ENERG
                 End If
-                If words(intDNcijev) = "Redukcija" Then
+                If words(idxTip) = "Redukcija" Then
                     ' This reduces to 3.04 × larger size + 1.2 × smaller size. For DN 100/70 that
                     ' is 10.45 + 3.75 = 14.2.
                     dubUCIJEV = dubUCIJEV + 4.4 * dblDNdrugi * dblDUZ_ENERG + 0.4 * dblDNdrugi + 4.4 * dblDNzadnji * dblDUZ_ENERG + 0.4 * dblDNzadnji - (2.4 * dblDNzadnji * dblDUZ_ENERG + 0.4 * dblDNzadnji)
@@ -109,19 +106,16 @@ Partial Public Module Module1
     ''' </summary>
     Function zbrajanje2_dn1_1(ByVal strpodatak15 As String) As Double
         Dim dubUCIJEV As Double = 0
-        Dim intDNcijev, IntN, IntI As Integer
+        Dim idxTip, IntN, IntI As Integer
         Dim strPrekontrola, strDNcijev As String
-        Dim i, intT, intRedni_brojPOSLJEDNJE_CIJEVI As Integer
+        Dim i, idxDN, intRedni_brojPOSLJEDNJE_CIJEVI As Integer
         Dim dblDNprvi, dblDNdrugi, dblDNzadnji As Double
         Dim dblDUZ_ENERG As Double
 
         If strpodatak15 <> "IssObjekt" Then
 
-            Dim separators As String
-            separators = ";"
-
             Dim words() As String
-            words = strpodatak15.Split(Convert.ToChar(separators))
+            words = strpodatak15.Split(";"c)
 
             intRedni_brojPOSLJEDNJE_CIJEVI = 0
             ' Ends holding the position, counted from the end, of the unknown-type item nearest
@@ -144,37 +138,37 @@ Partial Public Module Module1
             ' loop is empty and the result is 0.
             For IntN = 1 To intRedni_brojPOSLJEDNJE_CIJEVI - 1
                 IntI = intRedni_brojPOSLJEDNJE_CIJEVI - IntN
-                intDNcijev = UBound(words) - (IntI - 1) * 3 - 2
-                strPrekontrola = words(intDNcijev)
-                intT = UBound(words) - (IntI - 1) * 3 - 1
-                If words(intT) = "DN 32" Then dblDNprvi = 2.5
-                If words(intT) = "DN 50" Or words(intT) = "DN 56" Then dblDNprvi = 2.8125
-                If words(intT) = "DN 70" Or words(intT) = "DN 75" Or words(intT) = "DN 80" Then dblDNprvi = 3.125
-                If words(intT) = "DN 100" Or words(intT) = "DN 110" Then dblDNprvi = 3.4375
-                If words(intT) = "DN 125" Then dblDNprvi = 3.90625
-                If words(intT) = "DN 150" Or words(intT) = "DN 160" Then dblDNprvi = 5
-                If words(intT) = "DN 200" Then dblDNprvi = 6.25
-                If words(intT) = "DN 250" Then dblDNprvi = 7.8125
+                idxTip = UBound(words) - (IntI - 1) * 3 - 2
+                strPrekontrola = words(idxTip)
+                idxDN = UBound(words) - (IntI - 1) * 3 - 1
+                If words(idxDN) = "DN 32" Then dblDNprvi = 2.5
+                If words(idxDN) = "DN 50" Or words(idxDN) = "DN 56" Then dblDNprvi = 2.8125
+                If words(idxDN) = "DN 70" Or words(idxDN) = "DN 75" Or words(idxDN) = "DN 80" Then dblDNprvi = 3.125
+                If words(idxDN) = "DN 100" Or words(idxDN) = "DN 110" Then dblDNprvi = 3.4375
+                If words(idxDN) = "DN 125" Then dblDNprvi = 3.90625
+                If words(idxDN) = "DN 150" Or words(idxDN) = "DN 160" Then dblDNprvi = 5
+                If words(idxDN) = "DN 200" Then dblDNprvi = 6.25
+                If words(idxDN) = "DN 250" Then dblDNprvi = 7.8125
 
-                If words(intT) = "DN 40/32" Then dblDNdrugi = 2.65625 : dblDNzadnji = 2.5
-                If words(intT) = "DN 50/40" Or words(intT) = "DN 56/40" Then dblDNdrugi = 2.8125 : dblDNzadnji = 2.65625
-                If words(intT) = "DN 70/56" Or words(intT) = "DN 75/50" Or words(intT) = "DN 80/50" Then dblDNdrugi = 3.125 : dblDNzadnji = 2.8125
-                If words(intT) = "DN 100/70" Or words(intT) = "DN 110/75" Or words(intT) = "DN 100/80" Then dblDNdrugi = 3.4375 : dblDNzadnji = 3.125
-                If words(intT) = "DN 125/100" Or words(intT) = "DN 125/110" Then dblDNdrugi = 3.90625 : dblDNzadnji = 3.4375
-                If words(intT) = "DN 150/125" Or words(intT) = "DN 160/125" Then dblDNdrugi = 5 : dblDNzadnji = 3.90625
-                If words(intT) = "DN 200/150" Or words(intT) = "DN 200/160" Then dblDNdrugi = 6.25 : dblDNzadnji = 5
-                If words(intT) = "DN 250/200" Then dblDNdrugi = 7.8125 : dblDNzadnji = 6.25
+                If words(idxDN) = "DN 40/32" Then dblDNdrugi = 2.65625 : dblDNzadnji = 2.5
+                If words(idxDN) = "DN 50/40" Or words(idxDN) = "DN 56/40" Then dblDNdrugi = 2.8125 : dblDNzadnji = 2.65625
+                If words(idxDN) = "DN 70/56" Or words(idxDN) = "DN 75/50" Or words(idxDN) = "DN 80/50" Then dblDNdrugi = 3.125 : dblDNzadnji = 2.8125
+                If words(idxDN) = "DN 100/70" Or words(idxDN) = "DN 110/75" Or words(idxDN) = "DN 100/80" Then dblDNdrugi = 3.4375 : dblDNzadnji = 3.125
+                If words(idxDN) = "DN 125/100" Or words(idxDN) = "DN 125/110" Then dblDNdrugi = 3.90625 : dblDNzadnji = 3.4375
+                If words(idxDN) = "DN 150/125" Or words(idxDN) = "DN 160/125" Then dblDNdrugi = 5 : dblDNzadnji = 3.90625
+                If words(idxDN) = "DN 200/150" Or words(idxDN) = "DN 200/160" Then dblDNdrugi = 6.25 : dblDNzadnji = 5
+                If words(idxDN) = "DN 250/200" Then dblDNdrugi = 7.8125 : dblDNzadnji = 6.25
 
-                If words(intDNcijev) = "Cijev" Then
+                If words(idxTip) = "Cijev" Then
                     dubUCIJEV = dubUCIJEV + CType(words(UBound(words) - (IntI - 1) * 3), Double) * 100 + 2.4 * dblDNprvi * dblDUZ_ENERG + 0.4 * dblDNprvi
                 End If
-                If words(intDNcijev) = "Revizija" Then
+                If words(idxTip) = "Revizija" Then
                     dubUCIJEV = dubUCIJEV + 4.4 * dblDNprvi * dblDUZ_ENERG + 2.3 * dblDNprvi + 0.4 * dblDNprvi - (2.4 * dblDNprvi * dblDUZ_ENERG + 0.4 * dblDNprvi) + 4.4 * dblDNprvi * dblDUZ_ENERG + 2.3 * dblDNprvi + 0.4 * dblDNprvi
                 End If
-                If words(intDNcijev) = "Z_kapa" Then
+                If words(idxTip) = "Z_kapa" Then
                     dubUCIJEV = dubUCIJEV + 0.4 * dblDNprvi * dblDUZ_ENERG
                 End If
-                If words(intDNcijev) = "Redukcija" Then
+                If words(idxTip) = "Redukcija" Then
                     dubUCIJEV = dubUCIJEV + 4.4 * dblDNdrugi * dblDUZ_ENERG + 0.4 * dblDNdrugi + 4.4 * dblDNzadnji * dblDUZ_ENERG + 0.4 * dblDNzadnji - (2.4 * dblDNzadnji * dblDUZ_ENERG + 0.4 * dblDNzadnji)
                 End If
             Next
@@ -190,19 +184,16 @@ Partial Public Module Module1
     ''' </summary>
     Function zbrajanje3_dn1_1(ByVal strpodatak15 As String) As Double
         Dim dubUCIJEV As Double = 0
-        Dim intDNcijev As Integer
+        Dim idxTip As Integer
         Dim strPrekontrola, strDNcijev As String
-        Dim i, intT, intRedni_brojPOSLJEDNJE_CIJEVI As Integer
+        Dim i, idxDN, intRedni_brojPOSLJEDNJE_CIJEVI As Integer
         Dim dblDNprvi, dblDNdrugi, dblDNzadnji As Double
         Dim dblDUZ_ENERG As Double
 
         If strpodatak15 <> "IssObjekt" Then
 
-            Dim separators As String
-            separators = ";"
-
             Dim words() As String
-            words = strpodatak15.Split(Convert.ToChar(separators))
+            words = strpodatak15.Split(";"c)
 
             intRedni_brojPOSLJEDNJE_CIJEVI = 0
             For i = 1 To (UBound(words) + 1) / 3
@@ -222,37 +213,37 @@ Partial Public Module Module1
             ' from just before it back toward the list start. When there is no such item, the
             ' start is 1, every item is summed, and the result matches zbrajanje_dn1_1.
             For i = intRedni_brojPOSLJEDNJE_CIJEVI + 1 To (UBound(words) + 1) / 3
-                intDNcijev = UBound(words) - (i - 1) * 3 - 2
-                strPrekontrola = words(intDNcijev)
-                intT = UBound(words) - (i - 1) * 3 - 1
-                If words(intT) = "DN 32" Then dblDNprvi = 2.5
-                If words(intT) = "DN 50" Or words(intT) = "DN 56" Then dblDNprvi = 2.8125
-                If words(intT) = "DN 70" Or words(intT) = "DN 75" Or words(intT) = "DN 80" Then dblDNprvi = 3.125
-                If words(intT) = "DN 100" Or words(intT) = "DN 110" Then dblDNprvi = 3.4375
-                If words(intT) = "DN 125" Then dblDNprvi = 3.90625
-                If words(intT) = "DN 150" Or words(intT) = "DN 160" Then dblDNprvi = 5
-                If words(intT) = "DN 200" Then dblDNprvi = 6.25
-                If words(intT) = "DN 250" Then dblDNprvi = 7.8125
+                idxTip = UBound(words) - (i - 1) * 3 - 2
+                strPrekontrola = words(idxTip)
+                idxDN = UBound(words) - (i - 1) * 3 - 1
+                If words(idxDN) = "DN 32" Then dblDNprvi = 2.5
+                If words(idxDN) = "DN 50" Or words(idxDN) = "DN 56" Then dblDNprvi = 2.8125
+                If words(idxDN) = "DN 70" Or words(idxDN) = "DN 75" Or words(idxDN) = "DN 80" Then dblDNprvi = 3.125
+                If words(idxDN) = "DN 100" Or words(idxDN) = "DN 110" Then dblDNprvi = 3.4375
+                If words(idxDN) = "DN 125" Then dblDNprvi = 3.90625
+                If words(idxDN) = "DN 150" Or words(idxDN) = "DN 160" Then dblDNprvi = 5
+                If words(idxDN) = "DN 200" Then dblDNprvi = 6.25
+                If words(idxDN) = "DN 250" Then dblDNprvi = 7.8125
 
-                If words(intT) = "DN 40/32" Then dblDNdrugi = 2.65625 : dblDNzadnji = 2.5
-                If words(intT) = "DN 50/40" Or words(intT) = "DN 56/40" Then dblDNdrugi = 2.8125 : dblDNzadnji = 2.65625
-                If words(intT) = "DN 70/56" Or words(intT) = "DN 75/50" Or words(intT) = "DN 80/50" Then dblDNdrugi = 3.125 : dblDNzadnji = 2.8125
-                If words(intT) = "DN 100/70" Or words(intT) = "DN 110/75" Or words(intT) = "DN 100/80" Then dblDNdrugi = 3.4375 : dblDNzadnji = 3.125
-                If words(intT) = "DN 125/100" Or words(intT) = "DN 125/110" Then dblDNdrugi = 3.90625 : dblDNzadnji = 3.4375
-                If words(intT) = "DN 150/125" Or words(intT) = "DN 160/125" Then dblDNdrugi = 5 : dblDNzadnji = 3.90625
-                If words(intT) = "DN 200/150" Or words(intT) = "DN 200/160" Then dblDNdrugi = 6.25 : dblDNzadnji = 5
-                If words(intT) = "DN 250/200" Then dblDNdrugi = 7.8125 : dblDNzadnji = 6.25
+                If words(idxDN) = "DN 40/32" Then dblDNdrugi = 2.65625 : dblDNzadnji = 2.5
+                If words(idxDN) = "DN 50/40" Or words(idxDN) = "DN 56/40" Then dblDNdrugi = 2.8125 : dblDNzadnji = 2.65625
+                If words(idxDN) = "DN 70/56" Or words(idxDN) = "DN 75/50" Or words(idxDN) = "DN 80/50" Then dblDNdrugi = 3.125 : dblDNzadnji = 2.8125
+                If words(idxDN) = "DN 100/70" Or words(idxDN) = "DN 110/75" Or words(idxDN) = "DN 100/80" Then dblDNdrugi = 3.4375 : dblDNzadnji = 3.125
+                If words(idxDN) = "DN 125/100" Or words(idxDN) = "DN 125/110" Then dblDNdrugi = 3.90625 : dblDNzadnji = 3.4375
+                If words(idxDN) = "DN 150/125" Or words(idxDN) = "DN 160/125" Then dblDNdrugi = 5 : dblDNzadnji = 3.90625
+                If words(idxDN) = "DN 200/150" Or words(idxDN) = "DN 200/160" Then dblDNdrugi = 6.25 : dblDNzadnji = 5
+                If words(idxDN) = "DN 250/200" Then dblDNdrugi = 7.8125 : dblDNzadnji = 6.25
 
-                If words(intDNcijev) = "Cijev" Then
+                If words(idxTip) = "Cijev" Then
                     dubUCIJEV = dubUCIJEV + CType(words(UBound(words) - (i - 1) * 3), Double) * 100 + 2.4 * dblDNprvi * dblDUZ_ENERG + 0.4 * dblDNprvi
                 End If
-                If words(intDNcijev) = "Revizija" Then
+                If words(idxTip) = "Revizija" Then
                     dubUCIJEV = dubUCIJEV + 4.4 * dblDNprvi * dblDUZ_ENERG + 2.3 * dblDNprvi + 0.4 * dblDNprvi - (2.4 * dblDNprvi * dblDUZ_ENERG + 0.4 * dblDNprvi) + 4.4 * dblDNprvi * dblDUZ_ENERG + 2.3 * dblDNprvi + 0.4 * dblDNprvi
                 End If
-                If words(intDNcijev) = "Z_kapa" Then
+                If words(idxTip) = "Z_kapa" Then
                     dubUCIJEV = dubUCIJEV + 0.4 * dblDNprvi * dblDUZ_ENERG
                 End If
-                If words(intDNcijev) = "Redukcija" Then
+                If words(idxTip) = "Redukcija" Then
                     dubUCIJEV = dubUCIJEV + 4.4 * dblDNdrugi * dblDUZ_ENERG + 0.4 * dblDNdrugi + 4.4 * dblDNzadnji * dblDUZ_ENERG + 0.4 * dblDNzadnji - (2.4 * dblDNzadnji * dblDUZ_ENERG + 0.4 * dblDNzadnji)
                 End If
             Next
