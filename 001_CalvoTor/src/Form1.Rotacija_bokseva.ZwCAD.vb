@@ -205,15 +205,15 @@ Partial Public Class Form1
                             ' below it, giving an offset from 0 to 45°. For 100° (1.745 rad) the
                             ' second 90° test gives 0.1745 rad. An angle of exactly 0 matches no
                             ' test, so kut2 stays 0.
-                            If angle_rad > 0 And angle_rad < 0.78539816 Then kut2 = angle_rad
-                            If angle_rad > 0.78539816 And angle_rad < 1.57079633 Then kut2 = angle_rad - 0.78539816 '45 stupnjeva
-                            If angle_rad > 1.57079633 And angle_rad < 2.35619449 Then kut2 = angle_rad - 1.57079633 '90 stupnjeva 
-                            If angle_rad > 2.35619449 And angle_rad < 3.14159265 Then kut2 = angle_rad - 2.35619449 '135 stupnjeva 
-                            If angle_rad > 3.14159265 And angle_rad < 3.92699082 Then kut2 = angle_rad - 3.14159265 '180 stupnjeva 
-                            If angle_rad > 3.92699082 And angle_rad < 4.71238898 Then kut2 = angle_rad - 3.92699082 '225 stupnjeva 
-                            If angle_rad > 4.71238898 And angle_rad < 5.49778714 Then kut2 = angle_rad - 4.71238898 '270 stupnjeva 
+                            If angle_rad > 0 And angle_rad < Math.PI / 4 Then kut2 = angle_rad
+                            If angle_rad >= Math.PI / 4 And angle_rad < Math.PI / 2 Then kut2 = angle_rad - Math.PI / 4 '45 stupnjeva
+                            If angle_rad >= Math.PI / 2 And angle_rad < 3 * Math.PI / 4 Then kut2 = angle_rad - Math.PI / 2 '90 stupnjeva 
+                            If angle_rad >= 3 * Math.PI / 4 And angle_rad < Math.PI Then kut2 = angle_rad - 3 * Math.PI / 4 '135 stupnjeva 
+                            If angle_rad >= Math.PI And angle_rad < 5 * Math.PI / 4 Then kut2 = angle_rad - Math.PI '180 stupnjeva 
+                            If angle_rad >= 5 * Math.PI / 4 And angle_rad < 3 * Math.PI / 2 Then kut2 = angle_rad - 5 * Math.PI / 4 '225 stupnjeva 
+                            If angle_rad >= 3 * Math.PI / 2 And angle_rad < 7 * Math.PI / 4 Then kut2 = angle_rad - 3 * Math.PI / 2 '270 stupnjeva 
                             ' Angles past 315° get no upper bound check and are reduced by 315°.
-                            If angle_rad > 5.49778714 Then kut2 = angle_rad - 5.49778714 '315 stupnjeva
+                            If angle_rad >= 7 * Math.PI / 4 Then kut2 = angle_rad - 7 * Math.PI / 4 '315 stupnjeva
                             kut_zaokreta = kut2
                             ' 57.2957795 is 180/π, which converts radians to whole degrees for the
                             ' caption. For example, 0.1745 rad shows as 10.
