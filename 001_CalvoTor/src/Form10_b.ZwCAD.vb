@@ -626,9 +626,9 @@ Public Class Form10_b
                 Dim Y As Integer = CInt((s.WorkingArea.Height / 2) - (Me.Height / 2))
                 Dim X As Integer = CInt((s.WorkingArea.Width / 2) - (Me.Width / 2))
 
-                ' The offset is added to the screen's Bounds origin so that it lands on that
+                ' The offset is added to the screen's working area origin so that it lands on that
                 ' monitor and not on the primary one.
-                Me.Location = s.Bounds.Location + New Point(X, Y)
+                Me.Location = s.WorkingArea.Location + New Point(X, Y)
 
                 Exit Sub
             End If
