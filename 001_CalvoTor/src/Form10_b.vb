@@ -468,9 +468,8 @@ Public Class Form10_b
                 acDBText.WidthFactor = 0.8
                 ' Cells(0) to Cells(5) follow the order the columns were added: Column1, Column2,
                 ' Column6, Column3, Column4, Column5. That order matches the header. A Nothing
-                ' value in any of these cells makes ToString throw, which leaves the Using block
-                ' before Commit. None of the table is drawn and the form stays hidden.
-                acDBText.TextString = (DataGridView1.Rows(ii).Cells(0).Value.ToString())
+                ' value in any of these cells is drawn as empty text.
+                acDBText.TextString = (Convert.ToString(DataGridView1.Rows(ii).Cells(0).Value))
                 acBlkTblRec.AppendEntity(acDBText)
                 acTrans.AddNewlyCreatedDBObject(acDBText, True)
 
@@ -483,7 +482,7 @@ Public Class Form10_b
                 acDBText.Rotation = 0.0
                 acDBText.Height = 0.2 * SC
                 acDBText.WidthFactor = 0.8
-                acDBText.TextString = (DataGridView1.Rows(ii).Cells(1).Value.ToString())
+                acDBText.TextString = (Convert.ToString(DataGridView1.Rows(ii).Cells(1).Value))
                 acBlkTblRec.AppendEntity(acDBText)
                 acTrans.AddNewlyCreatedDBObject(acDBText, True)
 
@@ -496,7 +495,7 @@ Public Class Form10_b
                 acDBText.Rotation = 0.0
                 acDBText.Height = 0.2 * SC
                 acDBText.WidthFactor = 0.8
-                acDBText.TextString = (DataGridView1.Rows(ii).Cells(2).Value.ToString())
+                acDBText.TextString = (Convert.ToString(DataGridView1.Rows(ii).Cells(2).Value))
                 acBlkTblRec.AppendEntity(acDBText)
                 acTrans.AddNewlyCreatedDBObject(acDBText, True)
 
@@ -509,7 +508,7 @@ Public Class Form10_b
                 acDBText.Rotation = 0.0
                 acDBText.Height = 0.2 * SC
                 acDBText.WidthFactor = 0.8
-                acDBText.TextString = (DataGridView1.Rows(ii).Cells(3).Value.ToString())
+                acDBText.TextString = (Convert.ToString(DataGridView1.Rows(ii).Cells(3).Value))
                 acBlkTblRec.AppendEntity(acDBText)
                 acTrans.AddNewlyCreatedDBObject(acDBText, True)
 
@@ -522,7 +521,7 @@ Public Class Form10_b
                 acDBText.Rotation = 0.0
                 acDBText.Height = 0.2 * SC
                 acDBText.WidthFactor = 0.8
-                acDBText.TextString = (DataGridView1.Rows(ii).Cells(4).Value.ToString())
+                acDBText.TextString = (Convert.ToString(DataGridView1.Rows(ii).Cells(4).Value))
                 acBlkTblRec.AppendEntity(acDBText)
                 acTrans.AddNewlyCreatedDBObject(acDBText, True)
 
@@ -535,7 +534,7 @@ Public Class Form10_b
                 acDBText.Rotation = 0.0
                 acDBText.Height = 0.2 * SC
                 acDBText.WidthFactor = 0.8
-                acDBText.TextString = (DataGridView1.Rows(ii).Cells(5).Value.ToString())
+                acDBText.TextString = (Convert.ToString(DataGridView1.Rows(ii).Cells(5).Value))
                 acBlkTblRec.AppendEntity(acDBText)
                 acTrans.AddNewlyCreatedDBObject(acDBText, True)
 
