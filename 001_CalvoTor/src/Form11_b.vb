@@ -25,11 +25,11 @@ Public Class Form11_b
                 Me.StartPosition = FormStartPosition.Manual
                 Dim vertikala As Integer
                 ' Centres within the working area, e.g. height 1040 and form 450 give 295; the
-                ' offset is added to the screen's Bounds origin.
+                ' offset is added to the screen's WorkingArea origin.
                 vertikala = CurrentMonitor.WorkingArea.Height / 2 - Me.Height / 2
                 Dim horizontala As Integer
                 horizontala = CurrentMonitor.WorkingArea.Width / 2 - Me.Width / 2
-                Me.Location = CurrentMonitor.Bounds.Location + New Point(horizontala, vertikala)
+                Me.Location = CurrentMonitor.WorkingArea.Location + New Point(horizontala, vertikala)
                 Exit For
             End If
         Next
