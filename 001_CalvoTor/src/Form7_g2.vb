@@ -664,9 +664,9 @@ Public Class Form7_g2
                                 Exit Sub
                             End If
                         End If
-                        ' Any of the six names in the condition above sets the flag once its
-                        ' position check passes, Z_kapa included.
-                        objekt_obavezan = 1
+                        ' Any of the six names in the condition above except Z_kapa sets the flag
+                        ' once its position check passes.
+                        If ListView3.Items(n).SubItems(0).Text <> "Z_kapa" Then objekt_obavezan = 1
 
 
                     End If
