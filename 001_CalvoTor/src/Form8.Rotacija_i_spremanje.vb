@@ -31,17 +31,20 @@ Partial Public Class Form8
     ''' </summary>
     Function RotateImageByA(ByVal bmp As Bitmap, ByVal angle As Single) As Bitmap
         Dim rotatedImage As New Bitmap(75, 75)
-        Dim g As Graphics = Graphics.FromImage(rotatedImage)
-        g.TranslateTransform(bmp.Width / 2, bmp.Height / 2)
-        g.RotateTransform(angle)
-        g.TranslateTransform(-bmp.Width / 2, -bmp.Height / 2)
-        g.DrawImage(bmp, New Point(0, 0))
+        Using g As Graphics = Graphics.FromImage(rotatedImage)
+            g.TranslateTransform(bmp.Width / 2, bmp.Height / 2)
+            g.RotateTransform(angle)
+            g.TranslateTransform(-bmp.Width / 2, -bmp.Height / 2)
+            g.DrawImage(bmp, New Point(0, 0))
+        End Using
         Return rotatedImage
     End Function
 
     Private Sub RadioButton3_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton3.CheckedChanged
         Dim image16 As Bitmap = ImageList2.Images(0)
+        Dim oldImage As Image = PictureBox1.Image
         PictureBox1.Image = RotateImageByA(image16, 0)
+        If oldImage IsNot Nothing Then oldImage.Dispose()
 
     End Sub
 
@@ -51,14 +54,18 @@ Partial Public Class Form8
     ''' </summary>
     Private Sub RadioButton4_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton4.CheckedChanged
         Dim image16 As Bitmap = ImageList2.Images(0)
+        Dim oldImage As Image = PictureBox1.Image
         PictureBox1.Image = RotateImageByA(image16, 270)
+        If oldImage IsNot Nothing Then oldImage.Dispose()
 
     End Sub
 
 
     Private Sub RadioButton5_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton5.CheckedChanged
         Dim image16 As Bitmap = ImageList2.Images(0)
+        Dim oldImage As Image = PictureBox1.Image
         PictureBox1.Image = RotateImageByA(image16, 0)
+        If oldImage IsNot Nothing Then oldImage.Dispose()
 
     End Sub
 
