@@ -155,15 +155,16 @@ Public Class ISSdllv17
     ''' </summary>
     Public Shared Function ocitaj_din() As String
         Try
-            Dim myKey As RegistryKey =
+            Using myKey As RegistryKey =
                Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
-            Dim myValue1 As String = CStr(myKey.GetValue("din", ""))
-            If String.IsNullOrWhiteSpace(myValue1) Then
-                myValue1 = "0"
-                myKey.SetValue("din", myValue1)
+                Dim myValue1 As String = CStr(myKey.GetValue("din", ""))
+                If String.IsNullOrWhiteSpace(myValue1) Then
+                    myValue1 = "0"
+                    myKey.SetValue("din", myValue1)
 
-            End If
-            Return myValue1
+                End If
+                Return myValue1
+            End Using
         Catch
             Return "0"
         End Try
@@ -173,13 +174,14 @@ Public Class ISSdllv17
 
     Public Shared Function ocitaj_HRN50() As String
         Try
-            Dim myKey As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
-            Dim myValue1 As String = CStr(myKey.GetValue("HRN50", ""))
-            If String.IsNullOrWhiteSpace(myValue1) Then
-                myValue1 = "0"
-                myKey.SetValue("HRN50", myValue1)
-            End If
-            Return myValue1
+            Using myKey As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
+                Dim myValue1 As String = CStr(myKey.GetValue("HRN50", ""))
+                If String.IsNullOrWhiteSpace(myValue1) Then
+                    myValue1 = "0"
+                    myKey.SetValue("HRN50", myValue1)
+                End If
+                Return myValue1
+            End Using
         Catch
             Return "0"
         End Try
@@ -187,13 +189,14 @@ Public Class ISSdllv17
 
     Public Shared Function ocitaj_HRN70() As String
         Try
-            Dim myKey As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
-            Dim myValue1 As String = CStr(myKey.GetValue("HRN70", ""))
-            If String.IsNullOrWhiteSpace(myValue1) Then
-                myValue1 = "0"
-                myKey.SetValue("HRN70", myValue1)
-            End If
-            Return myValue1
+            Using myKey As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
+                Dim myValue1 As String = CStr(myKey.GetValue("HRN70", ""))
+                If String.IsNullOrWhiteSpace(myValue1) Then
+                    myValue1 = "0"
+                    myKey.SetValue("HRN70", myValue1)
+                End If
+                Return myValue1
+            End Using
         Catch
             Return "0"
         End Try
@@ -201,13 +204,14 @@ Public Class ISSdllv17
 
     Public Shared Function ocitaj_HRN100() As String
         Try
-            Dim myKey As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
-            Dim myValue1 As String = CStr(myKey.GetValue("HRN100", ""))
-            If String.IsNullOrWhiteSpace(myValue1) Then
-                myValue1 = "0"
-                myKey.SetValue("HRN100", myValue1)
-            End If
-            Return myValue1
+            Using myKey As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
+                Dim myValue1 As String = CStr(myKey.GetValue("HRN100", ""))
+                If String.IsNullOrWhiteSpace(myValue1) Then
+                    myValue1 = "0"
+                    myKey.SetValue("HRN100", myValue1)
+                End If
+                Return myValue1
+            End Using
         Catch
             Return "0"
         End Try
@@ -215,14 +219,15 @@ Public Class ISSdllv17
 
     Public Shared Function ocitaj_saming_K() As String
         Try
-            Dim myKey As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
-            Dim myValue As String = CStr(myKey.GetValue("saming_K", ""))
-            If String.IsNullOrWhiteSpace(myValue) Then
-                myValue = "0"
-                myKey.SetValue("saming_K", myValue)
+            Using myKey As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
+                Dim myValue As String = CStr(myKey.GetValue("saming_K", ""))
+                If String.IsNullOrWhiteSpace(myValue) Then
+                    myValue = "0"
+                    myKey.SetValue("saming_K", myValue)
 
-            End If
-            Return myValue
+                End If
+                Return myValue
+            End Using
         Catch
             Return "0"
         End Try
@@ -230,14 +235,15 @@ Public Class ISSdllv17
     End Function
     Public Shared Function ocitaj_saming_Q() As String
         Try
-            Dim myKey As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
-            Dim myValue As String = CStr(myKey.GetValue("saming_Q", ""))
-            If String.IsNullOrWhiteSpace(myValue) Then
-                myValue = "0"
-                myKey.SetValue("saming_Q", myValue)
+            Using myKey As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
+                Dim myValue As String = CStr(myKey.GetValue("saming_Q", ""))
+                If String.IsNullOrWhiteSpace(myValue) Then
+                    myValue = "0"
+                    myKey.SetValue("saming_Q", myValue)
 
-            End If
-            Return myValue
+                End If
+                Return myValue
+            End Using
         Catch
             Return "0"
         End Try
@@ -253,10 +259,11 @@ Public Class ISSdllv17
     ''' </summary>
     Public Shared Function spremi_din(ByVal podatak1 As String) As String
         Try
-            Dim myKey As RegistryKey =
+            Using myKey As RegistryKey =
                Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
-            myKey.SetValue("din", podatak1)
-            Return ""
+                myKey.SetValue("din", podatak1)
+                Return ""
+            End Using
         Catch
             Return ""
         End Try
@@ -266,10 +273,11 @@ Public Class ISSdllv17
 
     Public Shared Function spremi_HRN50(ByVal podatak1 As String) As String
         Try
-            Dim myKey As RegistryKey =
+            Using myKey As RegistryKey =
                Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
-            myKey.SetValue("HRN50", podatak1)
-            Return ""
+                myKey.SetValue("HRN50", podatak1)
+                Return ""
+            End Using
         Catch
             Return ""
         End Try
@@ -277,20 +285,22 @@ Public Class ISSdllv17
 
     Public Shared Function spremi_HRN70(ByVal podatak1 As String) As String
         Try
-            Dim myKey As RegistryKey =
+            Using myKey As RegistryKey =
                Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
-            myKey.SetValue("HRN70", podatak1)
-            Return ""
+                myKey.SetValue("HRN70", podatak1)
+                Return ""
+            End Using
         Catch
             Return ""
         End Try
     End Function
     Public Shared Function spremi_HRN100(ByVal podatak1 As String) As String
         Try
-            Dim myKey As RegistryKey =
+            Using myKey As RegistryKey =
                Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
-            myKey.SetValue("HRN100", podatak1)
-            Return ""
+                myKey.SetValue("HRN100", podatak1)
+                Return ""
+            End Using
         Catch
             Return ""
         End Try
@@ -298,9 +308,10 @@ Public Class ISSdllv17
 
     Public Shared Function spremi_saming_K(ByVal podatak1 As String) As String
         Try
-            Dim myKey As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
-            myKey.SetValue("saming_K", podatak1)
-            Return ""
+            Using myKey As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
+                myKey.SetValue("saming_K", podatak1)
+                Return ""
+            End Using
         Catch
             Return ""
         End Try
@@ -308,9 +319,10 @@ Public Class ISSdllv17
 
     Public Shared Function spremi_saming_Q(ByVal podatak1 As String) As String
         Try
-            Dim myKey As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
-            myKey.SetValue("saming_Q", podatak1)
-            Return ""
+            Using myKey As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
+                myKey.SetValue("saming_Q", podatak1)
+                Return ""
+            End Using
         Catch
             Return ""
         End Try
@@ -324,15 +336,16 @@ Public Class ISSdllv17
     ''' </summary>
     Public Shared Function ocitaj_materijal() As String
         Try
-            Dim myKey As RegistryKey =
+            Using myKey As RegistryKey =
                Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
-            Dim myValue As String = CStr(myKey.GetValue("materijal", ""))
-            If String.IsNullOrWhiteSpace(myValue) Then
-                myValue = "PVC"
-                myKey.SetValue("materijal", myValue)
+                Dim myValue As String = CStr(myKey.GetValue("materijal", ""))
+                If String.IsNullOrWhiteSpace(myValue) Then
+                    myValue = "PVC"
+                    myKey.SetValue("materijal", myValue)
 
-            End If
-            Return myValue
+                End If
+                Return myValue
+            End Using
         Catch
             Return "PVC"
         End Try
@@ -342,10 +355,11 @@ Public Class ISSdllv17
 
     Public Shared Function spremi_materijal(ByVal podatak1 As String) As String
         Try
-            Dim myKey As RegistryKey =
+            Using myKey As RegistryKey =
                Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
-            myKey.SetValue("materijal", podatak1)
-            Return ""
+                myKey.SetValue("materijal", podatak1)
+                Return ""
+            End Using
         Catch
             Return ""
         End Try
@@ -360,15 +374,16 @@ Public Class ISSdllv17
     ''' </summary>
     Public Shared Function ocitaj_tip_kan() As String
         Try
-            Dim myKey As RegistryKey =
+            Using myKey As RegistryKey =
                Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
-            Dim myValue As String = CStr(myKey.GetValue("tip_kan", ""))
-            If String.IsNullOrWhiteSpace(myValue) Then
-                myValue = "Netlacna"
-                myKey.SetValue("tip_kan", myValue)
+                Dim myValue As String = CStr(myKey.GetValue("tip_kan", ""))
+                If String.IsNullOrWhiteSpace(myValue) Then
+                    myValue = "Netlacna"
+                    myKey.SetValue("tip_kan", myValue)
 
-            End If
-            Return myValue
+                End If
+                Return myValue
+            End Using
         Catch
             Return "Netlacna"
         End Try
@@ -379,15 +394,16 @@ Public Class ISSdllv17
     ''' </summary>
     Public Shared Function ocitaj_pro_kan() As String
         Try
-            Dim myKey As RegistryKey =
+            Using myKey As RegistryKey =
                 Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
-            Dim myValue2 As String = CStr(myKey.GetValue("pro_kan", ""))
-            If String.IsNullOrWhiteSpace(myValue2) Then
-                myValue2 = "Vargon"
-                myKey.SetValue("pro_kan", myValue2)
+                Dim myValue2 As String = CStr(myKey.GetValue("pro_kan", ""))
+                If String.IsNullOrWhiteSpace(myValue2) Then
+                    myValue2 = "Vargon"
+                    myKey.SetValue("pro_kan", myValue2)
 
-            End If
-            Return myValue2
+                End If
+                Return myValue2
+            End Using
         Catch
             Return "Vargon"
         End Try
@@ -395,10 +411,11 @@ Public Class ISSdllv17
     End Function
     Public Shared Function spremi_tip_kan(ByVal podatak1 As String) As String
         Try
-            Dim myKey As RegistryKey =
+            Using myKey As RegistryKey =
                Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
-            myKey.SetValue("tip_kan", podatak1)
-            Return ""
+                myKey.SetValue("tip_kan", podatak1)
+                Return ""
+            End Using
         Catch
             Return ""
         End Try
@@ -406,10 +423,11 @@ Public Class ISSdllv17
 
     Public Shared Function spremi_pro_kan(ByVal podatak1 As String) As String
         Try
-            Dim myKey As RegistryKey =
+            Using myKey As RegistryKey =
                Registry.CurrentUser.CreateSubKey("Software\TalreRen\Korisnik")
-            myKey.SetValue("pro_kan", podatak1)
-            Return ""
+                myKey.SetValue("pro_kan", podatak1)
+                Return ""
+            End Using
         Catch
             Return ""
         End Try
