@@ -526,6 +526,8 @@ Partial Public Module Module1
                     ' reference together.
                     objTrans.Commit()
                     objTrans.Dispose()
+                Else
+                    blkObjRef.Dispose()
                 End If
 
             Else
