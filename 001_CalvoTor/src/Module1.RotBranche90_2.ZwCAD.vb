@@ -177,6 +177,10 @@ Partial Public Module Module1
                 Dim lin7_2 As New Line(ptL3_14, ptL6_7)
                 lin7_2.SetDatabaseDefaults(db)
                 btrLD.AppendEntity(lin7_2)
+                For Each entNew As Entity In New Entity() {csR1, csR2, ln3_1, ln3_2, ln3_3, ln3_4, ln3_5, ln3_6, ln3_7, ln3_8, ln3_9, lin3_10, lin3_11, lin3_12, _
+                        lin6_1, lin6_2, lin6_3, lin6_4, lin6_5, lin6_6, lin6_7, lin6_8, lin6_9, lin6_10, lin6_11, lin7_1, lin7_2}
+                    tr.AddNewlyCreatedDBObject(entNew, True)
+                Next
                 Dim blref As BlockReference
                 Dim vrTemp As ObjectId
                 vrTemp = bt(btrLD.Name)
