@@ -375,6 +375,8 @@ Partial Public Module Module1
                     tranzakcija1.Commit()
                     tranzakcija1.Dispose()
 
+                Else
+                    blokRef1.Dispose()
                 End If
 
             Else 'ako postoji blok u SymbolTable
@@ -485,6 +487,8 @@ Partial Public Module Module1
                     tranzakcija1.Commit()
                     tranzakcija1.Dispose()
 
+                Else
+                    blokRef1.Dispose()
                 End If
             End If
         End Using
