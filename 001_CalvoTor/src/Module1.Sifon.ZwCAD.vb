@@ -70,6 +70,7 @@ Partial Public Module Module1
                 circ.Radius = 3 * dbDebljina
                 circ.ColorIndex = 50
                 btr.AppendEntity(circ)
+                tr.AddNewlyCreatedDBObject(circ, True)
 
                 varp1 = PolarPoint(varCentar, 3.14159265, 4 * dbIspust)
                 varp2 = PolarPoint(varp1, 1.57079633, 4 * dbIspust)
@@ -87,23 +88,27 @@ Partial Public Module Module1
                 ln.SetDatabaseDefaults(db)
                 ln.ColorIndex = 50
                 btr.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 ln = New Line(varp5, varp6)
                 ln.SetDatabaseDefaults(db)
                 ln.ColorIndex = 50
                 btr.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 'donja_strana
                 ln = New Line(varp4, varp6)
                 ln.SetDatabaseDefaults(db)
                 ln.ColorIndex = 50
                 btr.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 'gornja_strana
                 ln = New Line(varp2, varp5)
                 ln.SetDatabaseDefaults(db)
                 ln.ColorIndex = 50
                 btr.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
 
                 varP9 = PolarPoint(varp1, 3.14159265, 4.4 * dbIspust * kf1 + 0.4 * dbIspust)
@@ -114,68 +119,80 @@ Partial Public Module Module1
                 ln.SetDatabaseDefaults(db)
                 ln.ColorIndex = 50
                 btr.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
                 'linija2
                 varP12 = PolarPoint(varP10, 5.49778714, 0.5657 * dbIspust)
                 ln = New Line(varP10, varP12)
                 ln.SetDatabaseDefaults(db)
                 ln.ColorIndex = 50
                 btr.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
                 'linija3
                 varP13 = PolarPoint(varP12, 0.0, 2 * dbIspust * kf1)
                 ln = New Line(varP12, varP13)
                 ln.SetDatabaseDefaults(db)
                 ln.ColorIndex = 50
                 btr.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
                 'linija5
                 varP14 = PolarPoint(varP13, 4.71238898, 0.3 * dbIspust)
                 ln = New Line(varP13, varP14)
                 ln.SetDatabaseDefaults(db)
                 ln.ColorIndex = 50
                 btr.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
                 'linija19
                 varp1 = PolarPoint(varP14, 0.0, 0.4 * dbIspust * kf1)
                 ln = New Line(varP14, varp1)
                 ln.SetDatabaseDefaults(db)
                 ln.ColorIndex = 50
                 btr.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
                 'linija4
                 varp2 = PolarPoint(varP11, 0.78539816, 0.5657 * dbIspust)
                 ln = New Line(varP11, varp2)
                 ln.SetDatabaseDefaults(db)
                 ln.ColorIndex = 50
                 btr.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
                 'linija6
                 varp3 = PolarPoint(varp2, 0.0, 2 * dbIspust * kf1)
                 ln = New Line(varp2, varp3)
                 ln.SetDatabaseDefaults(db)
                 ln.ColorIndex = 50
                 btr.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
                 'linija7
                 varp4 = PolarPoint(varp3, 1.57079633, 0.3 * dbIspust)
                 ln = New Line(varp3, varp4)
                 ln.SetDatabaseDefaults(db)
                 ln.ColorIndex = 50
                 btr.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
                 'linija8
                 varp5 = PolarPoint(varp4, 0.0, 0.4 * dbIspust * kf1)
                 ln = New Line(varp4, varp5)
                 ln.SetDatabaseDefaults(db)
                 ln.ColorIndex = 50
                 btr.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
                 'linija20
                 ln = New Line(varP14, varp4)
                 ln.SetDatabaseDefaults(db)
                 ln.ColorIndex = 50
                 btr.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
                 'linija21
                 ln = New Line(varP12, varp2)
                 ln.SetDatabaseDefaults(db)
                 ln.ColorIndex = 50
                 btr.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
                 ln = New Line(varp1, varp5)
                 ln.SetDatabaseDefaults(db)
                 ln.ColorIndex = 50
                 btr.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
                 'linija24
                 varp6 = PolarPoint(varp5, 4.71238898, 0.7 * dbIspust)
                 varP15 = PolarPoint(varp1, 1.57079633, 0.7 * dbIspust)
@@ -184,9 +201,11 @@ Partial Public Module Module1
                 ln = New Line(varp6, varP7)
                 ln.SetDatabaseDefaults(db)
                 btr.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
                 ln = New Line(varP15, varP8)
                 ln.SetDatabaseDefaults(db)
                 btr.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 objId = bt(btr.Name)
                 br = New BlockReference(varCentar, objId)
