@@ -277,6 +277,8 @@ Partial Public Module Module1
                     tr.Dispose()
                     Exit Sub
                     '-------------------------------------------------------------
+                Else
+                    bref.Dispose()
                 End If
             Else
                 Dim strDN1 As String
@@ -347,6 +349,8 @@ Partial Public Module Module1
                     regApps.Dispose()
                     tr.Commit()
                     tr.Dispose()
+                Else
+                    brefstep.Dispose()
                 End If
             End If
 
