@@ -386,6 +386,8 @@ Partial Public Module Module1
                     tr.Commit()
                     tr.Dispose()
                     Exit Sub
+                Else
+                    acBlkRef.Dispose()
                 End If
             Else
                 Dim acId1 As ObjectId = bt("ISSOsif2_REAL" & imeLejera & decDNveci.ToString)
