@@ -284,6 +284,10 @@ Partial Public Module Module1
                 LZTP13.SetDatabaseDefaults(db)
                 btr3.AppendEntity(LZTP13)
 
+                For Each ent As ZwSoft.ZwCAD.DatabaseServices.Entity In New ZwSoft.ZwCAD.DatabaseServices.Entity() {leva1, leva2, leva3, leva4, leva5, leva6, leva7, leva8, leva9, leva10, desna1, desna2, G1, G2, G3, G4, G5, G6, G7, G8, G9, G10, G11, G12, Krug2, LU1, LU2, LU3, LU4, LZ1, LZTP1, LZTP2, LZTP3, LZTP4, LZTP5, LZTP6, LZTP7, LZTP8, LZTP9, LZTP10, LZTP11, LZTP12, LZTP13}
+                    tr.AddNewlyCreatedDBObject(ent, True)
+                Next
+
                 ' Looks up the id of the record added above; the name must still match what was
                 ' set on btr3.
                 Dim btrID3 As ZwSoft.ZwCAD.DatabaseServices.ObjectId = bt.Item(btr3.Name)
@@ -362,6 +366,8 @@ Partial Public Module Module1
                     rat.Dispose()
                     tr.Commit()
                     tr.Dispose()
+                Else
+                    bre3.Dispose()
                 End If
 
             Else
@@ -426,6 +432,8 @@ Partial Public Module Module1
                     rat.Dispose()
                     tr.Commit()
                     tr.Dispose()
+                Else
+                    bre8.Dispose()
                 End If
             End If
         End Using
