@@ -46,22 +46,26 @@ Partial Public Module Module1
                 linSlop.SetDatabaseDefaults(db)
                 linSlop.ColorIndex = 50
                 btr.AppendEntity(linSlop)
+                t.AddNewlyCreatedDBObject(linSlop, True)
                 Dim treceSlop As Point3d
                 treceSlop = PolarPoint(ltockaSlop, 180 * (Pi / 180), 0.4 * dvaCet * kf1)
                 Dim linDva As New Line(ltockaSlop, treceSlop)
                 linDva.SetDatabaseDefaults(db)
                 linDva.ColorIndex = 50
                 btr.AppendEntity(linDva)
+                t.AddNewlyCreatedDBObject(linDva, True)
                 Dim cetvrtaSlop As Point3d = PolarPoint(treceSlop, Pi * (90.0 / 180.0), 0.3 * dvaCet)
                 Dim linSlop3 As New Line(treceSlop, cetvrtaSlop)
                 linSlop3.SetDatabaseDefaults(db)
                 linSlop3.ColorIndex = 50
                 btr.AppendEntity(linSlop3)
+                t.AddNewlyCreatedDBObject(linSlop3, True)
                 Dim petaSlop As Point3d = PolarPoint(cetvrtaSlop, Pi * (180.0 / 180.0), 2.0 * dvaCet * kf1)
                 Dim linSlop4 As New Line(cetvrtaSlop, petaSlop)
                 linSlop4.SetDatabaseDefaults(db)
                 linSlop4.ColorIndex = 50
                 btr.AppendEntity(linSlop4)
+                t.AddNewlyCreatedDBObject(linSlop4, True)
                 ' 0.5657 is about 0.4 * sqrt(2), so this 135 degree leg moves 0.4 * dvaCet both
                 ' left and up. The 45, 225 and 315 degree legs below follow the same rule.
                 Dim plSlop As Point3d = PolarPoint(petaSlop, Pi * (135.0 / 180.0), 0.5657 * dvaCet)
@@ -69,44 +73,53 @@ Partial Public Module Module1
                 linSlop5.SetDatabaseDefaults(db)
                 linSlop5.ColorIndex = 50
                 btr.AppendEntity(linSlop5)
+                t.AddNewlyCreatedDBObject(linSlop5, True)
                 Dim petaSlopdva As Point3d = PolarPoint(drugatockaSlop, Pi * (180.0 / 180.0), 0.4 * dvaCet * kf1)
                 Dim linSlop6 As New Line(drugatockaSlop, petaSlopdva)
                 linSlop6.SetDatabaseDefaults(db)
                 linSlop6.ColorIndex = 50
                 btr.AppendEntity(linSlop6)
+                t.AddNewlyCreatedDBObject(linSlop6, True)
                 Dim sestaSlop As Point3d = PolarPoint(petaSlopdva, Pi * (270.0 / 180.0), 0.3 * dvaCet)
                 Dim linSlop7 As New Line(petaSlopdva, treceSlop)
                 linSlop7.SetDatabaseDefaults(db)
                 linSlop7.ColorIndex = 50
                 btr.AppendEntity(linSlop7)
+                t.AddNewlyCreatedDBObject(linSlop7, True)
                 Dim sedamSlop As Point3d = PolarPoint(sestaSlop, Pi * (180.0 / 180.0), 2.0 * dvaCet * kf1)
                 Dim linSlop8 As New Line(sestaSlop, sedamSlop)
                 linSlop8.SetDatabaseDefaults(db)
                 linSlop8.ColorIndex = 50
                 btr.AppendEntity(linSlop8)
+                t.AddNewlyCreatedDBObject(linSlop8, True)
                 Dim osamSlop As Point3d = PolarPoint(sedamSlop, Pi * (225.0 / 180.0), 0.5657 * dvaCet)
                 Dim linSlop9 As New Line(sedamSlop, osamSlop)
                 linSlop9.SetDatabaseDefaults(db)
                 linSlop9.ColorIndex = 50
                 btr.AppendEntity(linSlop9)
+                t.AddNewlyCreatedDBObject(linSlop9, True)
                 Dim linSlop10 As New Line(petaSlop, sedamSlop)
                 linSlop10.SetDatabaseDefaults(db)
                 linSlop10.ColorIndex = 50
                 btr.AppendEntity(linSlop10)
+                t.AddNewlyCreatedDBObject(linSlop10, True)
                 Dim linSlop11 As New Line(plSlop, osamSlop)
                 linSlop11.SetDatabaseDefaults(db)
                 linSlop11.ColorIndex = 50
                 btr.AppendEntity(linSlop11)
+                t.AddNewlyCreatedDBObject(linSlop11, True)
                 Dim devetaSlop As Point3d = PolarPoint(plSlop, Pi * (180.0 / 180.0), 2.0 * dvaCet * kf1)
                 ' This line and the next take no ColorIndex, so they keep the database default
                 ' colour instead of 50.
                 Dim linSlop12 As New Line(plSlop, devetaSlop)
                 linSlop12.SetDatabaseDefaults(db)
                 btr.AppendEntity(linSlop12)
+                t.AddNewlyCreatedDBObject(linSlop12, True)
                 Dim desetaSlop As Point3d = PolarPoint(osamSlop, Pi * (180.0 / 180.0), 2.0 * dvaCet * kf1)
                 Dim linSlop13 As New Line(osamSlop, desetaSlop)
                 linSlop13.SetDatabaseDefaults(db)
                 btr.AppendEntity(linSlop13)
+                t.AddNewlyCreatedDBObject(linSlop13, True)
                 'crtanje kuglicnog ventila
                 Dim circlkslop2 As New Circle
                 circlkslop2.SetDatabaseDefaults(db)
@@ -115,6 +128,7 @@ Partial Public Module Module1
                 circlkslop2.Radius = 3.0 * duplo
                 circlkslop2.ColorIndex = 50
                 btr.AppendEntity(circlkslop2)
+                t.AddNewlyCreatedDBObject(circlkslop2, True)
                 ' The four points below form a square 8 * dvaCet = 12.5 wide, centred on the
                 ' origin.
                 Dim osam2Para As Point3d = PolarPoint(centarIzometrija, Math.PI * (180.0 / 180.0), 4.0 * dvaCet)
@@ -129,18 +143,22 @@ Partial Public Module Module1
                 linKugl2.SetDatabaseDefaults(db)
                 linKugl2.ColorIndex = 50
                 btr.AppendEntity(linKugl2)
+                t.AddNewlyCreatedDBObject(linKugl2, True)
                 Dim linKugl3 As New Line(dva2Para, tri2Para)
                 linKugl3.SetDatabaseDefaults(db)
                 linKugl3.ColorIndex = 50
                 btr.AppendEntity(linKugl3)
+                t.AddNewlyCreatedDBObject(linKugl3, True)
                 Dim linKugl4 As New Line(deset2Para, tri2Para)
                 linKugl4.SetDatabaseDefaults(db)
                 linKugl4.ColorIndex = 50
                 btr.AppendEntity(linKugl4)
+                t.AddNewlyCreatedDBObject(linKugl4, True)
                 Dim linKugl5 As New Line(devet2Para, dva2Para)
                 linKugl5.SetDatabaseDefaults(db)
                 linKugl5.ColorIndex = 50
                 btr.AppendEntity(linKugl5)
+                t.AddNewlyCreatedDBObject(linKugl5, True)
                 Dim lokalPoint As Point3d
                 ' Moves left of osam2Para by the same distance stored as xD1, then down 1.6 *
                 ' dvaCet. This keeps the left part level with the square's side points.
@@ -153,66 +171,78 @@ Partial Public Module Module1
                 linKugl6.SetDatabaseDefaults(db)
                 linKugl6.ColorIndex = 50
                 btr.AppendEntity(linKugl6)
+                t.AddNewlyCreatedDBObject(linKugl6, True)
                 Dim lokalPoint2 As Point3d
                 lokalPoint2 = PolarPoint(lokalPoint, Pi * (315.0 / 180.0), 0.5657 * dvaCet)
                 Dim linKugl7 As New Line(lokalPoint, lokalPoint2)
                 linKugl7.SetDatabaseDefaults(db)
                 linKugl7.ColorIndex = 50
                 btr.AppendEntity(linKugl7)
+                t.AddNewlyCreatedDBObject(linKugl7, True)
                 Dim lokalPoint3 As Point3d
                 lokalPoint3 = PolarPoint(lokalPoint2, Pi * (0.0 / 180.0), 2 * dvaCet * kf1)
                 Dim linKugl8 As New Line(lokalPoint2, lokalPoint3)
                 linKugl8.SetDatabaseDefaults(db)
                 linKugl8.ColorIndex = 50
                 btr.AppendEntity(linKugl8)
+                t.AddNewlyCreatedDBObject(linKugl8, True)
                 Dim lokalPoint4 As Point3d
                 lokalPoint4 = PolarPoint(lokalPoint3, Pi * (270.0 / 180.0), 0.3 * dvaCet)
                 Dim linKugl9 As New Line(lokalPoint3, lokalPoint4)
                 linKugl9.SetDatabaseDefaults(db)
                 linKugl9.ColorIndex = 50
                 btr.AppendEntity(linKugl9)
+                t.AddNewlyCreatedDBObject(linKugl9, True)
                 Dim lokalPoint5 As Point3d
                 lokalPoint5 = PolarPoint(lokalPoint4, Pi * (0 / 180), 0.4 * dvaCet * kf1)
                 Dim linKugl10 As New Line(lokalPoint4, lokalPoint5)
                 linKugl10.SetDatabaseDefaults(db)
                 linKugl10.ColorIndex = 50
                 btr.AppendEntity(linKugl10)
+                t.AddNewlyCreatedDBObject(linKugl10, True)
                 Dim lokalPoint6 As Point3d
                 lokalPoint6 = PolarPoint(lokalPointVrh, Pi * (45 / 180), 0.5657 * dvaCet)
                 Dim linKugl11 As New Line(lokalPointVrh, lokalPoint6)
                 linKugl11.SetDatabaseDefaults(db)
                 linKugl11.ColorIndex = 50
                 btr.AppendEntity(linKugl11)
+                t.AddNewlyCreatedDBObject(linKugl11, True)
                 Dim lokalPoint7 As Point3d
                 lokalPoint7 = PolarPoint(lokalPoint6, Pi * (0 / 180), 2 * dvaCet * kf1)
                 Dim linKugl12 As New Line(lokalPoint6, lokalPoint7)
                 linKugl12.SetDatabaseDefaults(db)
                 linKugl12.ColorIndex = 50
                 btr.AppendEntity(linKugl12)
+                t.AddNewlyCreatedDBObject(linKugl12, True)
                 Dim lokalPoint8 As Point3d
                 lokalPoint8 = PolarPoint(lokalPoint7, Pi * (90.0 / 180.0), 0.3 * dvaCet)
                 Dim linKugl13 As New Line(lokalPoint7, lokalPoint8)
                 linKugl13.SetDatabaseDefaults(db)
                 linKugl13.ColorIndex = 50
                 btr.AppendEntity(linKugl13)
+                t.AddNewlyCreatedDBObject(linKugl13, True)
                 Dim lokalPoint9 As Point3d
                 lokalPoint9 = PolarPoint(lokalPoint8, Pi * (0 / 180), 0.4 * dvaCet * kf1)
                 Dim linKugl14 As New Line(lokalPoint8, lokalPoint9)
                 linKugl14.SetDatabaseDefaults(db)
                 linKugl14.ColorIndex = 50
                 btr.AppendEntity(linKugl14)
+                t.AddNewlyCreatedDBObject(linKugl14, True)
                 Dim linKugl15 As New Line(lokalPoint4, lokalPoint8)
                 linKugl15.SetDatabaseDefaults(db)
                 linKugl15.ColorIndex = 50
                 btr.AppendEntity(linKugl15)
+                t.AddNewlyCreatedDBObject(linKugl15, True)
                 Dim linKugl16 As New Line(lokalPoint2, lokalPoint6)
                 linKugl16.SetDatabaseDefaults(db)
                 linKugl16.ColorIndex = 50
                 btr.AppendEntity(linKugl16)
+                t.AddNewlyCreatedDBObject(linKugl16, True)
                 Dim linKuglKraj As New Line(lokalPoint5, lokalPoint9)
                 linKuglKraj.SetDatabaseDefaults(db)
                 linKuglKraj.ColorIndex = 50
                 btr.AppendEntity(linKuglKraj)
+                t.AddNewlyCreatedDBObject(linKuglKraj, True)
                 Dim lokalPoint10 As Point3d
                 ' lokalPoint9 sits (1.6 + 0.4 + 0.3) * dvaCet = 2.3 * dvaCet above the axis.
                 ' Dropping 0.7 puts lokalPoint10 at 1.6 * dvaCet, level with cetiriKuglicni, so
@@ -225,9 +255,11 @@ Partial Public Module Module1
                 Dim linKugl17 As New Line(lokalPoint10, cetiriKuglicni)
                 linKugl17.SetDatabaseDefaults(db)
                 btr.AppendEntity(linKugl17)
+                t.AddNewlyCreatedDBObject(linKugl17, True)
                 Dim linKugl18 As New Line(lokalPoint11, petKuglicni)
                 linKugl18.SetDatabaseDefaults(db)
                 btr.AppendEntity(linKugl18)
+                t.AddNewlyCreatedDBObject(linKugl18, True)
                 ' The record was added to the block table above, so the lookup by name finds it
                 ' inside this transaction.
                 Dim btrId = bt(btr.Name)
@@ -357,6 +389,8 @@ Partial Public Module Module1
                     t.Commit()
                     t.Dispose()
 
+                Else
+                    br.Dispose()
                 End If
             End If
 
