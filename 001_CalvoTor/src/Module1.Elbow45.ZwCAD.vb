@@ -69,6 +69,7 @@ Partial Public Module Module1
                 pLjb = New Line(pnt4, pnt5)
                 pLjb.SetDatabaseDefaults(dbCurrent)
                 recBlock.AppendEntity(pLjb)
+                tr.AddNewlyCreatedDBObject(pLjb, True)
 
                 pnt6 = PolarPoint(pnt5, 1.57079633, 3.2 * sirinaDN)          'tocka 4
 
@@ -76,6 +77,7 @@ Partial Public Module Module1
                 pLjb = New Line(pnt3, pnt6)
                 pLjb.SetDatabaseDefaults(dbCurrent)
                 recBlock.AppendEntity(pLjb)
+                tr.AddNewlyCreatedDBObject(pLjb, True)
 
                 pnt7 = PolarPoint(pnt5, 4.71238898, 0.7 * sirinaDN)          'tocka 5 tocka 6
 
@@ -99,51 +101,61 @@ Partial Public Module Module1
                 pLjb.SetDatabaseDefaults(dbCurrent)
                 pLjb.ColorIndex = 50
                 recBlock.AppendEntity(pLjb)
+                tr.AddNewlyCreatedDBObject(pLjb, True)
 
                 pLjb = New Line(pnt7, pnt8)
                 pLjb.SetDatabaseDefaults(dbCurrent)
                 pLjb.ColorIndex = 50
                 recBlock.AppendEntity(pLjb)
+                tr.AddNewlyCreatedDBObject(pLjb, True)
 
                 pLjb = New Line(pnt12, pnt13)
                 pLjb.SetDatabaseDefaults(dbCurrent)
                 pLjb.ColorIndex = 50
                 recBlock.AppendEntity(pLjb)
+                tr.AddNewlyCreatedDBObject(pLjb, True)
 
                 pLjb = New Line(pnt13, pnt8)
                 pLjb.SetDatabaseDefaults(dbCurrent)
                 recBlock.AppendEntity(pLjb)
+                tr.AddNewlyCreatedDBObject(pLjb, True)
                 pLjb.ColorIndex = 50
 
                 pLjb = New Line(pnt9, pnt10)
                 pLjb.SetDatabaseDefaults(dbCurrent)
                 pLjb.ColorIndex = 50
                 recBlock.AppendEntity(pLjb)
+                tr.AddNewlyCreatedDBObject(pLjb, True)
 
                 pLjb = New Line(pnt14, pnt15)
                 pLjb.SetDatabaseDefaults(dbCurrent)
                 pLjb.ColorIndex = 50
                 recBlock.AppendEntity(pLjb)
+                tr.AddNewlyCreatedDBObject(pLjb, True)
 
                 pLjb = New Line(pnt10, pnt15)
                 pLjb.SetDatabaseDefaults(dbCurrent)
                 pLjb.ColorIndex = 50
                 recBlock.AppendEntity(pLjb)
+                tr.AddNewlyCreatedDBObject(pLjb, True)
 
                 pLjb = New Line(pnt15, pnt16)
                 pLjb.SetDatabaseDefaults(dbCurrent)
                 pLjb.ColorIndex = 50
                 recBlock.AppendEntity(pLjb)
+                tr.AddNewlyCreatedDBObject(pLjb, True)
 
                 pLjb = New Line(pnt10, pnt11)
                 pLjb.SetDatabaseDefaults(dbCurrent)
                 pLjb.ColorIndex = 50
                 recBlock.AppendEntity(pLjb)
+                tr.AddNewlyCreatedDBObject(pLjb, True)
 
                 pLjb = New Line(pnt11, pnt16)
                 pLjb.SetDatabaseDefaults(dbCurrent)
                 pLjb.ColorIndex = 50
                 recBlock.AppendEntity(pLjb)
+                tr.AddNewlyCreatedDBObject(pLjb, True)
 
                 ' pnt5 to pnt15 are reused for the 45° leg; the lines of the straight leg were
                 ' already built from the old values. 5.49778714 is 315°, down and to the right.
@@ -152,6 +164,7 @@ Partial Public Module Module1
                 pLjb = New Line(pnt4, pnt5)
                 pLjb.SetDatabaseDefaults(dbCurrent)
                 recBlock.AppendEntity(pLjb)
+                tr.AddNewlyCreatedDBObject(pLjb, True)
 
                 ' 0.78539816 is 45°, square to the 315° leg, so pnt6 lies on the leg's far edge at
                 ' the full 3.2·sirinaDN width.
@@ -161,6 +174,7 @@ Partial Public Module Module1
                 pLjb = New Line(pnt3, pnt6)
                 pLjb.SetDatabaseDefaults(dbCurrent)
                 recBlock.AppendEntity(pLjb)
+                tr.AddNewlyCreatedDBObject(pLjb, True)
 
                 pnt8 = PolarPoint(pnt5, 4.71238898, 0.5657 * sirinaDN)
                 pnt9 = PolarPoint(pnt8, 5.49778714, 2 * decRad * kf)
@@ -178,51 +192,61 @@ Partial Public Module Module1
                 pLjb.SetDatabaseDefaults(dbCurrent)
                 pLjb.ColorIndex = 50
                 recBlock.AppendEntity(pLjb)
+                tr.AddNewlyCreatedDBObject(pLjb, True)
 
                 pLjb = New Line(pnt5, pnt8)
                 pLjb.SetDatabaseDefaults(dbCurrent)
                 pLjb.ColorIndex = 50
                 recBlock.AppendEntity(pLjb)
+                tr.AddNewlyCreatedDBObject(pLjb, True)
 
                 pLjb = New Line(pnt6, pnt12)
                 pLjb.SetDatabaseDefaults(dbCurrent)
                 pLjb.ColorIndex = 50
                 recBlock.AppendEntity(pLjb)
+                tr.AddNewlyCreatedDBObject(pLjb, True)
 
                 pLjb = New Line(pnt8, pnt12)
                 pLjb.SetDatabaseDefaults(dbCurrent)
                 pLjb.ColorIndex = 50
                 recBlock.AppendEntity(pLjb)
+                tr.AddNewlyCreatedDBObject(pLjb, True)
 
                 pLjb = New Line(pnt8, pnt9)
                 pLjb.SetDatabaseDefaults(dbCurrent)
                 pLjb.ColorIndex = 50
                 recBlock.AppendEntity(pLjb)
+                tr.AddNewlyCreatedDBObject(pLjb, True)
 
                 pLjb = New Line(pnt12, pnt13)
                 pLjb.SetDatabaseDefaults(dbCurrent)
                 pLjb.ColorIndex = 50
                 recBlock.AppendEntity(pLjb)
+                tr.AddNewlyCreatedDBObject(pLjb, True)
 
                 pLjb = New Line(pnt10, pnt14)
                 pLjb.SetDatabaseDefaults(dbCurrent)
                 pLjb.ColorIndex = 50
                 recBlock.AppendEntity(pLjb)
+                tr.AddNewlyCreatedDBObject(pLjb, True)
 
                 pLjb = New Line(pnt10, pnt11)
                 pLjb.SetDatabaseDefaults(dbCurrent)
                 pLjb.ColorIndex = 50
                 recBlock.AppendEntity(pLjb)
+                tr.AddNewlyCreatedDBObject(pLjb, True)
 
                 pLjb = New Line(pnt14, pnt15)
                 pLjb.SetDatabaseDefaults(dbCurrent)
                 pLjb.ColorIndex = 50
                 recBlock.AppendEntity(pLjb)
+                tr.AddNewlyCreatedDBObject(pLjb, True)
 
                 pLjb = New Line(pnt11, pnt15)
                 pLjb.SetDatabaseDefaults(dbCurrent)
                 pLjb.ColorIndex = 50
                 recBlock.AppendEntity(pLjb)
+                tr.AddNewlyCreatedDBObject(pLjb, True)
 
 
                 Dim Vstaviblok As ObjectId = btr.Item(recBlock.Name)
