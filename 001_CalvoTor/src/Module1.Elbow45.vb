@@ -344,6 +344,8 @@ Partial Public Module Module1
                     rt.Dispose()
                     tran.Commit()
                     tran.Dispose()
+                Else
+                    br.Dispose()
                 End If
 
             End If
