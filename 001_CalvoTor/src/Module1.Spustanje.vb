@@ -188,6 +188,8 @@ Partial Public Module Module1
                     tr.Commit()
                     tr.Dispose()
                     Exit Sub
+                Else
+                    br.Dispose()
                 End If
             Else
                 ' The existing definition keeps the geometry it was first built with. Later
@@ -248,6 +250,8 @@ Partial Public Module Module1
                     rat.Dispose()
                     tr.Commit()
                     tr.Dispose()
+                Else
+                    br.Dispose()
                 End If
             End If
         End Using
