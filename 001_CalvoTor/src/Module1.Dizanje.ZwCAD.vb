@@ -355,6 +355,8 @@ Partial Public Module Module1
                     Tr.Dispose()
 
 
+                Else
+                    blockRe.Dispose()
                 End If
             End If
         End Using
