@@ -258,6 +258,8 @@ Partial Public Module Module1
                     acRegAppTbl.Dispose()
                     acTrans.Commit()
                     acTrans.Dispose()
+                Else
+                    acBlkRef.Dispose()
                 End If
             Else
                 ' The definition already exists for this layer and size, so its geometry is not
