@@ -59,6 +59,7 @@ Partial Public Module Module1
                 acLine = New Line(Elb14, Elb15)
                 acLine.SetDatabaseDefaults(db)
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 ' 3.2 × sirinaDN equals the 1.6 up plus 1.6 down of the edges. With sirinaDN = 10,
                 ' Elb15 sits at y −16 and Elb16 at +16, level with Elb13, so this edge stays
@@ -67,6 +68,7 @@ Partial Public Module Module1
                 acLine = New Line(Elb13, Elb16)
                 acLine.SetDatabaseDefaults(db)
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 ' Colour-50 lines trace an outline 0.7 × sirinaDN beyond each pipe edge. Their end
                 ' caps step back 0.3 × sirinaDN, leaving the cap 0.4 × sirinaDN outside the edge.
@@ -86,51 +88,61 @@ Partial Public Module Module1
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb17, Elb18)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb112, Elb113)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb113, Elb18)
                 acLine.SetDatabaseDefaults(db)
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine.ColorIndex = 50
 
                 acLine = New Line(Elb19, Elb110)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb114, Elb115)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb110, Elb115)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb115, Elb116)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb110, Elb111)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb111, Elb116)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 ' The second leg leaves the mitre at 315°, which makes the 45° turn from the first
                 ' leg.
@@ -138,11 +150,13 @@ Partial Public Module Module1
                 acLine = New Line(Elb14, Elb21)
                 acLine.SetDatabaseDefaults(db)
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 Elb22 = PolarPoint(Elb21, 0.78539816, 3.2 * sirinaDN) '45 stupnjeva u radijanima
                 acLine = New Line(Elb13, Elb22)
                 acLine.SetDatabaseDefaults(db)
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 Elb23 = PolarPoint(Elb21, 4.71238898, 0.5657 * sirinaDN) '270 stupnjeva u radijanima
                 Elb24 = PolarPoint(Elb23, 5.49778714, 2 * decRad * kf) '315 stupnjeva u radijanima
@@ -156,51 +170,61 @@ Partial Public Module Module1
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb21, Elb23)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb22, Elb27)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb23, Elb27)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb23, Elb24)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb27, Elb28)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb25, Elb29)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb25, Elb26)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb29, Elb210)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb26, Elb210)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 ' The third group is built around OznakaDN2 with horizontal edge offsets, turned
                 ' 90° from the first group. Its legs run at 135° and 270°.
@@ -212,21 +236,25 @@ Partial Public Module Module1
                 acLine = New Line(Elb34, Elb35)
                 acLine.SetDatabaseDefaults(db)
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 Elb36 = PolarPoint(Elb35, 0.78539816, 3.2 * sirinaDN) '45 stupnjeva u radijanima
                 acLine = New Line(Elb33, Elb36)
                 acLine.SetDatabaseDefaults(db)
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 Elb37 = PolarPoint(Elb34, 4.71238898, 2 * decRad * kf) '270 stupnjeva u radijanima
                 acLine = New Line(Elb34, Elb37)
                 acLine.SetDatabaseDefaults(db)
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 Elb38 = PolarPoint(Elb37, 0, 3.2 * sirinaDN)
                 acLine = New Line(Elb33, Elb38)
                 acLine.SetDatabaseDefaults(db)
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 Elb39 = PolarPoint(Elb37, 3.92699082, 0.5657 * sirinaDN) '225 stupnjeva u radijanima
                 Elb310 = PolarPoint(Elb39, 4.71238898, 2 * decRad * kf) '270 stupnjeva u radijanima
@@ -240,51 +268,61 @@ Partial Public Module Module1
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb37, Elb39)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb38, Elb313)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb39, Elb313)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb39, Elb310)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb313, Elb314)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb311, Elb315)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb311, Elb312)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb315, Elb316)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(Elb312, Elb316)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 Dim blkRecId As ObjectId
                 blkRecId = blkTbl(acBlkTblRec.Name)
