@@ -65,6 +65,7 @@ Partial Public Module Module1
                 ln = New Line(T4, T8)
                 ln.SetDatabaseDefaults(odb)
                 btrBFH.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 ' 3.2·sirinaDN equals the two 1.6·sirinaDN offsets of T1 and T2 together.
                 Dim Txy As Point3d = PolarPoint(T8, 1.57079633, 3.2 * sirinaDN)
@@ -72,6 +73,7 @@ Partial Public Module Module1
                 ln = New Line(T3, Txy)
                 ln.SetDatabaseDefaults(odb)
                 btrBFH.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 'tlocrtice presjeka 2
 
@@ -101,16 +103,19 @@ Partial Public Module Module1
                 ln.SetDatabaseDefaults(odb)
                 ln.ColorIndex = 50
                 btrBFH.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 ln = New Line(t45, T7)
                 ln.SetDatabaseDefaults(odb)
                 ln.ColorIndex = 50
                 btrBFH.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 ln = New Line(T10, T11)
                 ln.SetDatabaseDefaults(odb)
                 ln.ColorIndex = 50
                 btrBFH.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 ' Here ColorIndex is set after AppendEntity. The line is still open for write in
                 ' the transaction, so it still ends up colour 50 like the other section lines.
@@ -118,36 +123,43 @@ Partial Public Module Module1
                 ln.SetDatabaseDefaults(odb)
                 btrBFH.AppendEntity(ln)
                 ln.ColorIndex = 50
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 ln = New Line(T6, T5)
                 ln.SetDatabaseDefaults(odb)
                 ln.ColorIndex = 50
                 btrBFH.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 ln = New Line(T12, T13)
                 ln.SetDatabaseDefaults(odb)
                 ln.ColorIndex = 50
                 btrBFH.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 ln = New Line(T5, T13)
                 ln.SetDatabaseDefaults(odb)
                 ln.ColorIndex = 50
                 btrBFH.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 ln = New Line(T13, T14)
                 ln.SetDatabaseDefaults(odb)
                 ln.ColorIndex = 50
                 btrBFH.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 ln = New Line(T5, T9)
                 ln.SetDatabaseDefaults(odb)
                 ln.ColorIndex = 50
                 btrBFH.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 ln = New Line(T9, T14)
                 ln.SetDatabaseDefaults(odb)
                 ln.ColorIndex = 50
                 btrBFH.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 'Tocke presjeka 1
                 Dim P5 As Point3d = PolarPoint(T4, 5.49778714, 2 * decRad * kf)
@@ -155,12 +167,14 @@ Partial Public Module Module1
                 ln = New Line(T4, P5)
                 ln.SetDatabaseDefaults(odb)
                 btrBFH.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 Dim P4 As Point3d = PolarPoint(P5, 0.78539816, 3.2 * sirinaDN)
 
                 ln = New Line(T3, P4)
                 ln.SetDatabaseDefaults(odb)
                 btrBFH.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 Dim P6 As Point3d = PolarPoint(P5, 4.71238898, 0.5657 * sirinaDN)
 
@@ -182,52 +196,62 @@ Partial Public Module Module1
                 ln.SetDatabaseDefaults(odb)
                 ln.ColorIndex = 50
                 btrBFH.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
 
                 ln = New Line(P5, P6)
                 ln.SetDatabaseDefaults(odb)
                 ln.ColorIndex = 50
                 btrBFH.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 ln = New Line(P4, P1)
                 ln.SetDatabaseDefaults(odb)
                 ln.ColorIndex = 50
                 btrBFH.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 ln = New Line(P6, P1)
                 ln.SetDatabaseDefaults(odb)
                 ln.ColorIndex = 50
                 btrBFH.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 ln = New Line(P6, P7)
                 ln.SetDatabaseDefaults(odb)
                 ln.ColorIndex = 50
                 btrBFH.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 ln = New Line(P1, P2)
                 ln.SetDatabaseDefaults(odb)
                 ln.ColorIndex = 50
                 btrBFH.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 ln = New Line(P8, P3)
                 ln.SetDatabaseDefaults(odb)
                 ln.ColorIndex = 50
                 btrBFH.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 ln = New Line(P8, P9)
                 ln.SetDatabaseDefaults(odb)
                 ln.ColorIndex = 50
                 btrBFH.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 ln = New Line(P3, P10)
                 ln.SetDatabaseDefaults(odb)
                 ln.ColorIndex = 50
                 btrBFH.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
                 ln = New Line(P9, P10)
                 ln.SetDatabaseDefaults(odb)
                 ln.ColorIndex = 50
                 btrBFH.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
 
 
 
@@ -335,6 +359,7 @@ Partial Public Module Module1
                 ' data for the lists.
                 br.XData = rb
                 br1.XData = rb
+                rb.Dispose()
 
                 ' Forces Z to 0 so the references lie in the XY plane whatever Z the insertion
                 ' point had.
@@ -458,6 +483,7 @@ Partial Public Module Module1
 
                 br.XData = rb
                 br1.XData = rb
+                rb.Dispose()
 
                 br.Position = New Point3d(br.Position.X, br.Position.Y, 0)
                 br1.Position = New Point3d(br1.Position.X, br1.Position.Y, 0)
