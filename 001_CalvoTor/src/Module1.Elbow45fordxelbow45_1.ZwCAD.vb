@@ -80,12 +80,14 @@ Partial Public Module Module1
 				oLine = New Line(pnt3, pnt5)
 				oLine.SetDatabaseDefaults(db)
 				oBlkTblRec.AppendEntity(oLine)
+				oTrans.AddNewlyCreatedDBObject(oLine, True)
 
 				pnt6 = PolarPoint(pnt5, 4.71238898, 3.2 * sirinaDN)
 
 				oLine = New Line(pnt4, pnt6)
 				oLine.SetDatabaseDefaults(db)
 				oBlkTblRec.AppendEntity(oLine)
+				oTrans.AddNewlyCreatedDBObject(oLine, True)
 				'Line 2
 
 				pnt7 = PolarPoint(pnt6, 4.71238898, 0.7 * sirinaDN)
@@ -116,61 +118,73 @@ Partial Public Module Module1
 				oLine.SetDatabaseDefaults(db)
 				oLine.ColorIndex = 50
 				oBlkTblRec.AppendEntity(oLine)
+				oTrans.AddNewlyCreatedDBObject(oLine, True)
 
 				oLine = New Line(pnt7, pnt8)
 				oLine.SetDatabaseDefaults(db)
 				oLine.ColorIndex = 50
 				oBlkTblRec.AppendEntity(oLine)
+				oTrans.AddNewlyCreatedDBObject(oLine, True)
 
 				oLine = New Line(pnt12, pnt13)
 				oLine.SetDatabaseDefaults(db)
 				oLine.ColorIndex = 50
 				oBlkTblRec.AppendEntity(oLine)
+				oTrans.AddNewlyCreatedDBObject(oLine, True)
 
 				oLine = New Line(pnt13, pnt8)
 				oLine.SetDatabaseDefaults(db)
 				oLine.ColorIndex = 50
 				oBlkTblRec.AppendEntity(oLine)
+				oTrans.AddNewlyCreatedDBObject(oLine, True)
 
 				oLine = New Line(pnt9, pnt10)
 				oLine.SetDatabaseDefaults(db)
 				oLine.ColorIndex = 50
 				oBlkTblRec.AppendEntity(oLine)
+				oTrans.AddNewlyCreatedDBObject(oLine, True)
 
 				oLine = New Line(pnt14, pnt15)
 				oLine.SetDatabaseDefaults(db)
 				oLine.ColorIndex = 50
 				oBlkTblRec.AppendEntity(oLine)
+				oTrans.AddNewlyCreatedDBObject(oLine, True)
 
 				oLine = New Line(pnt10, pnt15)
 				oLine.SetDatabaseDefaults(db)
 				oLine.ColorIndex = 50
 				oBlkTblRec.AppendEntity(oLine)
+				oTrans.AddNewlyCreatedDBObject(oLine, True)
 
 				oLine = New Line(pnt15, pnt16)
 				oLine.SetDatabaseDefaults(db)
 				oLine.ColorIndex = 50
 				oBlkTblRec.AppendEntity(oLine)
+				oTrans.AddNewlyCreatedDBObject(oLine, True)
 
 				oLine = New Line(pnt10, pnt11)
 				oLine.SetDatabaseDefaults(db)
 				oLine.ColorIndex = 50
 				oBlkTblRec.AppendEntity(oLine)
+				oTrans.AddNewlyCreatedDBObject(oLine, True)
 
 				oLine = New Line(pnt11, pnt16)
 				oLine.SetDatabaseDefaults(db)
 				oLine.ColorIndex = 50
 				oBlkTblRec.AppendEntity(oLine)
+				oTrans.AddNewlyCreatedDBObject(oLine, True)
 
 				'Line4
 				pnt18 = PolarPoint(pnt3, 0.78539816, 2 * decRad * kf)
 				oLine = New Line(pnt3, pnt18)
 				oLine.SetDatabaseDefaults(db)
 				oBlkTblRec.AppendEntity(oLine)
+				oTrans.AddNewlyCreatedDBObject(oLine, True)
 				pnt19 = PolarPoint(pnt18, 5.49778714, 3.2 * sirinaDN)
 				oLine = New Line(pnt4, pnt19)
 				oLine.SetDatabaseDefaults(db)
 				oBlkTblRec.AppendEntity(oLine)
+				oTrans.AddNewlyCreatedDBObject(oLine, True)
 
 				pnt20 = PolarPoint(pnt19, 0, 0.5657 * sirinaDN)
 
@@ -194,51 +208,61 @@ Partial Public Module Module1
 				oLine.SetDatabaseDefaults(db)
 				oLine.ColorIndex = 50
 				oBlkTblRec.AppendEntity(oLine)
+				oTrans.AddNewlyCreatedDBObject(oLine, True)
 
 				oLine = New Line(pnt19, pnt20)
 				oLine.SetDatabaseDefaults(db)
 				oLine.ColorIndex = 50
 				oBlkTblRec.AppendEntity(oLine)
+				oTrans.AddNewlyCreatedDBObject(oLine, True)
 
 				oLine = New Line(pnt18, pnt3)
 				oLine.SetDatabaseDefaults(db)
 				oLine.ColorIndex = 50
 				oBlkTblRec.AppendEntity(oLine)
+				oTrans.AddNewlyCreatedDBObject(oLine, True)
 
 				oLine = New Line(pnt20, pnt3)
 				oLine.SetDatabaseDefaults(db)
 				oLine.ColorIndex = 50
 				oBlkTblRec.AppendEntity(oLine)
+				oTrans.AddNewlyCreatedDBObject(oLine, True)
 
 				oLine = New Line(pnt20, pnt21)
 				oLine.SetDatabaseDefaults(db)
 				oLine.ColorIndex = 50
 				oBlkTblRec.AppendEntity(oLine)
+				oTrans.AddNewlyCreatedDBObject(oLine, True)
 
 				oLine = New Line(pnt3, pnt4)
 				oLine.SetDatabaseDefaults(db)
 				oLine.ColorIndex = 50
 				oBlkTblRec.AppendEntity(oLine)
+				oTrans.AddNewlyCreatedDBObject(oLine, True)
 
 				oLine = New Line(pnt1, pnt5)
 				oLine.SetDatabaseDefaults(db)
 				oLine.ColorIndex = 50
 				oBlkTblRec.AppendEntity(oLine)
+				oTrans.AddNewlyCreatedDBObject(oLine, True)
 
 				oLine = New Line(pnt1, pnt2)
 				oLine.SetDatabaseDefaults(db)
 				oLine.ColorIndex = 50
 				oBlkTblRec.AppendEntity(oLine)
+				oTrans.AddNewlyCreatedDBObject(oLine, True)
 
 				oLine = New Line(pnt5, pnt6)
 				oLine.SetDatabaseDefaults(db)
 				oLine.ColorIndex = 50
 				oBlkTblRec.AppendEntity(oLine)
+				oTrans.AddNewlyCreatedDBObject(oLine, True)
 
 				oLine = New Line(pnt2, pnt6)
 				oLine.SetDatabaseDefaults(db)
 				oLine.ColorIndex = 50
 				oBlkTblRec.AppendEntity(oLine)
+				oTrans.AddNewlyCreatedDBObject(oLine, True)
 
 				Dim oLid As ObjectId
 				oLid = oBlkTbl.Item(oBlkTblRec.Name)
