@@ -153,47 +153,58 @@ Partial Public Module Module1
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point8, point10)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point9, point14)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point10, point14)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point11, point12)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point15, point16)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point12, point13)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point16, point17)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point12, point16)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point13, point17)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
                 ' These two wall lines get no ColorIndex, so they keep the database default
                 ' colour, unlike the colour 50 outline lines.
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point13, point5)
                 myLine.SetDatabaseDefaults(currentdoc)
                 btr.AppendEntity(myLine)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point17, point6)
                 myLine.SetDatabaseDefaults(currentdoc)
                 btr.AppendEntity(myLine)
@@ -204,58 +215,70 @@ Partial Public Module Module1
                 point18 = PolarPoint(point1, 3.14159265, 0.6627 * faktor_smanji * kf2 + (4.4 - kfb1) * faktor_rasti * kf1 + 0.4 * faktor_rasti)
                 point19 = PolarPoint(point18, 4.71238898, 1.6 * faktor_rasti)
                 point20 = PolarPoint(point19, 1.57079633, 3.2 * faktor_rasti)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point19, point20)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
                 point21 = PolarPoint(point19, 5.49778714, 0.5657 * faktor_rasti)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point19, point21)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
                 point22 = PolarPoint(point21, 0, 2 * faktor_rasti * kf1)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point21, point22)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
                 point23 = PolarPoint(point22, 4.71238898, 0.3 * faktor_rasti)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point22, point23)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
                 point24 = PolarPoint(point23, 0, 0.4 * faktor_rasti * kf1)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point23, point24)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
                 point25 = PolarPoint(point20, 0.78539816, 0.5657 * faktor_rasti)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point20, point25)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
                 point26 = PolarPoint(point25, 0, 2 * faktor_rasti * kf1)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point25, point26)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
                 point27 = PolarPoint(point26, 1.57079633, 0.3 * faktor_rasti)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point26, point27)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
                 point28 = PolarPoint(point27, 0, 0.4 * faktor_rasti * kf1)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point27, point28)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point23, point27)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point21, point25)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point24, point28)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
@@ -270,54 +293,65 @@ Partial Public Module Module1
                 ' faktor_rasti at the left end; DN 110: 15.8125 and 11.
                 point32 = PolarPoint(point31, 4.71238898, 2.3 * faktor_rasti)
                 point33 = PolarPoint(point32, 1.57079633, 4.6 * faktor_rasti)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point32, point33)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
                 point34 = PolarPoint(point32, 3.14159265, 0.4 * faktor_rasti * kf1)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point32, point34)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
                 point35 = PolarPoint(point34, 1.57079633, 0.3 * faktor_rasti)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point34, point35)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
                 point36 = PolarPoint(point35, 3.14159265, 2 * faktor_rasti * kf1)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point35, point36)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
                 point37 = PolarPoint(point36, 2.35619449, 0.5657 * faktor_rasti)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point36, point37)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
                 point38 = PolarPoint(point33, 3.14159265, 0.4 * faktor_rasti * kf1)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point33, point38)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
                 point39 = PolarPoint(point38, 4.71238898, 0.3 * faktor_rasti)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point38, point34)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
                 point40 = PolarPoint(point39, 3.14159265, 2 * faktor_rasti * kf1)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point39, point40)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
                 point41 = PolarPoint(point40, 3.92699082, 0.5657 * faktor_rasti)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point40, point41)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point36, point40)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
                 btr.AppendEntity(myLine)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point37, point41)
                 myLine.SetDatabaseDefaults(currentdoc)
                 myLine.ColorIndex = 50
@@ -325,15 +359,19 @@ Partial Public Module Module1
 
                 ' The lower wall is drawn in two pieces that stop at point5 and point6, leaving
                 ' the branch opening; the upper wall runs unbroken from point29 to point41.
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point30, point5)
                 myLine.SetDatabaseDefaults(currentdoc)
                 btr.AppendEntity(myLine)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point6, point37)
                 myLine.SetDatabaseDefaults(currentdoc)
                 btr.AppendEntity(myLine)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
                 myLine = New Line(point29, point41)
                 myLine.SetDatabaseDefaults(currentdoc)
                 btr.AppendEntity(myLine)
+                currentTransaction.AddNewlyCreatedDBObject(myLine, True)
 
                 Dim btAsocijativeReference As ObjectId
                 btAsocijativeReference = bt(btr.Name)
