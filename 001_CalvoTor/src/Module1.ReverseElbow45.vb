@@ -300,6 +300,8 @@ Partial Public Module Module1
                     myT.Commit()
                     myT.Dispose()
 
+                Else
+                    bkRef2.Dispose()
                 End If
 
             Else
@@ -390,6 +392,8 @@ Partial Public Module Module1
                     rat.Dispose()
                     myT.Commit()
                     myT.Dispose()
+                Else
+                    bkRef.Dispose()
                 End If
             End If
 
