@@ -41,12 +41,14 @@ Partial Public Module Module1
                 cir1.Radius = 1.6 * sirinaDN
                 cir1.ColorIndex = 50
                 btr.AppendEntity(cir1)
+                trans.AddNewlyCreatedDBObject(cir1, True)
                 Dim cir2 As New Circle
                 cir2.SetDatabaseDefaults(db)
                 cir2.Center = tocka
                 cir2.Radius = 2.3 * sirinaDN
                 cir2.ColorIndex = 50
                 btr.AppendEntity(cir2)
+                trans.AddNewlyCreatedDBObject(cir2, True)
                 Dim bld As ObjectId = bt(btr.Name)
                 Dim blf As New BlockReference(tocka, bld)
                 ' Reset so that a value left from an earlier call cannot count as an accepted
