@@ -56,12 +56,14 @@ Partial Public Module Module1
                 circbig.Radius = 1.6 * debeljina
                 circbig.ColorIndex = 50
                 acBlkTblRec.AppendEntity(circbig)
+                acTrans.AddNewlyCreatedDBObject(circbig, True)
                 circsmal = New Circle
                 circsmal.SetDatabaseDefaults(acCurDb)
                 circsmal.Center = pointCentar
                 circsmal.Radius = 2.3 * debeljina
                 circsmal.ColorIndex = 50
                 acBlkTblRec.AppendEntity(circsmal)
+                acTrans.AddNewlyCreatedDBObject(circsmal, True)
 
                 Dim pCentar As Point3d
                 ' This distance must stay equal to odstojanjeSD, stored in the XData below. With
@@ -81,6 +83,7 @@ Partial Public Module Module1
                 l.SetDatabaseDefaults(acCurDb)
                 l.ColorIndex = 50
                 acBlkTblRec.AppendEntity(l)
+                acTrans.AddNewlyCreatedDBObject(l, True)
                 Dim p21 As Point3d
                 p21 = PolarPoint(p1, 3.14159265, 0.4 * kDNmanji * kf2)
                 Dim l21 As Line
@@ -88,6 +91,7 @@ Partial Public Module Module1
                 l21.SetDatabaseDefaults(acCurDb)
                 l21.ColorIndex = 50
                 acBlkTblRec.AppendEntity(l21)
+                acTrans.AddNewlyCreatedDBObject(l21, True)
                 Dim p3 As Point3d
                 p3 = PolarPoint(p21, 1.57079633, 0.3 * kDNmanji)
                 Dim l3 As Line
@@ -95,6 +99,7 @@ Partial Public Module Module1
                 l3.SetDatabaseDefaults(acCurDb)
                 l3.ColorIndex = 50
                 acBlkTblRec.AppendEntity(l3)
+                acTrans.AddNewlyCreatedDBObject(l3, True)
                 Dim p4 As Point3d
                 p4 = PolarPoint(p3, 3.14159265, 2 * kDNmanji * kf2)
                 Dim l4 As Line
@@ -102,6 +107,7 @@ Partial Public Module Module1
                 l4.SetDatabaseDefaults(acCurDb)
                 l4.ColorIndex = 50
                 acBlkTblRec.AppendEntity(l4)
+                acTrans.AddNewlyCreatedDBObject(l4, True)
                 Dim p5 As Point3d
                 ' 0.5657 is about 0.4 times the square root of 2, so at 135 degrees this diagonal
                 ' moves 0.4 times kDNmanji both left and up. The one drawn at 225 degrees from p41
@@ -112,6 +118,7 @@ Partial Public Module Module1
                 l5.SetDatabaseDefaults(acCurDb)
                 l5.ColorIndex = 50
                 acBlkTblRec.AppendEntity(l5)
+                acTrans.AddNewlyCreatedDBObject(l5, True)
                 Dim p211 As Point3d
                 p211 = PolarPoint(p2, 3.14159265, 0.4 * kDNmanji * kf2)
                 Dim l211 As Line
@@ -119,6 +126,7 @@ Partial Public Module Module1
                 l211.SetDatabaseDefaults(acCurDb)
                 l211.ColorIndex = 50
                 acBlkTblRec.AppendEntity(l211)
+                acTrans.AddNewlyCreatedDBObject(l211, True)
                 Dim p31 As Point3d
                 p31 = PolarPoint(p211, 4.71238898, 0.3 * kDNmanji)
                 Dim l31 As Line
@@ -126,6 +134,7 @@ Partial Public Module Module1
                 l31.SetDatabaseDefaults(acCurDb)
                 l31.ColorIndex = 50
                 acBlkTblRec.AppendEntity(l31)
+                acTrans.AddNewlyCreatedDBObject(l31, True)
                 Dim p41 As Point3d
                 p41 = PolarPoint(p31, 3.14159265, 2 * kDNmanji * kf2)
                 Dim l41 As Line
@@ -133,6 +142,7 @@ Partial Public Module Module1
                 l41.SetDatabaseDefaults(acCurDb)
                 l41.ColorIndex = 50
                 acBlkTblRec.AppendEntity(l41)
+                acTrans.AddNewlyCreatedDBObject(l41, True)
                 Dim p51 As Point3d
                 p51 = PolarPoint(p41, 3.92699082, 0.5657 * kDNmanji)
                 Dim l51 As Line
@@ -141,16 +151,19 @@ Partial Public Module Module1
                 l51.ColorIndex = 50
 
                 acBlkTblRec.AppendEntity(l51)
+                acTrans.AddNewlyCreatedDBObject(l51, True)
                 Dim l61 As Line
                 l61 = New Line(p4, p41)
                 l61.SetDatabaseDefaults(acCurDb)
                 l61.ColorIndex = 50
                 acBlkTblRec.AppendEntity(l61)
+                acTrans.AddNewlyCreatedDBObject(l61, True)
                 Dim l612 As Line
                 l612 = New Line(p5, p51)
                 l612.SetDatabaseDefaults(acCurDb)
                 l612.ColorIndex = 50
                 acBlkTblRec.AppendEntity(l612)
+                acTrans.AddNewlyCreatedDBObject(l612, True)
 
                 Dim pCent As Point3d
                 ' 5.51524044 rad is about 316 degrees and 0.767944871 about 44 degrees, both at
@@ -163,6 +176,7 @@ Partial Public Module Module1
                 ' other parts at 50.
                 l63.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(l63)
+                acTrans.AddNewlyCreatedDBObject(l63, True)
 
                 Dim pCent2 As Point3d
                 pCent2 = PolarPoint(pointCentar, 0.767944871, 2.3 * debeljina)
@@ -170,6 +184,7 @@ Partial Public Module Module1
                 l64 = New Line(p51, pCent2)
                 l64.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(l64)
+                acTrans.AddNewlyCreatedDBObject(l64, True)
                 node = acBlkTbl(acBlkTblRec.Name)
                 Dim imens As New BlockReference(pointCentar, node)
                 ' Reset before Drag so a value left by an earlier call cannot make this insert
@@ -457,6 +472,8 @@ Partial Public Module Module1
                     acRegAppTbl.Dispose()
                     acTrans.Commit()
                     acTrans.Dispose()
+                Else
+                    imens1.Dispose()
                 End If
 
             End If
