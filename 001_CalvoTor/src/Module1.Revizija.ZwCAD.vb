@@ -181,6 +181,13 @@ Partial Public Module Module1
                 Dim Linija_6 As New Line(Pnt25, Pnt19)
                 Linija_6.SetDatabaseDefaults(Db)
                 BlkTblRec.AppendEntity(Linija_6)
+                For Each novi As Entity In New Entity() {krug, Linija, Li_O_P_K, Li_O_P_Z_K, Li_O_P_Z_Z_K, Li_D_O_P_K,
+                        Li_O_C_K, Li_O_C_Z_K, Li_O_C_Z_Z_K, Li_D_O_C_K, Li_D_P_O_K, Li_P_O_K, Li_D_D_O_K,
+                        Linija_2, Li_O_P_K_2, Li_O_P_Z_K_2, Li_O_P_Z_Z_K_2, Li_D_O_P_K_2, Li_O_C_K_2,
+                        Li_O_C_Z_K_2, Li_O_C_Z_Z_K_2, Li_D_O_C_K_2, Li_D_P_O_K_2, Li_D_D_O_K_2,
+                        Linija_3, Linija_4, Linija_5, Linija_6}
+                    tr.AddNewlyCreatedDBObject(novi, True)
+                Next
                 Dim objId As ObjectId = BlkTbl.Item(BlkTblRec.Name)
                 ' The reference starts at the block origin with rotation dbRot, and the drag sets
                 ' its final position.
@@ -261,6 +268,8 @@ Partial Public Module Module1
                     ' next call.
                     tr.Commit()
                     tr.Dispose()
+                Else
+                    blk.Dispose()
                 End If
             Else
                 ' The definition already exists, so only a reference to it is dragged. Nothing
@@ -323,6 +332,8 @@ Partial Public Module Module1
                     RegTbl.Dispose()
                     tr.Commit()
                     tr.Dispose()
+                Else
+                    blk.Dispose()
                 End If
             End If
         End Using
