@@ -640,9 +640,9 @@ Partial Public Module Module1
                             t.Commit() '关闭事物处理
                         End If
                     End Using
-                    ' This adds 1.2*dopr3, which is 3.75 for "DN 110/75", so 13.25 is added in
+                    ' This adds 1.2*dopr2, which is 4.125 for "DN 110/75", so 13.625 is added in
                     ' total.
-                    visay_y = visay_y + 4.4 * dopr3 * sirGLAVE + 0.4 * dopr3 - (2.4 * dopr3 * sirGLAVE + 0.4 * dopr3)
+                    visay_y = visay_y + 4.4 * dopr2 * sirGLAVE + 0.4 * dopr2 - (2.4 * dopr2 * sirGLAVE + 0.4 * dopr2)
                 End If
 
             Next
