@@ -566,7 +566,7 @@ Partial Public Module Module1
 
                         End If
                     End Using
-                    dgndbl_RazmakOdStupa = dgndbl_RazmakOdStupa + 4.4 * dbl_Rev_R2 * debljina_linije + 0.2 * dbl_Rev_R2 * 2 - (2.4 * dbl_Rev_R2 * debljina_linije + 0.2 * dbl_Rev_R2 * 2)
+                    dgndbl_RazmakOdStupa = dgndbl_RazmakOdStupa + 4.4 * dbl_Rev_R1 * debljina_linije + 0.2 * dbl_Rev_R1 * 2 - (2.4 * dbl_Rev_R1 * debljina_linije + 0.2 * dbl_Rev_R1 * 2)
                 End If
 
             Next
