@@ -65,11 +65,13 @@ Partial Public Module Module1
                 arc1.Center = ptS
                 arc1.SetDatabaseDefaults(db)
                 btrElbow.AppendEntity(arc1)
+                tr.AddNewlyCreatedDBObject(arc1, True)
 
                 arc2 = New Arc(ptS, 2 * decRad * kf + (3.2 * sirinaDN), 0, 1.57079633)
                 arc2.Center = ptS
                 arc2.SetDatabaseDefaults(db)
                 btrElbow.AppendEntity(arc2)
+                tr.AddNewlyCreatedDBObject(arc2, True)
 
                 Dim ptG As Point3d = PolarPoint(ptE, 1.57079633, 3.2 * sirinaDN)
 
@@ -94,51 +96,61 @@ Partial Public Module Module1
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 btrElbow.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(ptH, ptI)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 btrElbow.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(ptM, ptN)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 btrElbow.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(ptN, ptI)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 btrElbow.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(ptJ, ptK)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 btrElbow.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(ptO, ptP)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 btrElbow.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(ptK, ptP)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 btrElbow.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(ptP, ptR)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 btrElbow.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(ptK, ptL)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 btrElbow.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(ptL, ptR)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 btrElbow.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 ' Unlike the left end, the lower end starts with the 45 degree widening of
                 ' 0.4*sirinaDN per side at the arc. It then runs a body 2*decRad*kf long and ends
@@ -158,51 +170,61 @@ Partial Public Module Module1
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 btrElbow.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(ptAa, ptCc)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 btrElbow.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(ptBb, ptA1)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 btrElbow.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(ptCc, ptA1)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 btrElbow.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(ptCc, ptDd)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 btrElbow.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(ptA1, ptGg)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 btrElbow.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(ptEe, ptHh)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 btrElbow.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(ptEe, ptFf)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 btrElbow.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(ptHh, ptJj)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 btrElbow.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(ptFf, ptJj)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 btrElbow.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 Dim acblkTblId As ObjectId
                 acblkTblId = bt.Item(btrElbow.Name)
@@ -328,6 +350,7 @@ Partial Public Module Module1
                     tr.Dispose()
                     Exit Sub
                 End If
+                acBlkRef.Dispose()
             Else
                 ' Reuses the stored definition without rebuilding any geometry; placement and
                 ' XData then follow the same steps as the first branch.
@@ -434,6 +457,8 @@ Partial Public Module Module1
                     acRegAppTbl.Dispose()
                     tr.Commit()
                     tr.Dispose()
+                Else
+                    blkRef.Dispose()
                 End If
 
             End If
