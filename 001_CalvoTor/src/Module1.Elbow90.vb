@@ -251,6 +251,8 @@ Partial Public Module Module1
                     regTable.Dispose()
                     tr.Commit()
                     tr.Dispose()
+                Else
+                    blockRefCnt.Dispose()
                 End If
             Else
 
@@ -320,6 +322,8 @@ Partial Public Module Module1
                     regTable.Dispose()
                     tr.Commit()
                     tr.Dispose()
+                Else
+                    blockRefCnt.Dispose()
                 End If
 
 
