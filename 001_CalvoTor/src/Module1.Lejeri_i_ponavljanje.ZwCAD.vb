@@ -29,6 +29,7 @@ Partial Public Module Module1
                     acLyrTblRec.IsHidden = False
                     acLyrTblRec.IsLocked = False
                     acLyrTblRec.IsOff = False
+                    acTrans.Commit()
                     Return True
                 End If
             Next
