@@ -192,7 +192,7 @@ Partial Public Module Module1
                             nastavci = nastavci.Replace(".", ",")
                         End If
 
-                        If Left(sif, 3) = "MELREMEX" Then
+                        If Left(sif, 8) = "MELREMEX" Then
                             If nazFit = "R45+L45" Then
                                 If nazFit = "R45+L45" Then
                                     ListaO1(BrojacO1) = "R45:" & prfl4 & ":" & prmj & ":" & zklp & ":" & opis & ":1"
