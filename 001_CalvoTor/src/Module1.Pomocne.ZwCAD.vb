@@ -31,7 +31,7 @@ Partial Public Module Module1
         pi = New Point3d(p.X, p.Y, 0)
 
         'Biranje druge tocke
-        If res.Status <> PromptStatus.Cancel Then 'if the answer is not Escape then...
+        If res.Status = PromptStatus.OK Then 'if a point was picked then...
 
             opt.Message = vbLf & "Oznaci drugu tocku: "
             ' The base point makes the second prompt rubber-band from the first point.
@@ -42,7 +42,7 @@ Partial Public Module Module1
             p = res.Value
             pf = New Point3d(p.X, p.Y, 0)
 
-            If res.Status <> PromptStatus.Cancel Then
+            If res.Status = PromptStatus.OK Then
                 Using acTrans As Transaction = acCurDb.TransactionManager.StartTransaction()
 
                     acBlkTbl = acTrans.GetObject(acCurDb.BlockTableId,
