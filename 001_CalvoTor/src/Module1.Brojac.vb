@@ -11,9 +11,8 @@ Partial Public Module Module1
     ''' into records, sums records with equal keys and fills the grid of frm10_b.
     ''' </summary>
     Sub brojac()
-        ' These are declared once for the whole method, so an entity with fewer than 15 fields
-        ' keeps the previous entity's values in the fields it lacks. Only the first entity sees
-        ' "0" for a missing field.
+        ' These are declared once for the whole method and set back to "0" before each entity
+        ' is read, so every entity sees "0" for a field it lacks.
         Dim h1 As String = "0"
         Dim h2 As String = "0"
         Dim h3 As String = "0"
@@ -102,6 +101,7 @@ Partial Public Module Module1
 
                         'reading
                         Dim podatak As Integer = 0
+                        h1 = "0" : h2 = "0" : h3 = "0" : h4 = "0" : h5 = "0" : h6 = "0" : h7 = "0" : h8 = "0" : h9 = "0" : h10 = "0" : h11 = "0" : h12 = "0" : h13 = "0" : h14 = "0" : h15 = "0"
 
                         ' ISSObjekt data is preferred; ISSObjekt3D is read only when the entity
                         ' has no ISSObjekt data. The selection filter admits only entities
