@@ -53,8 +53,8 @@ Partial Public Module Module1
             Dim ids As ObjectIdCollection = New ObjectIdCollection()
             Dim brojac As Integer = 0
             ids = New ObjectIdCollection(SS.GetObjectIds())
-            ' The fields are declared outside this loop, so a block with fewer XData items keeps
-            ' the previous block's values for the missing positions.
+            ' The fields are declared outside this loop and are reset to "0" for each block, so a
+            ' block with fewer XData items gets "0" for the missing positions.
             For Each id As ObjectId In ids
                 Dim obj As Entity = trans.GetObject(id, OpenMode.ForRead)
                 If TypeOf (obj) Is BlockReference Then
@@ -76,6 +76,9 @@ Partial Public Module Module1
                     End If
 
                     Dim indeks As Integer = 0
+                    cijev1 = "0" : kolj1 = "0" : slivnik1 = "0" : odzracnik1 = "0" : ventil1 = "0"
+                    regulator1 = "0" : wc_skoljka1 = "0" : pisoar1 = "0" : bide1 = "0" : tus_kada1 = "0"
+                    lezeca_kada1 = "0" : oznakaBloka = "0" : umivaonik1 = "0" : vrstaSanitarije = "0" : perilica_suda1 = "0"
                     ' Item 0 of the returned buffer is the application name itself, so the fields
                     ' start at index 1.
                     For Each tv As TypedValue In br.GetXDataForApplication("ISSObjekt")
