@@ -281,6 +281,8 @@ Partial Public Module Module1
                     acTrans.Dispose()
 
                     Exit Sub
+                Else
+                    acBlkRef.Dispose()
                 End If
 
             Else 'Ako blokot veke postoi vo konkretniot crtez
@@ -354,6 +356,8 @@ Partial Public Module Module1
                     acRegAppTbl.Dispose()
                     acTrans.Commit()
                     acTrans.Dispose()
+                Else
+                    acBlkRef.Dispose()
                 End If
             End If
         End Using
