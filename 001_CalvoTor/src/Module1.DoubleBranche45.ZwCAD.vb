@@ -614,6 +614,8 @@ Partial Public Module Module1
                     DLReg.Dispose()
                     trans2.Commit()
                     trans2.Dispose()
+                Else
+                    Blok1.Dispose()
                 End If
             Else
                 ' This is the same name expression as above, so the lookup finds the definition
@@ -713,6 +715,8 @@ Partial Public Module Module1
                     DLReg.Dispose()
                     trans2.Commit()
                     trans2.Dispose()
+                Else
+                    Blok1.Dispose()
                 End If
             End If
         End Using
