@@ -662,6 +662,8 @@ Partial Public Module Module1
                     ' Confirmar los cambios
                     trB.Commit()
                     trB.Dispose()
+                Else
+                    blefr.Dispose()
                 End If
 
             Else
@@ -815,6 +817,8 @@ Partial Public Module Module1
                     trB.Commit()
                     trB.Dispose()
 
+                Else
+                    blefr.Dispose()
                 End If
             End If
 
