@@ -77,59 +77,70 @@ Partial Public Module Module1
                 acBlkTblRec.AppendEntity(acLine)
 
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd3, dtcrd5)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd4, dtcrd10)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd5, dtcrd10)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd6, dtcrd7)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd11, dtcrd12)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd7, dtcrd8)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd12, dtcrd13)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd7, dtcrd12)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd8, dtcrd13)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 ' These lines keep the colour set by SetDatabaseDefaults instead of colour index
                 ' 50. The same holds for the branch tip line below and the three joining lines at
@@ -139,10 +150,13 @@ Partial Public Module Module1
                 acLine.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd13, dtcrd14)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(acLine)
+
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 ' This is the left end of the main pipe; dtcrd29 onward builds the right end as
                 ' its mirror. The end face is 3.2·Dv tall, centred on the axis.
@@ -165,71 +179,84 @@ Partial Public Module Module1
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd17, dtcrd19)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd19, dtcrd20)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd20, dtcrd21)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd21, dtcrd22)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd18, dtcrd23)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd23, dtcrd24)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd24, dtcrd25)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd25, dtcrd26)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd21, dtcrd25)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd19, dtcrd23)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd22, dtcrd26)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
+
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 Dim dtcrd27 As Point3d = PolarPoint(dtcrd26, 4.71238898, 0.7 * dbDNveci)
                 Dim dtcrd28 As Point3d = PolarPoint(dtcrd22, 1.57079633, 0.7 * dbDNveci)
@@ -252,80 +279,95 @@ Partial Public Module Module1
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd30, dtcrd32)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd32, dtcrd33)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd33, dtcrd34)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd34, dtcrd35)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd31, dtcrd36)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd36, dtcrd32)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd37, dtcrd38)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd38, dtcrd39)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd34, dtcrd38)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd35, dtcrd39)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acLine.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd28, dtcrd9)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd14, dtcrd35)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(acLine)
 
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(dtcrd27, dtcrd39)
 
                 acLine.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(acLine)
+
+                acTrans.AddNewlyCreatedDBObject(acLine, True)
 
                 ' The new record is already in the table inside this transaction, so the name
                 ' lookup finds it.
@@ -454,6 +496,8 @@ Partial Public Module Module1
                     acRegAppTbl.Dispose()
 
                     acTrans.Commit()
+                Else
+                    acBlkRef.Dispose()
                 End If
 
             Else
@@ -556,6 +600,8 @@ Partial Public Module Module1
                     acTrans.AddNewlyCreatedDBObject(acBlkRefR, True)
                     acRegAppTbl.Dispose()
                     acTrans.Commit()
+                Else
+                    acBlkRefR.Dispose()
                 End If
 
             End If
