@@ -35,7 +35,7 @@ Public Class Class1
             Err.Number = 0
             Putanja_Glavnog_Foldera = Trim(Registry.GetValue("HKEY_CURRENT_USER\Software\CADProgrami", "Putanja", Nothing))
             SetFocusToDwgView()
-            If Err.Number <> 0 Then
+            If Err.Number <> 0 Or Putanja_Glavnog_Foldera = "" Then
                 MsgBox("Nepotpuna instalacija aplikacije", vbOKOnly, "ISScad")
                 Err.Number = 0
                 Return
@@ -537,8 +537,9 @@ Friend NotInheritable Class ThumbnailReader
 
                     ' Bitmap image
                     If imageType = 2 Then
-                        ' These header fields are read from the bytes that follow the entry,
-                        ' before seeking to the data address. Only bitCount and clrUsed are kept.
+                        ' These header fields are read from the start of the image data at the
+                        ' data address. Only bitCount and clrUsed are kept.
+                        stm.Seek(address, SeekOrigin.Begin)
                         br.ReadBytes(14)
                         Dim bitCount As UShort = br.ReadUInt16
                         br.ReadBytes(4)
@@ -564,8 +565,11 @@ Friend NotInheritable Class ThumbnailReader
                                 ' 1024 = 1078, and for bitCount 24 it is 54.
                                 bw.Write(54UI + maxPaletteSize)
                                 bw.Write(bytes)
-
-                                Return New Bitmap(memory)
+                                bw.Flush()
+                                memory.Position = 0
+                                Using img As Bitmap = New Bitmap(memory)
+                                    Return New Bitmap(img)
+                                End Using
                             End Using
                         End Using
                     End If
@@ -577,7 +581,10 @@ Friend NotInheritable Class ThumbnailReader
                         Using memory As MemoryStream = New MemoryStream
                             ' Copies everything from the data address to the end of the file.
                             stm.CopyTo(memory, address)
-                            Return Bitmap.FromStream(memory)
+                            memory.Position = 0
+                            Using img As System.Drawing.Image = Bitmap.FromStream(memory)
+                                Return New Bitmap(img)
+                            End Using
                         End Using
                     End If
 
