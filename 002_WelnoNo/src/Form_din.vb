@@ -558,6 +558,7 @@ Public Class Form_din
     ''' level, and the file is read in that case too.
     ''' </summary>
     Private Sub RadioButton8_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton8.CheckedChanged
+        On Error Resume Next
         Dim tip_string As String
         Dim tip_podataka(14) As String
 
@@ -623,6 +624,7 @@ Public Class Form_din
     ''' leaves the building type as it is.
     ''' </summary>
     Private Sub RadioButton9_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton9.CheckedChanged
+        On Error Resume Next
         Dim tip_string As String
         Dim tip_podataka(14) As String
 
@@ -687,6 +689,7 @@ Public Class Form_din
     ''' leaves the building type as it is.
     ''' </summary>
     Private Sub RadioButton10_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton10.CheckedChanged
+        On Error Resume Next
         Dim tip_string As String
         Dim tip_podataka(14) As String
 
