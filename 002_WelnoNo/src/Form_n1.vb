@@ -93,7 +93,7 @@ Public Class Form_n1
     End Sub
 
     Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
-        On Error Resume Next
+        On Error GoTo greska_potvrde
         ' The marker circle is put on layer "ISScad_INFO", so the layer must exist before the
         ' Layer property is set.
         kreiraj_lejer("ISScad_INFO", 111)
@@ -697,8 +697,8 @@ Public Class Form_n1
                             Dim mystring() As String
                             ' Position ind_public in each list must exist. It does when the
                             ' palette rows and the stored list entries were built together, one
-                            ' entry per row. An index past the end throws, and under On Error
-                            ' Resume Next the rest of the loop still runs.
+                            ' entry per row. An index past the end throws, and the error handler
+                            ' then reports it and nothing is committed.
                             mystring = x_nivo.Split(";")
                             mystring(ind_public) = TextBox1.Text
 
@@ -836,6 +836,9 @@ Public Class Form_n1
         ' The dialog hides only after a successful confirm. Validation failures return earlier and
         ' leave it visible.
         Me.Hide()
+        Exit Sub
+greska_potvrde:
+        MsgBox(Err.Description, , Naziv_aplikacije)
     End Sub
 
     Private Sub TextBox1_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBox1.KeyPress
@@ -862,7 +865,7 @@ Public Class Form_n1
     End Sub
 
     Private Sub TextBox1_TextChanged(sender As Object, e As EventArgs) Handles TextBox1.TextChanged
-
+        If TextBox1.Text.Contains(";") Then TextBox1.Text = TextBox1.Text.Replace(";", "")
     End Sub
 
     Private Sub Form_n1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
