@@ -104,8 +104,8 @@ Partial Friend Module Module1_n
             ' keeps the pipe even though the temporary entities are erased afterwards in acTrans.
             Dim tr As Transaction = db2.TransactionManager.StartTransaction()
             Using tr
-                ' This catch is empty, so any failure here discards the pipe, its rings and its
-                ' XDATA without a message. Only the temporary circle and line are erased and
+                ' Any failure here discards the pipe, its rings and its XDATA and writes a
+                ' message. Only the temporary circle and line are erased and
                 ' committed.
                 Try
                     Dim circleEnt As Entity = TryCast(tr.GetObject(circleId, OpenMode.ForRead), Entity)
@@ -352,7 +352,7 @@ Partial Friend Module Module1_n
                             ' The ring profile and path were added in acTrans. They can be opened
                             ' here by id because trd is nested inside that still-open transaction.
                             Using trd As Transaction = db2.TransactionManager.StartTransaction()
-                                ' This catch is empty, so if a ring fails, trd is disposed without
+                                ' If a ring fails, a message is written and trd is disposed without
                                 ' Commit. That ring's changes are rolled back and the loop carries
                                 ' on with the next ring.
                                 Try
@@ -382,8 +382,10 @@ Partial Friend Module Module1_n
                                     '*****************************************
                                     '******************************************
                                     solid.BooleanOperation(BooleanOperationType.BoolUnite, solidt)
+                                    solidt.Erase()
                                     trd.Commit()
                                 Catch ex As Exception
+                                    ed.WriteMessage(vbLf & "Ring " & (i + 1).ToString & " was not added to the pipe: " & ex.Message)
                                 End Try
                             End Using
 
@@ -417,6 +419,7 @@ Partial Friend Module Module1_n
                     tr.Commit()
 
                 Catch ex As Exception
+                    ed.WriteMessage(vbLf & "The pipe could not be created: " & ex.Message)
                 End Try
             End Using
 
