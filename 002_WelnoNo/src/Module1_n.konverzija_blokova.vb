@@ -32,7 +32,12 @@ Partial Module Module1_n
             'ubacujemo blok u blok tabelu trenutnog citeza
             Using acPDB As Database = New Database(False, True)
                 ' Opened for reading only with FileShare.Read. No password is given.
+                Err.Clear()
                 acPDB.ReadDwgFile(ime_bloka, IO.FileShare.Read, True, vbNullString)
+                If Err.Number <> 0 Then
+                    Application.SetSystemVariable("INSUNITS", proslo_insunits) 'vracamo jedinice crtanja kakve su bile
+                    Exit Sub
+                End If
 
                 Using acTrans As Transaction = acDoc.TransactionManager.StartTransaction()
                     Dim blok_ime As String = ""
@@ -179,10 +184,10 @@ Partial Module Module1_n
             Using acView As ViewTableRecord = acEd.GetCurrentView
 
                 ' This moves the extents from world coordinates into the coordinates of the
-                ' current view, so that width, height and centre are measured in the view plane.
+                ' top view, so that width, height and centre are measured in the view plane.
                 acExts.TransformBy((Matrix3d.Rotation(
                             -acView.ViewTwist,
-                            acView.ViewDirection,
+                            Vector3d.ZAxis,
                             acView.Target) *
                             Matrix3d.Displacement(
                             acView.Target -
