@@ -38,8 +38,8 @@ Partial Module Module1_n
         If mypalleteWD.Visible Then
 
 
-            ' From here on, a runtime error does not stop the command; execution goes on with the
-            ' next statement. The selection check below depends on this, since it reads Err.Number
+            ' Until the selection has been read, a runtime error does not stop the command; execution
+            ' goes on with the next statement. The selection check below depends on this, since it reads Err.Number
             ' instead of catching an exception.
             On Error Resume Next
             PROVJERI_POSTAVKE()
@@ -60,6 +60,7 @@ Partial Module Module1_n
                 MsgBox("Označite etazu u izborniku prije pritiska na alat!", , Naziv_aplikacije)
                 Exit Sub
             End If
+            On Error GoTo 0
 
             ' The top row (INDEX 0) has no row above it, so nothing moves and the drawing is not
             ' touched.
@@ -365,6 +366,7 @@ Partial Module Module1_n
                 MsgBox("Označite etazu u izborniku prije pritiska na alat!", , Naziv_aplikacije)
                 Exit Sub
             End If
+            On Error GoTo 0
 
             ' The bottom row (INDEX = Count - 1) has no row below it, so nothing moves and the
             ' drawing is not touched.
