@@ -77,10 +77,9 @@ Partial Module Module1_n
                 ' reached on this path.
                 Return 0
             End If
-            ' InStr gives 0 when the K line has no ';', which includes an empty line. Only the K
-            ' line is tested here. The Q line is split as read, so a Q line with no ';' fills item
-            ' 0 only.
-            If InStr(1, linija, ";") = 0 Then
+            ' InStr gives 0 when a line has no ';', which includes an empty line. Both lines are
+            ' tested here, so either line without ';' sends both lists to the defaults.
+            If InStr(1, linija, ";") = 0 OrElse InStr(1, linija_q, ";") = 0 Then
 
                 SAMING_K.Item(0) = 3.6
                 SAMING_K.Item(1) = 0.5
