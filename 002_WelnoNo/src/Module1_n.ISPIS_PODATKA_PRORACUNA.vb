@@ -212,7 +212,7 @@ Partial Module Module1_n
                     ' ObjectId.GetObject opens through the top transaction, which is acTrans at
                     ' this point, so ent must only be used inside this Using block. Nothing is
                     ' written to the tag; its XData is only read.
-                    ent = preh.objectid.getobject(OpenMode.ForWrite)
+                    ent = preh.objectid.getobject(OpenMode.ForRead)
                     ' If the picked entity were not a block reference, the whole body including
                     ' Commit would be skipped and the transaction would end uncommitted.
                     If TypeOf ent Is Autodesk.AutoCAD.DatabaseServices.BlockReference Then
