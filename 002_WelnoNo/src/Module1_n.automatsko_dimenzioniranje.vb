@@ -533,6 +533,10 @@ Partial Module Module1_n
             If Mat_kan = "SML" Then
                 profil = odaberi_profil_prvi_put_SML(minimalni_profil_STR)
             End If
+            ' No standard size reaches the requested one, so the last selected size is kept.
+            If CDbl(profil) < minimalni_profil_STR Then
+                Exit Do
+            End If
 
             ' This is read from NumericUpDown3 on every pass, then multiplied by 10 and divided by
             ' 1000 below. A control value of 0.5 ends up as 0.005.
