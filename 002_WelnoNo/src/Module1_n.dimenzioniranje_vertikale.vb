@@ -353,6 +353,7 @@ Partial Module Module1_n
         ' Draw the image at (0, 0) on the Graphics object
         ' translated and rotated above.
         g.DrawImage(bmp, New Point(0, 0))
+        g.Dispose()
 
         Return rotated
     End Function
@@ -453,7 +454,7 @@ Partial Module Module1_n
     db1.TransactionManager.StartTransaction()
 
                         ' Any exception in this block ends the inner transaction without a commit,
-                        ' so no solid is kept and no message is shown. The code after this Using
+                        ' so no solid is kept and the error is written to the command line. The code after this Using
                         ' still erases the line and circle and commits the outer transaction.
                         Try
 
@@ -582,7 +583,7 @@ Partial Module Module1_n
                             tr.Commit()
 
                         Catch ex As System.Exception
-
+                            ed1.WriteMessage(vbLf & "Problem creating the connector: " & ex.Message)
                         End Try
 
                     End Using
