@@ -86,6 +86,7 @@ Partial Module Module1_n
                 If (ObjBTRId.IsNull) Then
 
                     ed.WriteMessage(vbLf + "Failed to insert block")
+                    Application.SetSystemVariable("INSUNITS", insunits)
                     Return
                 End If
 
@@ -314,6 +315,8 @@ Partial Module Module1_n
                     layerTblRec.IsLocked = False
 
                     layerTblRec.IsOff = False
+
+                    trX.Commit()
 
                     Return True
 
