@@ -397,6 +397,13 @@ Partial Module Module1_n
 
                     Next
 
+                Else
+
+                    mypalleteWD.ListView1.Items.Clear()
+                    Dim Item_UCS As ListViewItem = mypalleteWD.ListView1.Items.Add("0")
+                    Item_UCS.SubItems.Add("Nivo0")
+                    Item_UCS.SubItems.Add("2,70")
+
                 End If
 
 
@@ -528,7 +535,7 @@ Partial Module Module1_n
         Dim mHour As Object = TimeOfDay.Hour.ToString
         Dim mMinute As Object = TimeOfDay.Minute.ToString
         Dim mSec As Object = TimeOfDay.Second.ToString
-        Dim mMsec As Object = TimeOfDay.Millisecond.ToString
+        Dim mMsec As Object = DateTime.Now.Millisecond.ToString
 
         Timedate = mDay & mMonth & mYear & mHour & mMinute & mSec & mMsec & "WD"
 
@@ -598,6 +605,7 @@ Partial Module Module1_n
 
                         If oXDataRead Is Nothing Then
                             tr.Dispose()
+                            frm_kopiraj_na_slojeve.Dispose()
                             Exit Sub
                         End If
 
@@ -695,6 +703,7 @@ Partial Module Module1_n
 
         ' The dialog is shown after the transaction and document lock are released.
         acApp.ShowModalDialog(frm_kopiraj_na_slojeve)
+        frm_kopiraj_na_slojeve.Dispose()
 
 
     End Sub
