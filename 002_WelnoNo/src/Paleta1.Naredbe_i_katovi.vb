@@ -338,6 +338,7 @@ Partial Public Class Paleta1
     Private Sub Button25_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button25.Click
         Utils.SetFocusToDwgView()
         Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
+        If Doc Is Nothing Then Exit Sub
 
         Doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
         Doc.SendStringToExecute("ISSOPRORACUNA ", True, False, False)
@@ -351,6 +352,7 @@ Partial Public Class Paleta1
     Private Sub Button26_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button26.Click
         Utils.SetFocusToDwgView()
         Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
+        If Doc Is Nothing Then Exit Sub
 
         Doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
         Doc.SendStringToExecute("ISSODODVOD ", True, False, False)
@@ -451,6 +453,7 @@ Partial Public Class Paleta1
 
         Utils.SetFocusToDwgView()
         Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
+        If Doc Is Nothing Then Exit Sub
 
         Doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
         Doc.SendStringToExecute("ISSISPISPRORACUNA ", True, False, False)
