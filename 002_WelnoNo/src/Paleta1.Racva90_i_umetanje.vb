@@ -108,6 +108,7 @@ Partial Public Class Paleta1
 
             mypalleteWD.PictureBox2.Image = mypalleteWD.ImageList2.Images(0)
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), kut_3D - mypalleteWD.NumericUpDown4.Value)
+            img.Dispose()
 
         End If
 
@@ -141,6 +142,7 @@ Partial Public Class Paleta1
 
             mypalleteWD.PictureBox2.Image = mypalleteWD.ImageList2.Images(0)
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), kut_3D - mypalleteWD.NumericUpDown4.Value)
+            img.Dispose()
 
         End If
 
@@ -581,11 +583,12 @@ Partial Public Class Paleta1
     Private Sub ListView2_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListView2.SelectedIndexChanged
 
         ' WinForms also raises SelectedIndexChanged when the old row is deselected and nothing is
-        ' selected yet. In that case SelectedItems.Item(0) throws, and this handler keeps
-        ' execution going.
+        ' selected yet. In that case the handler stops and the highlighted profile stays.
         On Error Resume Next
 
         Dim n1 As Integer, nn As Integer
+
+        If mypalleteWD.ListView2.SelectedItems.Count = 0 Then Exit Sub
 
         ' Every row goes back to the window colour first, so only the current selection stays
         ' orange.
@@ -613,6 +616,7 @@ Partial Public Class Paleta1
 
         ' MdiActiveDocument is Nothing when no drawing is open, so this needs an open drawing.
         Dim ThisDrawing As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        If ThisDrawing Is Nothing Then Exit Sub
 
         ' The two Escape characters cancel a running command, including a nested one, before the
         ' insert command is queued. SendStringToExecute only queues the text, so it runs after
