@@ -85,7 +85,9 @@ Partial Public Class Paleta1
             End If
             mypalleteWD.PictureBox2.Image = mypalleteWD.ImageList2.Images(0)
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), kut_3D - mypalleteWD.NumericUpDown4.Value)
+            bitmapimage2.Dispose()
         End If
+        bitmapimage.Dispose()
 
         ISPUNI_LISTVIEW_SA_PROFILIMA("SIFON")
 
@@ -162,7 +164,9 @@ Partial Public Class Paleta1
             End If
             mypalleteWD.PictureBox2.Image = mypalleteWD.ImageList2.Images(0)
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), kut_3D - mypalleteWD.NumericUpDown4.Value)
+            bitmapimage2.Dispose()
         End If
+        bitmapimage.Dispose()
 
         ' Couplings and pipes both fill the list with the "LUK" profiles.
         ISPUNI_LISTVIEW_SA_PROFILIMA("LUK")
@@ -243,7 +247,9 @@ Partial Public Class Paleta1
             End If
             mypalleteWD.PictureBox2.Image = mypalleteWD.ImageList2.Images(0)
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), kut_3D - mypalleteWD.NumericUpDown4.Value)
+            bitmapimage2.Dispose()
         End If
+        bitmapimage.Dispose()
 
         ISPUNI_LISTVIEW_SA_PROFILIMA("LUK")
         Utils.SetFocusToDwgView()
