@@ -29,7 +29,11 @@ Public Class insertBlock
         Dim myEditor As Editor
         myEditor = Application.DocumentManager.MdiActiveDocument.Editor
 
-        myPR = myEditor.Drag(Me)
+        Try
+            myPR = myEditor.Drag(Me)
+        Finally
+            DisposeEntities()
+        End Try
 
         ' This runs at most once. crt_ident is 1 only for an OK pick and 0 for cancel, Enter or
         ' any other status.
@@ -41,12 +45,21 @@ Public Class insertBlock
         StartJig = myPR
     End Function
 
+    Private Sub DisposeEntities()
+        For Each ent As Entity In New Entity() {myLine_p, CIR1, CIR_C1, CIR_C2, CIR_C3, CIR_C4, CIR_C5, CIR_C6, CIR_C7, CIR_C8, CIR_C9, MELREMEXText1, MELREMEXText2}
+            ent.Dispose()
+        Next
+    End Sub
+
     Protected Overrides Function Sampler(prompts As JigPrompts) As SamplerStatus
         Dim opts As New JigPromptPointOptions("Oznaci tocku :")
         ' NullResponseAccepted lets Enter end the prompt without a point.
         opts.UserInputControls = (Autodesk.AutoCAD.EditorInput.UserInputControls.Accept3dCoordinates Or Autodesk.AutoCAD.EditorInput.UserInputControls.NullResponseAccepted)
         Dim res As PromptPointResult
         res = prompts.AcquirePoint(opts)
+        If res.Status <> PromptStatus.OK Then
+            Return SamplerStatus.Cancel
+        End If
         ' Moves under 0.01 return NoChange, so the target is not redrawn on tiny cursor jitter.
         If res.Value.IsEqualTo(BasePt, New Tolerance(0.01, 0.01)) Then
             Return SamplerStatus.NoChange
