@@ -862,7 +862,7 @@ Public Class insertBlock5
             If PROFIL_PUBLIC = "250/250" Then
                 skok_9 = 26.86
                 skok_12 = 39.55
-                skok_14 = 50.06
+                skok_14 = 35.68
 
 
                 skok_19 = 25.23
@@ -1083,7 +1083,7 @@ Public Class insertBlock5
             If PROFIL_PUBLIC = "250/250" Then
                 skok_9 = 26.86
                 skok_12 = 39.55
-                skok_14 = 50.06
+                skok_14 = 35.68
                 skok_19 = 25.23
 
             End If
