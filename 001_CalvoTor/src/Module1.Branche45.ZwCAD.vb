@@ -158,48 +158,60 @@ Partial Public Module Module1
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
                 XLn = New Line(PP06, PP08)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
                 XLn = New Line(PP07, PP12)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
                 XLn = New Line(PP08, PP12)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
                 XLn = New Line(PP09, PP10)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
                 XLn = New Line(PP13, PP14)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
                 XLn = New Line(PP10, PP11)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
                 XLn = New Line(PP14, PP15)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
                 XLn = New Line(PP10, PP14)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
                 XLn = New Line(PP11, PP15)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
                 XLn = New Line(PP11, PP03)
                 XLn.SetDatabaseDefaults(Db)
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
                 XLn = New Line(PP15, PP04)
                 XLn.SetDatabaseDefaults(Db)
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
 
 
                 ' The left socket sits left of PP00 by the branch half-width plus a run that
@@ -212,47 +224,56 @@ Partial Public Module Module1
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
                 PP19 = PolarPoint(PP17, 5.49778714, 0.5657 * dblmod)
                 XLn = New Line(PP17, PP19)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
                 PP20 = PolarPoint(PP19, 0.0, 2.0 * dblmod * kf1)
                 XLn = New Line(PP19, PP20)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
                 PP21 = PolarPoint(PP20, 4.71238898, 0.3 * dblmod)
                 XLn = New Line(PP20, PP21)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
                 PP22 = PolarPoint(PP21, 0.0, 0.4 * dblmod * kf1)
                 XLn = New Line(PP21, PP22)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
 
                 PP23 = PolarPoint(PP18, 0.78539816, 0.5657 * dblmod)
                 XLn = New Line(PP18, PP23)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
                 PP24 = PolarPoint(PP23, 0.0, 2.0 * dblmod * kf1)
                 XLn = New Line(PP23, PP24)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
                 PP25 = PolarPoint(PP24, 1.57079633, 0.3 * dblmod)
                 XLn = New Line(PP24, PP25)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
                 PP26 = PolarPoint(PP25, 0.0, 0.4 * dblmod * kf1)
                 XLn = New Line(PP25, PP26)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
 
 
                 ' 3 rebro
@@ -260,14 +281,17 @@ Partial Public Module Module1
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
                 XLn = New Line(PP19, PP23)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
                 XLn = New Line(PP22, PP26)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
 
                 PP27 = PolarPoint(PP26, 4.71238898, 0.7 * dblmod)
                 PP28 = PolarPoint(PP22, 1.57079633, 0.7 * dblmod)
@@ -281,74 +305,88 @@ Partial Public Module Module1
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
 
                 PP31 = PolarPoint(PP29, 3.14159265, 0.4 * dblmod * kf1)
                 XLn = New Line(PP29, PP31)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
                 PP32 = PolarPoint(PP31, 1.57079633, 0.3 * dblmod)
                 XLn = New Line(PP31, PP32)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
 
                 PP33 = PolarPoint(PP32, 3.14159265, 2.0 * dblmod * kf1)
                 XLn = New Line(PP32, PP33)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
 
                 PP1 = PolarPoint(PP33, 2.35619449, 0.5657 * dblmod)
                 XLn = New Line(PP33, PP1)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
 
                 PP2 = PolarPoint(PP30, 3.14159265, 0.4 * dblmod * kf1)
                 XLn = New Line(PP30, PP2)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
                 PP3 = PolarPoint(PP2, 4.71238898, 0.3 * dblmod)
                 XLn = New Line(PP2, PP31)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
                 PP4 = PolarPoint(PP3, 3.14159265, 2.0 * dblmod * kf1)
                 XLn = New Line(PP3, PP4)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
 
                 PP5 = PolarPoint(PP4, 3.92699082, 0.5657 * dblmod)
                 XLn = New Line(PP4, PP5)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
 
                 XLn = New Line(PP33, PP4)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
 
                 XLn = New Line(PP1, PP5)
                 XLn.SetDatabaseDefaults(Db)
                 XLn.ColorIndex = 50
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
 
                 XLn = New Line(PP28, PP03)
                 XLn.SetDatabaseDefaults(Db)
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
 
                 XLn = New Line(PP04, PP1)
                 XLn.SetDatabaseDefaults(Db)
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
 
 
                 XLn = New Line(PP27, PP5)
                 XLn.SetDatabaseDefaults(Db)
                 btr.AppendEntity(XLn)
+                trans.AddNewlyCreatedDBObject(XLn, True)
 
                 ' Idbr is looked up by name rather than taken from btr, so it matches what the
                 ' Else branch retrieves.
@@ -462,6 +500,8 @@ Partial Public Module Module1
                     ' definition, the registered application and the reference together.
                     trans.Commit()
                     trans.Dispose()
+                Else
+                    blr.Dispose()
                 End If
             Else
                 ' The existing definition is reused as stored. The kf values computed above affect
@@ -550,6 +590,8 @@ Partial Public Module Module1
                     rate.Dispose()
                     trans.Commit()
                     trans.Dispose()
+                Else
+                    blre.Dispose()
                 End If
             End If
 

@@ -392,6 +392,8 @@ Partial Public Module Module1
                     ' reference permanent together.
                     tr.Commit()
                     tr.Dispose()
+                Else
+                    blref.Dispose()
                 End If
             Else
                 ' The definition already exists, so only a new reference is created. Its geometry
@@ -484,6 +486,8 @@ Partial Public Module Module1
                     regAppTbl.Dispose()
                     tr.Commit()
                     tr.Dispose()
+                Else
+                    blockRef.Dispose()
                 End If
             End If
         End Using

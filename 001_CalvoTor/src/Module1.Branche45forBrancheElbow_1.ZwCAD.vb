@@ -231,61 +231,73 @@ Partial Public Module Module1
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 linEnt1 = New Line(TO5, TO9)
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 linEnt1 = New Line(TO7, TO8)
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 linEnt1 = New Line(TO9, TO8)
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 linEnt1 = New Line(TO11, TO13)
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 linEnt1 = New Line(TO10, TO12)
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 linEnt1 = New Line(TO13, T1O13)
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 linEnt1 = New Line(TO12, TO14)
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 linEnt1 = New Line(TO13, TO12)
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 linEnt1 = New Line(T1O13, TO14)
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 ' This body line and the next join the branch socket to the pipe ends t2 and t1,
                 ' so they depend on those points being computed first.
                 linEnt1 = New Line(T1O13, t2)
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 linEnt1 = New Line(TO14, t1)
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 ' gornji del vektor
                 TO1 = PolarPoint(t0, 3.14159265, 0.6627 * kds * kf2 + (4.4 - kfb1) * kr * kf1 + 0.4 * kr)
@@ -296,6 +308,7 @@ Partial Public Module Module1
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 TO15 = PolarPoint(TE6, 5.49778714, 0.5657 * kr)
 
@@ -303,6 +316,7 @@ Partial Public Module Module1
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
 
                 TE9 = PolarPoint(TO15, 0.0, 2.0 * kr * kf1)
@@ -311,6 +325,7 @@ Partial Public Module Module1
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
 
                 TO17 = PolarPoint(TE9, 4.71238898, 0.3 * kr)
@@ -319,6 +334,7 @@ Partial Public Module Module1
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 TE3 = PolarPoint(TO17, 0.0, 0.4 * kr * kf1)
 
@@ -326,6 +342,7 @@ Partial Public Module Module1
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 TO16 = PolarPoint(TE8, 0.78539816, 0.5657 * kr)
 
@@ -333,6 +350,7 @@ Partial Public Module Module1
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 TE12 = PolarPoint(TO16, 0.0, 2.0 * kr * kf1)
 
@@ -340,6 +358,7 @@ Partial Public Module Module1
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
 
                 TE11 = PolarPoint(TE12, 1.57079633, 0.3 * kr)
@@ -348,6 +367,7 @@ Partial Public Module Module1
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 TE2 = PolarPoint(TE11, 0.0, 0.4 * kr * kf1)
 
@@ -355,21 +375,25 @@ Partial Public Module Module1
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 linEnt1 = New Line(TO17, TE11)
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 linEnt1 = New Line(TO15, TO16)
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 linEnt1 = New Line(TE3, TE2)
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 ' TE4 and TE5 are not drawn as segments here. They are the ends that the body
                 ' lines near the end of this branch join to.
@@ -387,6 +411,7 @@ Partial Public Module Module1
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 tU3 = PolarPoint(tU1, 3.14159265, 0.4 * kr * kf1)
 
@@ -394,6 +419,7 @@ Partial Public Module Module1
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 TE10 = PolarPoint(tU3, 1.57079633, 0.3 * kr)
 
@@ -401,6 +427,7 @@ Partial Public Module Module1
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 tE1 = PolarPoint(TE10, 3.14159265, 2.0 * kr * kf1)
 
@@ -408,6 +435,7 @@ Partial Public Module Module1
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 tU4 = PolarPoint(tE1, 2.35619449, 0.5657 * kr)
 
@@ -415,6 +443,7 @@ Partial Public Module Module1
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 tU5 = PolarPoint(tU2, 3.14159265, 0.4 * kr * kf1)
 
@@ -422,6 +451,7 @@ Partial Public Module Module1
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
 
                 TE7 = PolarPoint(tU5, 4.71238898, 0.3 * kr)
@@ -430,6 +460,7 @@ Partial Public Module Module1
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 tU6 = PolarPoint(TE7, 3.14159265, 2.0 * kr * kf1)
 
@@ -437,6 +468,7 @@ Partial Public Module Module1
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
 
                 tO6 = PolarPoint(tU6, 3.92699082, 0.5657 * kr)
@@ -445,29 +477,35 @@ Partial Public Module Module1
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
 
                 linEnt1 = New Line(tE1, tU6)
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 linEnt1 = New Line(tU4, tO6)
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 linEnt1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 linEnt1 = New Line(tO6, t2)
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 linEnt1 = New Line(t1, TE4)
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 linEnt1 = New Line(TE5, tU4)
                 linEnt1.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(linEnt1)
+                acTrans.AddNewlyCreatedDBObject(linEnt1, True)
 
                 'Create a new block reference and set its properties
                 Dim blkRecId1 As ObjectId

@@ -488,6 +488,8 @@ Partial Public Module Module1
                     tr.Dispose()
                     Exit Sub
 
+                Else
+                    br.Dispose()
                 End If
 
             Else
@@ -597,6 +599,8 @@ Partial Public Module Module1
                     Exit Sub
 
 
+                Else
+                    br.Dispose()
                 End If
 
             End If

@@ -165,60 +165,72 @@ Partial Public Module Module1
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptrC, ptrE)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptrD, ptrI)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptrE, ptrI)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
 
                     ln1 = New Line(ptrF, ptrG)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptrJ, ptrK)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptrG, ptrH)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptrK, ptrL)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptrG, ptrK)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptrH, ptrL)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptrH, ptA3)
                     ln1.SetDatabaseDefaults(db)
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptrL, ptA2)
                     ln1.SetDatabaseDefaults(db)
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
 
                     ' This is the left end of the fitting. pp3 on the right uses the same
@@ -235,6 +247,7 @@ Partial Public Module Module1
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ' 0.5657 is 0.4·√2, so this 315° step moves 0.4 right and 0.4 down,
                     ' forming a 45° corner.
@@ -243,23 +256,27 @@ Partial Public Module Module1
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
                     Dim ptF4a As Point3d = PolarPoint(ptF4, 0, 2.0 * decOdnosDebljine * kf1)
                     ln1 = New Line(ptF4, ptF4a)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     Dim ptF4b As Point3d = PolarPoint(ptF4a, 4.71238898, 0.3 * decOdnosDebljine)
                     ln1 = New Line(ptF4a, ptF4b)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     Dim ptF4c As Point3d = PolarPoint(ptF4b, 0, 0.4 * decOdnosDebljine * kf1)
                     ln1 = New Line(ptF4b, ptF4c)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     Dim ptF5 As Point3d = PolarPoint(ptF3, 0.78539816, 0.5657 * decOdnosDebljine)
 
@@ -267,39 +284,46 @@ Partial Public Module Module1
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     Dim ptF5a As Point3d = PolarPoint(ptF5, 0, 2.0 * decOdnosDebljine * kf1)
                     ln1 = New Line(ptF5, ptF5a)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     Dim ptF5b As Point3d = PolarPoint(ptF5a, 1.57079633, 0.3 * decOdnosDebljine)
                     ln1 = New Line(ptF5a, ptF5b)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     Dim ptF5c As Point3d = PolarPoint(ptF5b, 0, 0.4 * decOdnosDebljine * kf1)
                     ln1 = New Line(ptF5b, ptF5c)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptF4b, ptF5b)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptF4, ptF5)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptF4c, ptF5c)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ' ptF6 and ptF7 sit 0.7 larger-scale units inward from ptF5c and ptF4c.
                     ' The outer outline joins at these points rather than at the corners.
@@ -316,6 +340,7 @@ Partial Public Module Module1
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
 
                     Dim ptF10 As Point3d = PolarPoint(ptF8, 3.14159265, 0.4 * decOdnosDebljine * kf1)
@@ -323,18 +348,21 @@ Partial Public Module Module1
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     Dim ptF10a As Point3d = PolarPoint(ptF10, 1.57079633, 0.3 * decOdnosDebljine)
                     ln1 = New Line(ptF10, ptF10a)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     Dim ptF10b As Point3d = PolarPoint(ptF10a, 3.14159265, 2.0 * decOdnosDebljine * kf1)
                     ln1 = New Line(ptF10a, ptF10b)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
 
                     Dim ptF10c As Point3d = PolarPoint(ptF10b, 2.35619449, 0.5657 * decOdnosDebljine)
@@ -342,6 +370,7 @@ Partial Public Module Module1
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
 
                     Dim ptF11 As Point3d = PolarPoint(ptF9, 3.14159265, 0.4 * decOdnosDebljine * kf1)
@@ -349,47 +378,56 @@ Partial Public Module Module1
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     Dim ptF11a As Point3d = PolarPoint(ptF11, 4.71238898, 0.3 * decOdnosDebljine)
                     ln1 = New Line(ptF11, ptF10)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     Dim ptF11b As Point3d = PolarPoint(ptF11a, 3.14159265, 2.0 * decOdnosDebljine * kf1)
                     ln1 = New Line(ptF11a, ptF11b)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     Dim ptF11c As Point3d = PolarPoint(ptF11b, 3.92699082, 0.5657 * decOdnosDebljine)
                     ln1 = New Line(ptF11b, ptF11c)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
 
                     ln1 = New Line(ptF10b, ptF11b)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptF10c, ptF11c)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptF11c, ptA3)
                     ln1.SetDatabaseDefaults(db)
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptA2, ptF6)
                     ln1.SetDatabaseDefaults(db)
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptF7, ptF10c)
                     ln1.SetDatabaseDefaults(db)
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
 
                     ' The vertical elbow part is centered on pt2 and is 3.2 smaller-scale
@@ -402,22 +440,26 @@ Partial Public Module Module1
                     ln1 = New Line(ptrP, ptrQ)
                     ln1.SetDatabaseDefaults(db)
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     Dim ptrR As Point3d = PolarPoint(ptrQ, 5.49778714, 3.2 * decOdnosVisine)
                     ln1 = New Line(ptrO, ptrR)
                     ln1.SetDatabaseDefaults(db)
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     Dim ptrP1 As Point3d = PolarPoint(ptrP, 1.57079633, 2.0 * decOdnosVisine * kf2)
                     ln1 = New Line(ptrP, ptrP1)
                     ln1.SetDatabaseDefaults(db)
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
 
                     Dim ptrP2 As Point3d = PolarPoint(ptrP1, 0, 3.2 * decOdnosVisine)
                     ln1 = New Line(ptrO, ptrP2)
                     ln1.SetDatabaseDefaults(db)
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     Dim ptrP3 As Point3d = PolarPoint(ptrP2, 0.78539816, 0.5657 * decOdnosVisine)
                     Dim ptrP4 As Point3d = PolarPoint(ptrP3, 1.57079633, 2.0 * decOdnosVisine * kf2)
@@ -433,51 +475,61 @@ Partial Public Module Module1
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptrP2, ptrP3)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptrP1, ptrP7)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptrP3, ptrP7)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptrP3, ptrP4)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptrP7, ptrP8)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptrP5, ptrP9)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptrP5, ptrP6)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptrP9, ptrP10)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     ln1 = New Line(ptrP6, ptrP10)
                     ln1.SetDatabaseDefaults(db)
                     ln1.ColorIndex = 50
                     btr.AppendEntity(ln1)
+                    tran.AddNewlyCreatedDBObject(ln1, True)
 
                     Dim btrId As ObjectId = bt(btr.Name)
                     Dim ed As Editor = doc.Editor

@@ -45,6 +45,7 @@ Partial Public Module Module1
                 cirSpPrec.Radius = 1.6 * sirinaDN
                 cirSpPrec.ColorIndex = 50
                 blockTblRcd.AppendEntity(cirSpPrec)
+                Tr.AddNewlyCreatedDBObject(cirSpPrec, True)
 
                 'crta krug unutrasnji precnik
                 Dim cirUnPrec As Circle
@@ -54,6 +55,7 @@ Partial Public Module Module1
                 cirUnPrec.Radius = 2.3 * sirinaDN
                 cirUnPrec.ColorIndex = 50
                 blockTblRcd.AppendEntity(cirUnPrec)
+                Tr.AddNewlyCreatedDBObject(cirUnPrec, True)
 
                 'tacka 1 sredina luka veceg kruga
                 '*****************************************************************************************'
@@ -82,6 +84,7 @@ Partial Public Module Module1
                 line.SetDatabaseDefaults(db)
                 line.ColorIndex = 50
                 blockTblRcd.AppendEntity(line)
+                Tr.AddNewlyCreatedDBObject(line, True)
 
                 'tacka 5 konektovanje na centar kullliko je polarna 315 deg
                 '*****************************************************************************************'
@@ -91,6 +94,7 @@ Partial Public Module Module1
                 line.SetDatabaseDefaults(db)
                 line.ColorIndex = 50
                 blockTblRcd.AppendEntity(line)
+                Tr.AddNewlyCreatedDBObject(line, True)
 
                 'Tacka 6 0,5657
                 '*****************************************************************************************'
@@ -100,6 +104,7 @@ Partial Public Module Module1
                 line.SetDatabaseDefaults(db)
                 line.ColorIndex = 50
                 blockTblRcd.AppendEntity(line)
+                Tr.AddNewlyCreatedDBObject(line, True)
 
                 'Tacka 7 
                 '*****************************************************************************************'
@@ -109,6 +114,7 @@ Partial Public Module Module1
                 line.SetDatabaseDefaults(db)
                 line.ColorIndex = 50
                 blockTblRcd.AppendEntity(line)
+                Tr.AddNewlyCreatedDBObject(line, True)
 
                 'Tacka 8 
                 '*****************************************************************************************'
@@ -118,6 +124,7 @@ Partial Public Module Module1
                 line.SetDatabaseDefaults(db)
                 line.ColorIndex = 50
                 blockTblRcd.AppendEntity(line)
+                Tr.AddNewlyCreatedDBObject(line, True)
 
                 'Tacka 9        = 2 * 0,5657 * cos(45grada), tj = 0,8 si
                 '*****************************************************************************************'
@@ -127,6 +134,7 @@ Partial Public Module Module1
                 line.SetDatabaseDefaults(db)
                 line.ColorIndex = 50
                 blockTblRcd.AppendEntity(line)
+                Tr.AddNewlyCreatedDBObject(line, True)
 
                 'Tacka 10
                 '*****************************************************************************************'
@@ -136,6 +144,7 @@ Partial Public Module Module1
                 line.SetDatabaseDefaults(db)
                 line.ColorIndex = 50
                 blockTblRcd.AppendEntity(line)
+                Tr.AddNewlyCreatedDBObject(line, True)
 
                 'Tacka 11
                 '*****************************************************************************************'
@@ -145,6 +154,7 @@ Partial Public Module Module1
                 line.SetDatabaseDefaults(db)
                 line.ColorIndex = 50
                 blockTblRcd.AppendEntity(line)
+                Tr.AddNewlyCreatedDBObject(line, True)
 
                 'TACKA 12 - 0.4 "Z" koje je potrebno translirati  AKCENAT
                 '*****************************************************************************************'
@@ -154,24 +164,28 @@ Partial Public Module Module1
                 line.SetDatabaseDefaults(db)
                 line.ColorIndex = 50
                 blockTblRcd.AppendEntity(line)
+                Tr.AddNewlyCreatedDBObject(line, True)
 
                 '*****************************************************************************************'
                 line = New Line(Tacka7, Tacka11)
                 line.SetDatabaseDefaults(db)
                 line.ColorIndex = 50
                 blockTblRcd.AppendEntity(line)
+                Tr.AddNewlyCreatedDBObject(line, True)
 
                 '*****************************************************************************************'
                 line = New Line(Tacka5, Tacka9)
                 line.SetDatabaseDefaults(db)
                 line.ColorIndex = 50
                 blockTblRcd.AppendEntity(line)
+                Tr.AddNewlyCreatedDBObject(line, True)
 
                 '*****************************************************************************************'
                 line = New Line(Tacka8, Tacka12)
                 line.SetDatabaseDefaults(db)
                 line.ColorIndex = 50
                 blockTblRcd.AppendEntity(line)
+                Tr.AddNewlyCreatedDBObject(line, True)
 
                 '*****************************************************************************************
                 Dim Tacka13 As Point3d = PolarPoint(Tacka12, 4.71238898, 0.7 * sirinaDN)
@@ -180,11 +194,13 @@ Partial Public Module Module1
                 line = New Line(Tacka13, Tacka1)
                 line.SetDatabaseDefaults(db)
                 blockTblRcd.AppendEntity(line)
+                Tr.AddNewlyCreatedDBObject(line, True)
 
                 '*****************************************************************************************
                 line = New Line(Tacka14, Tacka2)
                 line.SetDatabaseDefaults(db)
                 blockTblRcd.AppendEntity(line)
+                Tr.AddNewlyCreatedDBObject(line, True)
 
                 Dim blockId As ZwSoft.ZwCAD.DatabaseServices.ObjectId = blockTbl.Item(blockTblRcd.Name)
                 Dim blockRe As ZwSoft.ZwCAD.DatabaseServices.BlockReference = New ZwSoft.ZwCAD.DatabaseServices.BlockReference(ptZero, blockId)
@@ -279,6 +295,8 @@ Partial Public Module Module1
                     Tr.Dispose()
 
 
+                Else
+                    blockRe.Dispose()
                 End If
             Else
                 ' The existing definition is inserted unchanged. The geometry globals are not used

@@ -341,6 +341,8 @@ Partial Public Module Module1
                     acRegAppTbl.Dispose()
                     acTrans.Commit()
                     acTrans.Dispose()
+                Else
+                    acBlkRef.Dispose()
                 End If
             End If
         End Using

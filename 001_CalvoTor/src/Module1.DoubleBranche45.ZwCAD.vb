@@ -193,61 +193,73 @@ Partial Public Module Module1
                 efLinija1.SetDatabaseDefaults(db)
                 efLinija1.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinija1)
+                trans2.AddNewlyCreatedDBObject(efLinija1, True)
 
                 Dim efLinija2 As New Line(efTocka7, efTocka9)
                 efLinija2.SetDatabaseDefaults(db)
                 efLinija2.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinija2)
+                trans2.AddNewlyCreatedDBObject(efLinija2, True)
 
                 Dim efLinija3 As New Line(efTocka8, efTocka13)
                 efLinija3.SetDatabaseDefaults(db)
                 efLinija3.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinija3)
+                trans2.AddNewlyCreatedDBObject(efLinija3, True)
 
                 Dim efLinija4 As New Line(efTocka9, efTocka13)
                 efLinija4.SetDatabaseDefaults(db)
                 efLinija4.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinija4)
+                trans2.AddNewlyCreatedDBObject(efLinija4, True)
 
                 Dim efLinija5 As New Line(efTocka10, efTocka11)
                 efLinija5.SetDatabaseDefaults(db)
                 efLinija5.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinija5)
+                trans2.AddNewlyCreatedDBObject(efLinija5, True)
 
                 Dim efLinija6 As New Line(efTocka14, efTocka15)
                 efLinija6.SetDatabaseDefaults(db)
                 efLinija6.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinija6)
+                trans2.AddNewlyCreatedDBObject(efLinija6, True)
 
                 Dim efLinija7 As New Line(efTocka11, efTocka12)
                 efLinija7.SetDatabaseDefaults(db)
                 efLinija7.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinija7)
+                trans2.AddNewlyCreatedDBObject(efLinija7, True)
 
                 Dim efLinija8 As New Line(efTocka15, efTocka16)
                 efLinija8.SetDatabaseDefaults(db)
                 efLinija8.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinija8)
+                trans2.AddNewlyCreatedDBObject(efLinija8, True)
 
                 Dim efLinija9 As New Line(efTocka11, efTocka15)
                 efLinija9.SetDatabaseDefaults(db)
                 efLinija9.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinija9)
+                trans2.AddNewlyCreatedDBObject(efLinija9, True)
 
                 Dim efLinija10 As New Line(efTocka12, efTocka16)
                 efLinija10.SetDatabaseDefaults(db)
                 efLinija10.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinija10)
+                trans2.AddNewlyCreatedDBObject(efLinija10, True)
 
                 ' Outline lines get no ColorIndex, so they keep the database default colour. The
                 ' socket detail lines are set to colour 50.
                 Dim efLinija11 As New Line(efTocka12, efTocka5)
                 efLinija11.SetDatabaseDefaults(db)
                 NoviBlok.AppendEntity(efLinija11)
+                trans2.AddNewlyCreatedDBObject(efLinija11, True)
 
                 Dim efLinija12 As New Line(efTocka16, efTocka4)
                 efLinija12.SetDatabaseDefaults(db)
                 NoviBlok.AppendEntity(efLinija12)
+                trans2.AddNewlyCreatedDBObject(efLinija12, True)
 
                 'IVERICA PRVA
 
@@ -262,69 +274,81 @@ Partial Public Module Module1
                 efLinijaA1.SetDatabaseDefaults(db)
                 efLinijaA1.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaA1)
+                trans2.AddNewlyCreatedDBObject(efLinijaA1, True)
 
                 Dim efTockaA4 As Point3d = PolarPoint(efTockaA2, 5.49778714, 0.5657 * kV)
                 Dim efLinijaA2 As New Line(efTockaA2, efTockaA4)
                 efLinijaA2.SetDatabaseDefaults(db)
                 efLinijaA2.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaA2)
+                trans2.AddNewlyCreatedDBObject(efLinijaA2, True)
 
                 Dim efTockaA5 As Point3d = PolarPoint(efTockaA4, 0, 2 * kV * kf1)
                 Dim efLinijaA3 As New Line(efTockaA4, efTockaA5)
                 efLinijaA3.SetDatabaseDefaults(db)
                 efLinijaA3.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaA3)
+                trans2.AddNewlyCreatedDBObject(efLinijaA3, True)
 
                 Dim efTockaA6 As Point3d = PolarPoint(efTockaA5, 4.71238898, 0.3 * kV)
                 Dim efLinijaA4 As New Line(efTockaA5, efTockaA6)
                 efLinijaA4.SetDatabaseDefaults(db)
                 efLinijaA4.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaA4)
+                trans2.AddNewlyCreatedDBObject(efLinijaA4, True)
 
                 Dim efTockaA7 As Point3d = PolarPoint(efTockaA6, 0, 0.4 * kV * kf1)
                 Dim efLinijaA5 As New Line(efTockaA6, efTockaA7)
                 efLinijaA5.SetDatabaseDefaults(db)
                 efLinijaA5.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaA5)
+                trans2.AddNewlyCreatedDBObject(efLinijaA5, True)
 
                 Dim efTockaA8 As Point3d = PolarPoint(efTockaA3, 0.78539816, 0.5657 * kV)
                 Dim efLinijaA6 As New Line(efTockaA3, efTockaA8)
                 efLinijaA6.SetDatabaseDefaults(db)
                 efLinijaA6.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaA6)
+                trans2.AddNewlyCreatedDBObject(efLinijaA6, True)
 
                 Dim efTockaA9 As Point3d = PolarPoint(efTockaA8, 0, 2 * kV * kf1)
                 Dim efLinijaA7 As New Line(efTockaA8, efTockaA9)
                 efLinijaA7.SetDatabaseDefaults(db)
                 efLinijaA7.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaA7)
+                trans2.AddNewlyCreatedDBObject(efLinijaA7, True)
 
                 Dim efTockaA10 As Point3d = PolarPoint(efTockaA9, 1.57079633, 0.3 * kV)
                 Dim efLinijaA8 As New Line(efTockaA9, efTockaA10)
                 efLinijaA8.SetDatabaseDefaults(db)
                 efLinijaA8.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaA8)
+                trans2.AddNewlyCreatedDBObject(efLinijaA8, True)
 
                 Dim efTockaA11 As Point3d = PolarPoint(efTockaA10, 0, 0.4 * kV * kf1)
                 Dim efLinijaA9 As New Line(efTockaA10, efTockaA11)
                 efLinijaA9.SetDatabaseDefaults(db)
                 efLinijaA9.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaA9)
+                trans2.AddNewlyCreatedDBObject(efLinijaA9, True)
 
                 Dim efLinijaA10 As New Line(efTockaA6, efTockaA10)
                 efLinijaA10.SetDatabaseDefaults(db)
                 efLinijaA10.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaA10)
+                trans2.AddNewlyCreatedDBObject(efLinijaA10, True)
 
                 Dim efLinijaA11 As New Line(efTockaA4, efTockaA8)
                 efLinijaA11.SetDatabaseDefaults(db)
                 efLinijaA11.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaA11)
+                trans2.AddNewlyCreatedDBObject(efLinijaA11, True)
 
                 Dim efLinijaA12 As New Line(efTockaA7, efTockaA11)
                 efLinijaA12.SetDatabaseDefaults(db)
                 efLinijaA12.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaA12)
+                trans2.AddNewlyCreatedDBObject(efLinijaA12, True)
 
                 Dim efTockaA12 As Point3d = PolarPoint(efTockaA11, 4.71238898, 0.7 * kV)
                 Dim efTockaA13 As Point3d = PolarPoint(efTockaA7, 1.57079633, 0.7 * kV)
@@ -338,64 +362,75 @@ Partial Public Module Module1
                 efLinijaB1.SetDatabaseDefaults(db)
                 efLinijaB1.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaB1)
+                trans2.AddNewlyCreatedDBObject(efLinijaB1, True)
 
                 Dim efTockaB4 As Point3d = PolarPoint(efTockaB2, 3.14159265, 0.4 * kV * kf1)
                 Dim efLinijaB2 As New Line(efTockaB2, efTockaB4)
                 efLinijaB2.SetDatabaseDefaults(db)
                 efLinijaB2.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaB2)
+                trans2.AddNewlyCreatedDBObject(efLinijaB2, True)
 
                 Dim efTockaB5 As Point3d = PolarPoint(efTockaB4, 1.57079633, 0.3 * kV)
                 Dim efLinijaB3 As New Line(efTockaB4, efTockaB5)
                 efLinijaB3.SetDatabaseDefaults(db)
                 efLinijaB3.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaB3)
+                trans2.AddNewlyCreatedDBObject(efLinijaB3, True)
 
                 Dim efTockaB6 As Point3d = PolarPoint(efTockaB5, 3.14159265, 2 * kV * kf1)
                 Dim efLinijaB4 As New Line(efTockaB5, efTockaB6)
                 efLinijaB4.SetDatabaseDefaults(db)
                 efLinijaB4.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaB4)
+                trans2.AddNewlyCreatedDBObject(efLinijaB4, True)
 
                 Dim efTockaB7 As Point3d = PolarPoint(efTockaB6, 2.35619449, 0.5657 * kV)
                 Dim efLinijaB5 As New Line(efTockaB6, efTockaB7)
                 efLinijaB5.SetDatabaseDefaults(db)
                 efLinijaB5.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaB5)
+                trans2.AddNewlyCreatedDBObject(efLinijaB5, True)
 
                 Dim efTockaB8 As Point3d = PolarPoint(efTockaB3, 3.14159265, 0.4 * kV * kf1)
                 Dim efLinijaB6 As New Line(efTockaB3, efTockaB8)
                 efLinijaB6.SetDatabaseDefaults(db)
                 efLinijaB6.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaB6)
+                trans2.AddNewlyCreatedDBObject(efLinijaB6, True)
 
                 Dim efTockaB9 As Point3d = PolarPoint(efTockaB8, 4.71238898, 0.3 * kV)
                 Dim efLinijaB7 As New Line(efTockaB8, efTockaB4)
                 efLinijaB7.SetDatabaseDefaults(db)
                 efLinijaB7.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaB7)
+                trans2.AddNewlyCreatedDBObject(efLinijaB7, True)
 
                 Dim efTockaB10 As Point3d = PolarPoint(efTockaB9, 3.14159265, 2 * kV * kf1)
                 Dim efLinijaB8 As New Line(efTockaB9, efTockaB10)
                 efLinijaB8.SetDatabaseDefaults(db)
                 efLinijaB8.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaB8)
+                trans2.AddNewlyCreatedDBObject(efLinijaB8, True)
 
                 Dim efTockaB11 As Point3d = PolarPoint(efTockaB10, 3.92699082, 0.5657 * kV)
                 Dim efLinijaB9 As New Line(efTockaB10, efTockaB11)
                 efLinijaB9.SetDatabaseDefaults(db)
                 efLinijaB9.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaB9)
+                trans2.AddNewlyCreatedDBObject(efLinijaB9, True)
 
                 Dim efLinijaB10 As New Line(efTockaB6, efTockaB10)
                 efLinijaB10.SetDatabaseDefaults(db)
                 efLinijaB10.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaB10)
+                trans2.AddNewlyCreatedDBObject(efLinijaB10, True)
 
                 Dim efLinijaB11 As New Line(efTockaB7, efTockaB11)
                 efLinijaB11.SetDatabaseDefaults(db)
                 efLinijaB11.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaB11)
+                trans2.AddNewlyCreatedDBObject(efLinijaB11, True)
 
                 ' The C points mirror the upper branch below the main axis, using 315° where the
                 ' upper branch uses 45°.
@@ -426,77 +461,93 @@ Partial Public Module Module1
                 efLinijaC1.SetDatabaseDefaults(db)
                 efLinijaC1.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaC1)
+                trans2.AddNewlyCreatedDBObject(efLinijaC1, True)
 
                 Dim efLinijaC2 As New Line(efTockaC6, efTockaC8)
                 efLinijaC2.SetDatabaseDefaults(db)
                 efLinijaC2.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaC2)
+                trans2.AddNewlyCreatedDBObject(efLinijaC2, True)
 
                 Dim efLinijaC3 As New Line(efTockaC7, efTockaC12)
                 efLinijaC3.SetDatabaseDefaults(db)
                 efLinijaC3.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaC3)
+                trans2.AddNewlyCreatedDBObject(efLinijaC3, True)
 
                 Dim efLinijaC4 As New Line(efTockaC8, efTockaC12)
                 efLinijaC4.SetDatabaseDefaults(db)
                 efLinijaC4.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaC4)
+                trans2.AddNewlyCreatedDBObject(efLinijaC4, True)
 
                 Dim efLinijaC5 As New Line(efTockaC9, efTockaC10)
                 efLinijaC5.SetDatabaseDefaults(db)
                 efLinijaC5.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaC5)
+                trans2.AddNewlyCreatedDBObject(efLinijaC5, True)
 
                 Dim efLinijaC6 As New Line(efTockaC13, efTockaC14)
                 efLinijaC6.SetDatabaseDefaults(db)
                 efLinijaC6.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaC6)
+                trans2.AddNewlyCreatedDBObject(efLinijaC6, True)
 
                 Dim efLinijaC7 As New Line(efTockaC10, efTockaC11)
                 efLinijaC7.SetDatabaseDefaults(db)
                 efLinijaC7.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaC7)
+                trans2.AddNewlyCreatedDBObject(efLinijaC7, True)
 
                 Dim efLinijaC8 As New Line(efTockaC14, efTockaC15)
                 efLinijaC8.SetDatabaseDefaults(db)
                 efLinijaC8.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaC8)
+                trans2.AddNewlyCreatedDBObject(efLinijaC8, True)
 
                 Dim efLinijaC9 As New Line(efTockaC10, efTockaC14)
                 efLinijaC9.SetDatabaseDefaults(db)
                 efLinijaC9.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaC9)
+                trans2.AddNewlyCreatedDBObject(efLinijaC9, True)
 
                 Dim efLinijaC10 As New Line(efTockaC11, efTockaC15)
                 efLinijaC10.SetDatabaseDefaults(db)
                 efLinijaC10.ColorIndex = 50
                 NoviBlok.AppendEntity(efLinijaC10)
+                trans2.AddNewlyCreatedDBObject(efLinijaC10, True)
 
                 Dim efLinijaC11 As New Line(efTockaC11, efTockaC3)
                 efLinijaC11.SetDatabaseDefaults(db)
                 NoviBlok.AppendEntity(efLinijaC11)
+                trans2.AddNewlyCreatedDBObject(efLinijaC11, True)
 
                 Dim efLinijaC12 As New Line(efTockaC15, efTockaC4)
                 efLinijaC12.SetDatabaseDefaults(db)
                 NoviBlok.AppendEntity(efLinijaC12)
+                trans2.AddNewlyCreatedDBObject(efLinijaC12, True)
 
                 ' These four lines join the sockets to the branches and close the outer outline.
                 ' They need points from the A, B, C and upper-branch groups, so they come last.
                 Dim efLinijaC13 As New Line(efTockaA13, efTockaC3)
                 efLinijaC13.SetDatabaseDefaults(db)
                 NoviBlok.AppendEntity(efLinijaC13)
+                trans2.AddNewlyCreatedDBObject(efLinijaC13, True)
 
                 Dim efLinijaC14 As New Line(efTockaC4, efTockaB7)
                 efLinijaC14.SetDatabaseDefaults(db)
                 NoviBlok.AppendEntity(efLinijaC14)
+                trans2.AddNewlyCreatedDBObject(efLinijaC14, True)
 
                 Dim efLinijaC15 As New Line(efTockaA12, efTocka4)
                 efLinijaC15.SetDatabaseDefaults(db)
                 NoviBlok.AppendEntity(efLinijaC15)
+                trans2.AddNewlyCreatedDBObject(efLinijaC15, True)
 
                 Dim efLinijaC16 As New Line(efTockaB11, efTocka5)
                 efLinijaC16.SetDatabaseDefaults(db)
                 NoviBlok.AppendEntity(efLinijaC16)
+                trans2.AddNewlyCreatedDBObject(efLinijaC16, True)
 
                 'Kreiranje bloka
                 Dim Blok1 As New BlockReference(Tocka1, BLKTBL2.Item(NoviBlok.Name))

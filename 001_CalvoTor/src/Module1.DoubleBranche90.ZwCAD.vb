@@ -76,48 +76,60 @@ Partial Public Module Module1
                 ' SetDatabaseDefaults.
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt1, pt3)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt2, pt8)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt3, pt8)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt4, pt5)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt9, pt10)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt5, pt6)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt10, pt11)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt5, pt10)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt6, pt11)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt6, pt7)
                 lnRed.SetDatabaseDefaults(dbMain)
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt11, pt12)
                 lnRed.SetDatabaseDefaults(dbMain)
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
 
 
                 Dim ptCLMani As Point3d = PolarPoint(RedukcijaStaticPoint, 3.14159265, 1.6 * kDNmanji + (4.4 - kfb1) * kDNveci * kf1 + 0.4 * decB1veci)
@@ -129,59 +141,71 @@ Partial Public Module Module1
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 Dim pt14g As Point3d = PolarPoint(pt13, 5.49778714, 0.5657 * decB1veci)
                 lnRed = New Line(pt13, pt14g)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 Dim pt15g As Point3d = PolarPoint(pt14g, 0, 2 * decB1veci * kf1)
                 lnRed = New Line(pt14g, pt15g)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 Dim pt16g As Point3d = PolarPoint(pt15g, 4.71238898, 0.3 * decB1veci)
                 lnRed = New Line(pt15g, pt16g)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 Dim pt17g As Point3d = PolarPoint(pt16g, 0, 0.4 * decB1veci * kf1)
                 lnRed = New Line(pt16g, pt17g)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 Dim pt15v As Point3d = PolarPoint(pt14, 0.78539816, 0.5657 * decB1veci)
                 lnRed = New Line(pt14, pt15v)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 Dim pt16v As Point3d = PolarPoint(pt15v, 0, 2 * decB1veci * kf1)
                 lnRed = New Line(pt15v, pt16v)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 Dim pt17v As Point3d = PolarPoint(pt16v, 1.57079633, 0.3 * decB1veci)
                 lnRed = New Line(pt16v, pt17v)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 Dim pt18v As Point3d = PolarPoint(pt17v, 0, 0.4 * decB1veci * kf1)
                 lnRed = New Line(pt17v, pt18v)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
 
                 lnRed = New Line(pt16g, pt17v)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt14g, pt15v)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt17g, pt18v)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
 
                 ' pt19g and pt20g drop 0.7 from the socket's inner rim onto the main pipe's top
                 ' and bottom edges (0.4 + 0.3 = 0.7). This is where the uncoloured connecting
@@ -197,62 +221,75 @@ Partial Public Module Module1
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 Dim pt3CL1CL2 As Point3d = PolarPoint(pt1CL1CL2, 3.14159265, 0.4 * decB1veci * kf1)
                 lnRed = New Line(pt1CL1CL2, pt3CL1CL2)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 Dim pt4CL1CL2 As Point3d = PolarPoint(pt3CL1CL2, 1.57079633, 0.3 * decB1veci)
                 lnRed = New Line(pt3CL1CL2, pt4CL1CL2)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 Dim pt5CL1CL2 As Point3d = PolarPoint(pt4CL1CL2, 3.14159265, 2 * decB1veci * kf1)
                 lnRed = New Line(pt4CL1CL2, pt5CL1CL2)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 Dim pt6CL1CL2 As Point3d = PolarPoint(pt5CL1CL2, 2.35619449, 0.5657 * decB1veci)
                 lnRed = New Line(pt5CL1CL2, pt6CL1CL2)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 Dim pt8CL1CL2 As Point3d = PolarPoint(pt2CL1CL2, 3.14159265, 0.4 * decB1veci * kf1)
                 lnRed = New Line(pt2CL1CL2, pt8CL1CL2)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 Dim pt9CL1CL2 As Point3d = PolarPoint(pt8CL1CL2, 4.71238898, 0.3 * decB1veci)
                 lnRed = New Line(pt8CL1CL2, pt3CL1CL2)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 Dim pt10CL1CL2 As Point3d = PolarPoint(pt9CL1CL2, 3.14159265, 2 * decB1veci * kf1)
                 lnRed = New Line(pt9CL1CL2, pt10CL1CL2)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 Dim pt11CL1CL2 As Point3d = PolarPoint(pt10CL1CL2, 3.92699082, 0.5657 * decB1veci)
                 lnRed = New Line(pt10CL1CL2, pt11CL1CL2)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt5CL1CL2, pt10CL1CL2)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt6CL1CL2, pt11CL1CL2)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 ' Top edge of the main pipe between the left socket and the top branch. pt12 and
                 ' pt19g both sit at height 1.6·decB1veci, so this line is horizontal.
                 lnRed = New Line(pt12, pt19g)
                 lnRed.SetDatabaseDefaults(dbMain)
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt7, pt11CL1CL2)
                 lnRed.SetDatabaseDefaults(dbMain)
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
 
 
                 ' The bottom branch mirrors the top one across the horizontal axis. It uses the
@@ -278,54 +315,68 @@ Partial Public Module Module1
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt2T2, pt4T2)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt3T2, pt9T2)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt4T2, pt9T2)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt5T2, pt6T2)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt10T2, pt11T2)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt6T2, pt7T2)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt11T2, pt12T2)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt6T2, pt11T2)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt7T2, pt12T2)
                 lnRed.SetDatabaseDefaults(dbMain)
                 lnRed.ColorIndex = 50
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt7T2, pt8T2)
                 lnRed.SetDatabaseDefaults(dbMain)
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt12T2, pt13T2)
                 lnRed.SetDatabaseDefaults(dbMain)
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt20g, pt8T2)
                 lnRed.SetDatabaseDefaults(dbMain)
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
                 lnRed = New Line(pt13T2, pt6CL1CL2)
                 lnRed.SetDatabaseDefaults(dbMain)
                 btrRedukcija.AppendEntity(lnRed)
+                tr.AddNewlyCreatedDBObject(lnRed, True)
 
                 Dim RedukcijaID As ObjectId = bTable(btrRedukcija.Name)
                 ' The reference starts at the origin and is moved by the drag. Rotation is set
@@ -457,6 +508,8 @@ Partial Public Module Module1
                     tr.Commit()
                     tr.Dispose()
                     Exit Sub
+                Else
+                    RedukcijaRef.Dispose()
                 End If
 
             Else
@@ -562,6 +615,8 @@ Partial Public Module Module1
 
                     tr.Commit()
                     tr.Dispose()
+                Else
+                    RedukcijaRef.Dispose()
                 End If
             End If
         End Using

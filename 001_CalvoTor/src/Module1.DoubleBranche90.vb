@@ -599,6 +599,8 @@ Partial Public Module Module1
                     acRegAppTbl.Dispose()
                     acTrans.Commit()
                     acTrans.Dispose()
+                Else
+                    acBlkRef.Dispose()
                 End If
             Else
                 ' Same placement and tagging as above, against the existing definition with its
@@ -701,6 +703,8 @@ Partial Public Module Module1
                     acRegAppTbl.Dispose()
                     acTrans.Commit()
                     acTrans.Dispose()
+                Else
+                    acBlkRef.Dispose()
                 End If
             End If
         End Using

@@ -58,10 +58,12 @@ Partial Public Module Module1
                 ' entity is appended. The lines set to colour 50 below override only the colour.
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 tacka8 = PolarPoint(tacka7, 4.71238898, 3.2 * sirinaDN)
                 ocEn = New Line(tacka6, tacka8)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 tacka9 = PolarPoint(tacka8, 4.71238898, 0.7 * sirinaDN)
                 tacka10 = PolarPoint(tacka9, 3.14159265, 0.4 * decRad * kf)
                 tacka11 = PolarPoint(tacka10, 1.57079633, 0.3 * sirinaDN)
@@ -76,44 +78,54 @@ Partial Public Module Module1
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 ocEn = New Line(tacka9, tacka10)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 ocEn = New Line(tacka14, tacka15)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 ocEn = New Line(tacka15, tacka10)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
 
                 ocEn = New Line(tacka11, tacka12)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 ocEn = New Line(tacka16, tacka17)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 ocEn = New Line(tacka12, tacka17)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
 
                 ocEn = New Line(tacka17, tacka18)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 ocEn = New Line(tacka12, tacka13)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 ocEn = New Line(tacka13, tacka18)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
 
                 ' This group starts again from tacka5 and tacka6, turned through 45°, so it shares
                 ' its starting corners with the group above.
@@ -121,11 +133,13 @@ Partial Public Module Module1
                 ocEn = New Line(tacka5, tacka19)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
 
                 tacka20 = PolarPoint(tacka19, 5.49778714, 3.2 * sirinaDN)
                 ocEn = New Line(tacka6, tacka20)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 tacka21 = PolarPoint(tacka20, 0, 0.5657 * sirinaDN)
                 tacka22 = PolarPoint(tacka21, 0.78539816, 2 * decRad * kf)
                 tacka23 = PolarPoint(tacka22, 5.49778714, 0.3 * sirinaDN)
@@ -138,44 +152,54 @@ Partial Public Module Module1
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 ocEn = New Line(tacka20, tacka21)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 ocEn = New Line(tacka19, tacka25)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 ocEn = New Line(tacka21, tacka25)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
 
                 ocEn = New Line(tacka21, tacka22)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 ocEn = New Line(tacka25, tacka26)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 ocEn = New Line(tacka23, tacka27)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
 
                 ocEn = New Line(tacka23, tacka24)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 ocEn = New Line(tacka27, tacka28)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 ocEn = New Line(tacka24, tacka28)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
 
                 ' This group hangs from tacka2 rather than tacka1, so it moves with udaljenost2
                 ' and not with udaljenost1.
@@ -187,18 +211,22 @@ Partial Public Module Module1
                 ocEn = New Line(tacka32, tacka33)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 tacka34 = PolarPoint(tacka33, 5.49778714, 3.2 * sirinaDN)
                 ocEn = New Line(tacka31, tacka34)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 tacka35 = PolarPoint(tacka32, 1.57079633, 2 * decRad * kf)
                 ocEn = New Line(tacka32, tacka35)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 tacka36 = PolarPoint(tacka35, 0, 3.2 * sirinaDN)
                 ocEn = New Line(tacka31, tacka36)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
 
                 tacka37 = PolarPoint(tacka36, 0.78539816, 0.5657 * sirinaDN)
                 tacka38 = PolarPoint(tacka37, 1.57079633, 2 * decRad * kf)
@@ -212,43 +240,53 @@ Partial Public Module Module1
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 ocEn = New Line(tacka36, tacka37)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 ocEn = New Line(tacka35, tacka41)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 ocEn = New Line(tacka37, tacka41)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 ocEn = New Line(tacka37, tacka38)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 ocEn = New Line(tacka41, tacka42)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 ocEn = New Line(tacka39, tacka43)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
 
                 ocEn = New Line(tacka39, tacka40)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 ocEn = New Line(tacka43, tacka44)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
                 ocEn = New Line(tacka40, tacka44)
                 ocEn.SetDatabaseDefaults(acCurDb)
                 ocEn.ColorIndex = 50
                 ocBtrCell.AppendEntity(ocEn)
+                ocTr.AddNewlyCreatedDBObject(ocEn, True)
 
 
                 ' Looked up by name after the Add, so the reference points at the record created

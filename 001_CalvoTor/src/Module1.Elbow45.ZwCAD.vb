@@ -352,6 +352,8 @@ Partial Public Module Module1
                     tr.Commit()
                     tr.Dispose()
                     Exit Sub
+                Else
+                    BR.Dispose()
                 End If
 
             Else
@@ -435,6 +437,8 @@ Partial Public Module Module1
                     rat.Dispose()
                     tr.Commit()
                     tr.Dispose()
+                Else
+                    BR.Dispose()
                 End If
             End If
         End Using

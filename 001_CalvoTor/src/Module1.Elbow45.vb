@@ -269,6 +269,8 @@ Partial Public Module Module1
                     tran.Dispose()
                     Exit Sub
 
+                Else
+                    br.Dispose()
                 End If 'Identifikator
 
 

@@ -63,6 +63,7 @@ Partial Public Module Module1
                 Dim Line1 As Line = New Line(ptR2, ptR3)
                 Line1.SetDatabaseDefaults(db)
                 btr.AppendEntity(Line1)
+                trans.AddNewlyCreatedDBObject(Line1, True)
 
                 Dim ptR5 As Point3d = PolarPoint(ptR3, 1.57079633, 3.2 * decRad)
 
@@ -70,6 +71,7 @@ Partial Public Module Module1
                 Dim Line2 As Line = New Line(ptR1, ptR5)
                 Line2.SetDatabaseDefaults(db)
                 btr.AppendEntity(Line2)
+                trans.AddNewlyCreatedDBObject(Line2, True)
 
                 ' The end of the first leg widens by 0.7·decRad on each side, 4.6·decRad in all;
                 ' the 0.3·decRad step back in forms the shoulder.
@@ -100,49 +102,59 @@ Partial Public Module Module1
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btr.AppendEntity(Line1)
+                trans.AddNewlyCreatedDBObject(Line1, True)
                 Line1 = New Line(ptR6, ptR7)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btr.AppendEntity(Line1)
+                trans.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(ptR11, ptR12)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btr.AppendEntity(Line1)
+                trans.AddNewlyCreatedDBObject(Line1, True)
                 ' The colour set after AppendEntity still applies, as the line stays open until
                 ' commit.
                 Line1 = New Line(ptR12, ptR7)
                 Line1.SetDatabaseDefaults(db)
                 btr.AppendEntity(Line1)
+                trans.AddNewlyCreatedDBObject(Line1, True)
                 Line1.ColorIndex = 50
 
                 Line1 = New Line(ptR8, ptR9)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btr.AppendEntity(Line1)
+                trans.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(ptR13, ptR14)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btr.AppendEntity(Line1)
+                trans.AddNewlyCreatedDBObject(Line1, True)
                 Line1 = New Line(ptR9, ptR14)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btr.AppendEntity(Line1)
+                trans.AddNewlyCreatedDBObject(Line1, True)
                 Line1 = New Line(ptR14, ptR15)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btr.AppendEntity(Line1)
+                trans.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(ptR9, ptR10)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btr.AppendEntity(Line1)
+                trans.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(ptR10, ptR15)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btr.AppendEntity(Line1)
+                trans.AddNewlyCreatedDBObject(Line1, True)
 
                 ' Ovdje kraj pocetnog dijela
 
@@ -151,6 +163,7 @@ Partial Public Module Module1
                 Dim Line3 As Line = New Line(ptR2, ptJ1)
                 Line3.SetDatabaseDefaults(db)
                 btr.AppendEntity(Line3)
+                trans.AddNewlyCreatedDBObject(Line3, True)
 
                 ' Stepping 3.2·decRad at π/4 crosses the full pipe width at right angles to the
                 ' second leg.
@@ -159,6 +172,7 @@ Partial Public Module Module1
                 Dim Line4 As Line = New Line(ptR1, ptJ2)
                 Line4.SetDatabaseDefaults(db)
                 btr.AppendEntity(Line4)
+                trans.AddNewlyCreatedDBObject(Line4, True)
 
                 ' The same 0.4·√2 diagonal as on the first end, seen in the leg's own 315° frame:
                 ' 0.4·decRad further along the leg and 0.4·decRad outside its edge.
@@ -182,51 +196,61 @@ Partial Public Module Module1
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btr.AppendEntity(Line1)
+                trans.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(ptJ1, ptJ3)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btr.AppendEntity(Line1)
+                trans.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(ptJ2, ptJ7)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btr.AppendEntity(Line1)
+                trans.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(ptJ3, ptJ7)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btr.AppendEntity(Line1)
+                trans.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(ptJ3, ptJ4)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btr.AppendEntity(Line1)
+                trans.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(ptJ7, ptJ8)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btr.AppendEntity(Line1)
+                trans.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(ptJ5, ptJ9)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btr.AppendEntity(Line1)
+                trans.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(ptJ5, ptJ6)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btr.AppendEntity(Line1)
+                trans.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(ptJ9, ptJ10)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btr.AppendEntity(Line1)
+                trans.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(ptJ6, ptJ10)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btr.AppendEntity(Line1)
+                trans.AddNewlyCreatedDBObject(Line1, True)
 
                 ' Same id as btr.ObjectId.
                 Dim objID As ObjectId = bt(btr.Name)

@@ -64,11 +64,13 @@ Partial Public Module Module1
                 acLine = New Line(pt1, pt3)
                 acLine.SetDatabaseDefaults(db)
                 blkDef.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 pt4 = PolarPoint(pt3, 4.71238898, 3.2 * decRad)
                 acLine = New Line(pt2, pt4)
                 acLine.SetDatabaseDefaults(db)
                 blkDef.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 ' Points pt5 to pt14 outline the straight leg's end detail. They are drawn below
                 ' in ACI color 50; the body lines keep the database's current color.
@@ -88,51 +90,61 @@ Partial Public Module Module1
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 blkDef.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(pt5, pt6)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 blkDef.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(pt10, pt11)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 blkDef.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(pt11, pt6)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 blkDef.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(pt7, pt8)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 blkDef.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(pt12, pt13)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 blkDef.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(pt8, pt13)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 blkDef.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(pt13, pt14)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 blkDef.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(pt8, pt9)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 blkDef.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(pt9, pt14)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 blkDef.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 ' The second leg leaves pt1 at 45 degrees (0.78539816 rad). Its end detail, pt15
                 ' to pt24, mirrors the first leg's, rotated to that direction.
@@ -140,11 +152,13 @@ Partial Public Module Module1
                 acLine = New Line(pt1, pt15)
                 acLine.SetDatabaseDefaults(db)
                 blkDef.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 pt16 = PolarPoint(pt15, 5.49778714, 3.2 * decRad)
                 acLine = New Line(pt2, pt16)
                 acLine.SetDatabaseDefaults(db)
                 blkDef.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 pt17 = PolarPoint(pt16, 0, 0.5657 * decRad)
                 pt18 = PolarPoint(pt17, 0.78539816, 2 * decRad * kf2)
@@ -160,51 +174,61 @@ Partial Public Module Module1
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 blkDef.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(pt16, pt17)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 blkDef.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(pt15, pt21)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 blkDef.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(pt17, pt21)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 blkDef.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(pt17, pt18)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 blkDef.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(pt21, pt22)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 blkDef.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(pt19, pt23)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 blkDef.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(pt19, pt20)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 blkDef.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(pt23, pt24)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 blkDef.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 acLine = New Line(pt20, pt24)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 blkDef.AppendEntity(acLine)
+                tr.AddNewlyCreatedDBObject(acLine, True)
 
                 Dim blkSym As ObjectId
                 ' The new record is already in the block table, so this lookup returns its

@@ -260,6 +260,7 @@ Partial Public Module Module1
                 rb = New ResultBuffer(values)
                 br.XData = rb
                 brR.XData = rb
+                rb.Dispose()
 
                 ' This forces elevation 0 so both elbows sit in the XY plane even if the offset
                 ' points carry a Z value.
@@ -353,6 +354,7 @@ Partial Public Module Module1
                 rb = New ResultBuffer(values)
                 br.XData = rb
                 brR.XData = rb
+                rb.Dispose()
                 br.Position = New Point3d(br.Position.X, br.Position.Y, 0)
                 brR.Position = New Point3d(brR.Position.X, brR.Position.Y, 0)
                 Dim btsp As BlockTableRecord = CType(tr.GetObject(bt(BlockTableRecord.ModelSpace),

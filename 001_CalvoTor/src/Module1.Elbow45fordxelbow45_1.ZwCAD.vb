@@ -357,6 +357,7 @@ Partial Public Module Module1
 
 				oBlkRef.XData = rb
 				oBlkRef1.XData = rb
+				rb.Dispose()
 				' Flattens both insertion points onto Z = 0, whatever Z centerPnt1 and centerPnt2
 				' carry.
 				oBlkRef.Position = New Point3d(oBlkRef.Position.X, oBlkRef.Position.Y, 0)
@@ -465,6 +466,7 @@ Partial Public Module Module1
 
 				oBlkRef.XData = rb
 				oBlkRef1.XData = rb
+				rb.Dispose()
 				oBlkRef.Position = New Point3d(oBlkRef.Position.X, oBlkRef.Position.Y, 0)
 				oBlkRef1.Position = New Point3d(oBlkRef1.Position.X, oBlkRef1.Position.Y, 0)
 				oBlkRef.SetDatabaseDefaults(db)

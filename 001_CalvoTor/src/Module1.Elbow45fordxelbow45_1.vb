@@ -256,6 +256,7 @@ Partial Public Module Module1
                 ' Add XData
                 acBlkRef.XData = acRb
                 acBlkRef2.XData = acRb
+                acRb.Dispose()
                 ' Z is forced to 0 so both symbols lie in the XY plane, whatever the Z of the
                 ' insertion points.
                 acBlkRef.Position = New Point3d(acBlkRef.Position.X, acBlkRef.Position.Y, 0)
@@ -357,6 +358,7 @@ Partial Public Module Module1
                 ' Add XData
                 acBlkRef.XData = acRb
                 acBlkRef2.XData = acRb
+                acRb.Dispose()
                 acBlkRef.Position = New Point3d(acBlkRef.Position.X, acBlkRef.Position.Y, 0)
                 acBlkRef2.Position = New Point3d(acBlkRef2.Position.X, acBlkRef2.Position.Y, 0)
                 Dim acBlkTblRec As BlockTableRecord

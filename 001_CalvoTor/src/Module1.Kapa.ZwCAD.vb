@@ -66,15 +66,18 @@ Partial Public Module Module1
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 mr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
                 pnt4 = PolarPoint(pnt2, 1.57079633, 0.4 * decRad * kf)
                 line1 = New Line(pnt2, pnt4)
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 mr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
                 line1 = New Line(pnt3, pnt4)
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 mr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 ' The tails run 0.7 * sirinaDN outward. With sirinaDN = 100 they reach from 90 to
                 ' 160 on each side.
@@ -83,12 +86,14 @@ Partial Public Module Module1
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 mr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 pnt6 = PolarPoint(pnt2, 3.14159265, 0.7 * sirinaDN)
                 line1 = New Line(pnt2, pnt6)
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 mr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 idBtr = br.Item(mr.Name)
 
@@ -181,6 +186,8 @@ Partial Public Module Module1
                     tr.Dispose()
 
 
+                Else
+                    bref.Dispose()
                 End If
 
             Else
@@ -260,6 +267,8 @@ Partial Public Module Module1
                     tr.Commit()
                     tr.Dispose()
 
+                Else
+                    bref.Dispose()
                 End If
 
             End If

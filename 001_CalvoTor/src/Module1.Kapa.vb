@@ -337,6 +337,8 @@ Partial Public Module Module1
                     myT.Commit()
                     ' Za naknadnu obradu odbacujemo objekt trenzacije
                     myT.Dispose()
+                Else
+                    br1.Dispose()
                 End If
 
             End If

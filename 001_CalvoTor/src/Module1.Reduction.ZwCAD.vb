@@ -322,6 +322,8 @@ Partial Public Module Module1
                     rat.Dispose()
                     trenutnaTrans.Commit()
                     trenutnaTrans.Dispose()
+                Else
+                    inseBlockRef.Dispose()
                 End If
             Else
                 Dim BrlIme As String = "ISSOred_REAL" & imeLejera & DN
@@ -393,6 +395,8 @@ Partial Public Module Module1
                     rat.Dispose()
                     trenutnaTrans.Commit()
                     trenutnaTrans.Dispose()
+                Else
+                    inseBlockRef.Dispose()
                 End If
             End If
 

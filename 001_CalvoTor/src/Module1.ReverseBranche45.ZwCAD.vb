@@ -119,50 +119,62 @@ Partial Public Module Module1
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(pt4, pt7)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(pt5, pt13)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(pt7, pt13)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(pt8, pt12)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(pt14, pt10)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(pt12, pt9)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(pt10, pt11)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(pt12, pt10)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(pt9, pt11)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 ' The outline lines get no ColorIndex and keep the database default colour, unlike
                 ' the colour 50 socket details.
                 acLine = New Line(pt9, pt6)
                 acLine.SetDatabaseDefaults(db)
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(pt11, pt2)
                 acLine.SetDatabaseDefaults(db)
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
 
                 Dim pt_1_4 As Point3d = PolarPoint(pt_1, 3.14159265, 0.6627 * skManji * kf2 + (4.4 - kfb1) * skVeci * kf1 + 0.4 * skVeci)
                 ' pt_1_1 and pt_1_2 span 3.2 * skVeci, centred on pt_1_4, which lies on the X axis
@@ -173,58 +185,70 @@ Partial Public Module Module1
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 Dim pt_1_5 As Point3d = PolarPoint(pt_1_1, 5.49778714, 0.5657 * skVeci)
                 acLine = New Line(pt_1_1, pt_1_5)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 Dim pt_1_6 As Point3d = PolarPoint(pt_1_5, 0, 2 * skVeci * kf1)
                 acLine = New Line(pt_1_5, pt_1_6)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 Dim pt_1_3 As Point3d = PolarPoint(pt_1_6, 4.71238898, 0.3 * skVeci)
                 acLine = New Line(pt_1_6, pt_1_3)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 Dim pt_1_7 As Point3d = PolarPoint(pt_1_3, 0, 0.4 * skVeci * kf1)
                 acLine = New Line(pt_1_3, pt_1_7)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 Dim pt_1_8 As Point3d = PolarPoint(pt_1_2, 0.78539816, 0.5657 * skVeci)
                 acLine = New Line(pt_1_2, pt_1_8)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 Dim pt_1_9 As Point3d = PolarPoint(pt_1_8, 0, 2 * skVeci * kf1)
                 acLine = New Line(pt_1_8, pt_1_9)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 Dim pt_1_10 As Point3d = PolarPoint(pt_1_9, 1.57079633, 0.3 * skVeci)
                 acLine = New Line(pt_1_9, pt_1_10)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 Dim pt_1_11 As Point3d = PolarPoint(pt_1_10, 0, 0.4 * skVeci * kf1)
                 acLine = New Line(pt_1_10, pt_1_11)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(pt_1_3, pt_1_10)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(pt_1_5, pt_1_8)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(pt_1_7, pt_1_11)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 Dim pt_1_13 As Point3d = PolarPoint(pt_1_11, 4.71238898, 0.7 * skVeci)
                 Dim pt_1_12 As Point3d = PolarPoint(pt_1_7, 1.57079633, 0.7 * skVeci)
 
@@ -237,63 +261,77 @@ Partial Public Module Module1
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 Dim pt_2_5 As Point3d = PolarPoint(pt_2_1, 3.14159265, 0.4 * skVeci * kf1)
                 acLine = New Line(pt_2_1, pt_2_5)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 Dim pt_2_3 As Point3d = PolarPoint(pt_2_5, 1.57079633, 0.3 * skVeci)
                 acLine = New Line(pt_2_5, pt_2_3)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 Dim pt_2_6 As Point3d = PolarPoint(pt_2_3, 3.14159265, 2 * skVeci * kf1)
                 acLine = New Line(pt_2_3, pt_2_6)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 Dim pt_2_7 As Point3d = PolarPoint(pt_2_6, 2.35619449, 0.5657 * skVeci)
                 acLine = New Line(pt_2_6, pt_2_7)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 Dim pt_2_5_1 As Point3d = PolarPoint(pt_2_2, 3.14159265, 0.4 * skVeci * kf1) 'ne štima
                 acLine = New Line(pt_2_2, pt_2_5_1)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 Dim pt_2_3_1 As Point3d = PolarPoint(pt_2_5_1, 4.71238898, 0.3 * skVeci)
                 acLine = New Line(pt_2_5_1, pt_2_5)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 Dim pt_2_8 As Point3d = PolarPoint(pt_2_3_1, 3.14159265, 2 * skVeci * kf1)
                 acLine = New Line(pt_2_3_1, pt_2_8)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 Dim pt_2_7_1 As Point3d = PolarPoint(pt_2_8, 3.92699082, 0.5657 * skVeci) 'ne štima1
                 acLine = New Line(pt_2_8, pt_2_7_1)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(pt_2_6, pt_2_8)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(pt_2_7, pt_2_7_1)
                 acLine.SetDatabaseDefaults(db)
                 acLine.ColorIndex = 50
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(pt_2_7_1, pt6)
                 acLine.SetDatabaseDefaults(db)
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(pt2, pt_1_13)
                 acLine.SetDatabaseDefaults(db)
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 acLine = New Line(pt_1_12, pt_2_7)
                 acLine.SetDatabaseDefaults(db)
                 acBTR.AppendEntity(acLine)
+                trans.AddNewlyCreatedDBObject(acLine, True)
                 'VSTAVLJANJE
                 Dim idBtr As ObjectId = acBT(acBTR.Name)
                 Dim acBlRef As BlockReference = New BlockReference(pnt, idBtr)
@@ -403,6 +441,8 @@ Partial Public Module Module1
                     trans.Commit()
                     trans.Dispose()
                     Exit Sub
+                Else
+                    acBlRef.Dispose()
                 End If
             Else
                 'VSTAVLJANJE
@@ -488,6 +528,8 @@ Partial Public Module Module1
                     acRat.Dispose()
                     trans.Commit()
                     trans.Dispose()
+                Else
+                    acBlRef.Dispose()
                 End If
             End If
         End Using

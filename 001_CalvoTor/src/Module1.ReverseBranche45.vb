@@ -672,6 +672,8 @@ Partial Public Module Module1
                     myT.Dispose()
 
                     Exit Sub
+                Else
+                    acblkRef.Dispose()
                 End If
 
             Else
@@ -872,6 +874,7 @@ Partial Public Module Module1
                     myT.Dispose()
 
                 Else
+                    acblkRef.Dispose()
                     Exit Sub
                 End If
 

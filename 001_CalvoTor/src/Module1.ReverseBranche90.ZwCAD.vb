@@ -88,62 +88,74 @@ Partial Public Module Module1
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(pt3, pt5)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
 
                 Line1 = New Line(pt4, pt10)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(pt5, pt10)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(pt6, pt7)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(pt11, pt12)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(pt7, pt8)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(pt12, pt13)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(pt7, pt12)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(pt8, pt13)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 ' These lines take no ColorIndex, so they keep the database's current colour,
                 ' unlike the colour-50 outline.
                 Line1 = New Line(pt8, pt9)
                 Line1.SetDatabaseDefaults(db)
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(pt13, pt14)
                 Line1.SetDatabaseDefaults(db)
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 ' The left end lies this far along −X. pt33 uses the same sum along +X, so the two
                 ' larger-DN ends are symmetric about the origin.
@@ -155,6 +167,7 @@ Partial Public Module Module1
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 pt23 = PolarPoint(pt21, 5.49778714, 0.5657 * dblkDN_veci)
 
@@ -162,6 +175,7 @@ Partial Public Module Module1
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 pt24 = PolarPoint(pt23, 0, 2 * dblkDN_veci * kf1)
 
@@ -169,6 +183,7 @@ Partial Public Module Module1
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 pt25 = PolarPoint(pt24, 4.71238898, 0.3 * dblkDN_veci)
 
@@ -176,6 +191,7 @@ Partial Public Module Module1
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 pt26 = PolarPoint(pt25, 0, 0.4 * dblkDN_veci * kf1)
 
@@ -183,6 +199,7 @@ Partial Public Module Module1
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 pt27 = PolarPoint(pt22, 0.78539816, 0.5657 * dblkDN_veci)
 
@@ -190,6 +207,7 @@ Partial Public Module Module1
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 pt28 = PolarPoint(pt27, 0, 2 * dblkDN_veci * kf1)
 
@@ -197,6 +215,7 @@ Partial Public Module Module1
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 pt29 = PolarPoint(pt28, 1.57079633, 0.3 * dblkDN_veci)
 
@@ -204,6 +223,7 @@ Partial Public Module Module1
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 pt30 = PolarPoint(pt29, 0, 0.4 * dblkDN_veci * kf1)
 
@@ -211,21 +231,25 @@ Partial Public Module Module1
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(pt25, pt29)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(pt23, pt27)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(pt26, pt30)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 pt31 = PolarPoint(pt30, 4.71238898, 0.7 * dblkDN_veci)
                 pt32 = PolarPoint(pt26, 1.57079633, 0.7 * dblkDN_veci)
@@ -240,6 +264,7 @@ Partial Public Module Module1
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 pt36 = PolarPoint(pt34, 3.14159265, 0.4 * dblkDN_veci * kf1)
 
@@ -247,6 +272,7 @@ Partial Public Module Module1
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 pt37 = PolarPoint(pt36, 1.57079633, 0.3 * dblkDN_veci)
 
@@ -254,6 +280,7 @@ Partial Public Module Module1
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 pt38 = PolarPoint(pt37, 3.14159265, 2 * dblkDN_veci * kf1)
 
@@ -261,6 +288,7 @@ Partial Public Module Module1
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 pt39 = PolarPoint(pt38, 2.35619449, 0.5657 * dblkDN_veci)
 
@@ -268,6 +296,7 @@ Partial Public Module Module1
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 pt40 = PolarPoint(pt35, 3.14159265, 0.4 * dblkDN_veci * kf1)
 
@@ -275,6 +304,7 @@ Partial Public Module Module1
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 pt41 = PolarPoint(pt40, 4.71238898, 0.3 * dblkDN_veci)
 
@@ -282,6 +312,7 @@ Partial Public Module Module1
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 pt42 = PolarPoint(pt41, 3.14159265, 2 * dblkDN_veci * kf1)
 
@@ -289,6 +320,7 @@ Partial Public Module Module1
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 pt43 = PolarPoint(pt42, 3.92699082, 0.5657 * dblkDN_veci)
 
@@ -296,30 +328,36 @@ Partial Public Module Module1
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(pt38, pt42)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(pt39, pt43)
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(pt32, pt39)
                 Line1.SetDatabaseDefaults(db)
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 ' pt9, pt14, pt31, pt32, pt39 and pt43 are joined by uncoloured lines, like
                 ' pt8–pt9 and pt13–pt14 above.
                 Line1 = New Line(pt14, pt31)
                 Line1.SetDatabaseDefaults(db)
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 Line1 = New Line(pt9, pt43)
                 Line1.SetDatabaseDefaults(db)
                 btrecord.AppendEntity(Line1)
+                trans1.AddNewlyCreatedDBObject(Line1, True)
 
                 ' The reference is built at the origin, which is also the block's base point. The
                 ' drag supplies the real position.
@@ -443,6 +481,8 @@ Partial Public Module Module1
                     ' reference permanent together.
                     trans1.Commit()
                     trans1.Dispose()
+                Else
+                    Blokk.Dispose()
                 End If
             Else
                 ' This branch does not draw geometry. It only places another reference to the
@@ -544,6 +584,8 @@ Partial Public Module Module1
 
                     trans1.Commit()
                     trans1.Dispose()
+                Else
+                    Blokk.Dispose()
                 End If
             End If
 

@@ -671,6 +671,8 @@ Partial Public Module Module1
                     acRegAppTbl.Dispose()
                     objTrans.Commit()
                     objTrans.Dispose()
+                Else
+                    blkObjRef.Dispose()
                 End If
             End If
         End Using

@@ -330,6 +330,8 @@ Partial Public Module Module1
                     acTrans.Commit()
                     acTrans.Dispose()
 
+                Else
+                    bd.Dispose()
                 End If
             Else
                 ' The definition already exists, so only a reference is made. The XData assembly
@@ -421,6 +423,8 @@ Partial Public Module Module1
                     acTrans.Commit()
                     acTrans.Dispose()
 
+                Else
+                    bd.Dispose()
                 End If
 
             End If

@@ -82,12 +82,14 @@ Partial Public Module Module1
                 acArc1.Center = ptArc4
                 acArc1.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(acArc1)
+                acTrans.AddNewlyCreatedDBObject(acArc1, True)
 
                 Dim acArc2 As Arc
                 acArc2 = New Arc(ptArc4, ((2 * decRad) * kf) + (3.2 * sirinaDN), 4.71238898, 0)
                 acArc2.Center = ptArc4
                 acArc2.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(acArc2)
+                acTrans.AddNewlyCreatedDBObject(acArc2, True)
 
                 ptLine2 = PolarPoint(ptArc2, 0, 1.6 * sirinaDN)
                 ptLine3 = PolarPoint(ptLine2, 3.141592653, (3.2 * sirinaDN) + ((2 * decRad) * kf))
@@ -114,51 +116,61 @@ Partial Public Module Module1
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine1)
+                acTrans.AddNewlyCreatedDBObject(acLine1, True)
 
                 acLine1 = New Line(ptLine5, ptLine6)
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine1)
+                acTrans.AddNewlyCreatedDBObject(acLine1, True)
 
                 acLine1 = New Line(ptLine10, ptLine11)
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine1)
+                acTrans.AddNewlyCreatedDBObject(acLine1, True)
 
                 acLine1 = New Line(ptLine11, ptLine6)
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine1)
+                acTrans.AddNewlyCreatedDBObject(acLine1, True)
 
                 acLine1 = New Line(ptLine7, ptLine8)
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine1)
+                acTrans.AddNewlyCreatedDBObject(acLine1, True)
 
                 acLine1 = New Line(ptLine12, ptLine13)
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine1)
+                acTrans.AddNewlyCreatedDBObject(acLine1, True)
 
                 acLine1 = New Line(ptLine8, ptLine13)
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine1)
+                acTrans.AddNewlyCreatedDBObject(acLine1, True)
 
                 acLine1 = New Line(ptLine13, ptLine14)
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine1)
+                acTrans.AddNewlyCreatedDBObject(acLine1, True)
 
                 acLine1 = New Line(ptLine8, ptLine9)
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine1)
+                acTrans.AddNewlyCreatedDBObject(acLine1, True)
 
                 acLine1 = New Line(ptLine9, ptLine14)
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine1)
+                acTrans.AddNewlyCreatedDBObject(acLine1, True)
 
                 ' The top leg runs in the opposite order to the left one: chamfer at the arc end,
                 ' then the stub up to y = 42, then the 4.6-wide band to y = 46. ptLine20 to
@@ -178,51 +190,61 @@ Partial Public Module Module1
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine1)
+                acTrans.AddNewlyCreatedDBObject(acLine1, True)
 
                 acLine1 = New Line(ptLine22, ptLine18)
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine1)
+                acTrans.AddNewlyCreatedDBObject(acLine1, True)
 
                 acLine1 = New Line(ptLine16, ptLine18)
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine1)
+                acTrans.AddNewlyCreatedDBObject(acLine1, True)
 
                 acLine1 = New Line(ptLine17, ptLine22)
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine1)
+                acTrans.AddNewlyCreatedDBObject(acLine1, True)
 
                 acLine1 = New Line(ptLine18, ptLine19)
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine1)
+                acTrans.AddNewlyCreatedDBObject(acLine1, True)
 
                 acLine1 = New Line(ptLine22, ptLine23)
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine1)
+                acTrans.AddNewlyCreatedDBObject(acLine1, True)
 
                 acLine1 = New Line(ptLine20, ptLine24)
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine1)
+                acTrans.AddNewlyCreatedDBObject(acLine1, True)
 
                 acLine1 = New Line(ptLine20, ptLine21)
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine1)
+                acTrans.AddNewlyCreatedDBObject(acLine1, True)
 
                 acLine1 = New Line(ptLine24, ptLine25)
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine1)
+                acTrans.AddNewlyCreatedDBObject(acLine1, True)
 
                 acLine1 = New Line(ptLine21, ptLine25)
                 acLine1.SetDatabaseDefaults(acCurDb)
                 acLine1.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acLine1)
+                acTrans.AddNewlyCreatedDBObject(acLine1, True)
 
                 Dim blkRecId As ObjectId
                 blkRecId = acBlkTbl(acBlkTblRec.Name)
@@ -319,6 +341,8 @@ Partial Public Module Module1
                     ' the reference together.
                     acTrans.Commit()
 
+                Else
+                    NoviObjekt.Dispose()
                 End If
 
             Else
@@ -395,6 +419,8 @@ Partial Public Module Module1
                     acRegAppTbl.Dispose()
                     acTrans.Commit()
 
+                Else
+                    NoviObjekt.Dispose()
                 End If
             End If
         End Using

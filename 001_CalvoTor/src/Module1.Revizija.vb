@@ -308,6 +308,8 @@ Partial Public Module Module1
                     acRegAppTbl.Dispose()
                     tr.Commit()
                     tr.Dispose()
+                Else
+                    acBlkRef.Dispose()
                 End If
             Else
                 'Insert the visible block
@@ -388,6 +390,8 @@ Partial Public Module Module1
                     acRegAppTbl.Dispose()
                     tr.Commit()
                     tr.Dispose()
+                Else
+                    acBlkRef.Dispose()
                 End If
 
             End If

@@ -60,6 +60,7 @@ Partial Public Module Module1
                 crcKrug.Radius = 1.6 * dbDebljina1
                 crcKrug.ColorIndex = 50
                 recIdk.AppendEntity(crcKrug)
+                trans.AddNewlyCreatedDBObject(crcKrug, True)
 
                 Dim crcKrug1 As Circle = New Circle()
                 crcKrug1.SetDatabaseDefaults(db)
@@ -67,6 +68,7 @@ Partial Public Module Module1
                 crcKrug1.Radius = 2.3 * dbDebljina1
                 crcKrug1.ColorIndex = 50
                 recIdk.AppendEntity(crcKrug1)
+                trans.AddNewlyCreatedDBObject(crcKrug1, True)
 
                 Dim lnlR5 As Line
 
@@ -150,6 +152,7 @@ Partial Public Module Module1
                 lnlR5.SetDatabaseDefaults(db)
                 lnlR5.ColorIndex = 50
                 recIdk.AppendEntity(lnlR5)
+                trans.AddNewlyCreatedDBObject(lnlR5, True)
 
                 '''''''''Rub Rez''''''''''
 
@@ -171,6 +174,7 @@ Partial Public Module Module1
                 lnlR5.SetDatabaseDefaults(db)
                 lnlR5.ColorIndex = 50
                 recIdk.AppendEntity(lnlR5)
+                trans.AddNewlyCreatedDBObject(lnlR5, True)
 
                 'Gore Lijevo=>
                 vcPol = PolarPoint(pt3R0000, 1.57079633, 0.3 * dbDebljina2)
@@ -188,6 +192,7 @@ Partial Public Module Module1
                 lnlR5.SetDatabaseDefaults(db)
                 lnlR5.ColorIndex = 50
                 recIdk.AppendEntity(lnlR5)
+                trans.AddNewlyCreatedDBObject(lnlR5, True)
 
                 'GoreDesno x 2=>
                 vcPol = PolarPoint(pt4R0000, 3.14159265, 2 * dbDebljina2 * kf2)
@@ -205,6 +210,7 @@ Partial Public Module Module1
                 lnlR5.SetDatabaseDefaults(db)
                 lnlR5.ColorIndex = 50
                 recIdk.AppendEntity(lnlR5)
+                trans.AddNewlyCreatedDBObject(lnlR5, True)
 
                 'gore dolje
                 vcPol = PolarPoint(pt5R0000, 2.35619449, 0.5657 * dbDebljina2)
@@ -224,6 +230,7 @@ Partial Public Module Module1
                 lnlR5.SetDatabaseDefaults(db)
                 lnlR5.ColorIndex = 50
                 recIdk.AppendEntity(lnlR5)
+                trans.AddNewlyCreatedDBObject(lnlR5, True)
 
                 'Za rezatuz-Dole levo do
                 vcPol = PolarPoint(pt2R0000, 3.14159265, 0.4 * dbDebljina2 * kf2)
@@ -241,6 +248,7 @@ Partial Public Module Module1
                 lnlR5.SetDatabaseDefaults(db)
                 lnlR5.ColorIndex = 50
                 recIdk.AppendEntity(lnlR5)
+                trans.AddNewlyCreatedDBObject(lnlR5, True)
 
                 'Za rezatuz-Dole levo levo
                 vcPol = PolarPoint(pt7R0000, 4.71238898, 0.3 * dbDebljina2)
@@ -258,6 +266,7 @@ Partial Public Module Module1
                 lnlR5.SetDatabaseDefaults(db)
                 lnlR5.ColorIndex = 50
                 recIdk.AppendEntity(lnlR5)
+                trans.AddNewlyCreatedDBObject(lnlR5, True)
 
                 'Za rezatuz-Gore levo 2x=>
                 vcPol = PolarPoint(pt8R0000, 3.14159265, 2 * dbDebljina2 * kf2)
@@ -275,6 +284,7 @@ Partial Public Module Module1
                 lnlR5.SetDatabaseDefaults(db)
                 lnlR5.ColorIndex = 50
                 recIdk.AppendEntity(lnlR5)
+                trans.AddNewlyCreatedDBObject(lnlR5, True)
 
                 'Za rezatuz-kosa linija
                 vcPol = PolarPoint(pt9R0000, 3.92699082, 0.5657 * dbDebljina2)
@@ -294,18 +304,21 @@ Partial Public Module Module1
                 lnlR5.SetDatabaseDefaults(db)
                 lnlR5.ColorIndex = 50
                 recIdk.AppendEntity(lnlR5)
+                trans.AddNewlyCreatedDBObject(lnlR5, True)
 
                 'Za rezatuz-unazad(-x)
                 lnlR5 = New Line(pt5R0000, pt9R0000)
                 lnlR5.SetDatabaseDefaults(db)
                 lnlR5.ColorIndex = 50
                 recIdk.AppendEntity(lnlR5)
+                trans.AddNewlyCreatedDBObject(lnlR5, True)
 
                 'Za rezatuz- vertikala unazad
                 lnlR5 = New Line(pt6R0000, pt10R0000)
                 lnlR5.SetDatabaseDefaults(db)
                 lnlR5.ColorIndex = 50
                 recIdk.AppendEntity(lnlR5)
+                trans.AddNewlyCreatedDBObject(lnlR5, True)
 
                 vcPol = PolarPoint(pt6R0000, 3.14159265, 2 * dbDebljina2 * kf2)
 
@@ -324,6 +337,7 @@ Partial Public Module Module1
                 ' points.
                 lnlR5.SetDatabaseDefaults(db)
                 recIdk.AppendEntity(lnlR5)
+                trans.AddNewlyCreatedDBObject(lnlR5, True)
 
                 'Za rezatuz-unazad-dole
                 vcPol = PolarPoint(pt10R0000, 3.14159265, 2 * dbDebljina2 * kf2)
@@ -340,6 +354,7 @@ Partial Public Module Module1
                 lnlR5 = New Line(pt10R0000, pt12R0000)
                 lnlR5.SetDatabaseDefaults(db)
                 recIdk.AppendEntity(lnlR5)
+                trans.AddNewlyCreatedDBObject(lnlR5, True)
 
                 ''' '''''''''Rub Rez''''''''''
 
@@ -380,6 +395,7 @@ Partial Public Module Module1
                 lnlL5.SetDatabaseDefaults(db)
                 lnlL5.ColorIndex = 50
                 recIdk.AppendEntity(lnlL5)
+                trans.AddNewlyCreatedDBObject(lnlL5, True)
 
                 vcPol = PolarPoint(pt1L0000, 3.14159265, 0.4 * dbDebljina2 * kf2)
 
@@ -395,6 +411,7 @@ Partial Public Module Module1
                 lnlL5.SetDatabaseDefaults(db)
                 lnlL5.ColorIndex = 50
                 recIdk.AppendEntity(lnlL5)
+                trans.AddNewlyCreatedDBObject(lnlL5, True)
 
                 vcPol = PolarPoint(pt3L0000, 1.57079633, 0.3 * dbDebljina2)
 
@@ -410,6 +427,7 @@ Partial Public Module Module1
                 lnlL5.SetDatabaseDefaults(db)
                 lnlL5.ColorIndex = 50
                 recIdk.AppendEntity(lnlL5)
+                trans.AddNewlyCreatedDBObject(lnlL5, True)
 
                 vcPol = PolarPoint(pt4L0000, 3.14159265, 2 * dbDebljina2 * kf2)
 
@@ -425,6 +443,7 @@ Partial Public Module Module1
                 lnlL5.SetDatabaseDefaults(db)
                 lnlL5.ColorIndex = 50
                 recIdk.AppendEntity(lnlL5)
+                trans.AddNewlyCreatedDBObject(lnlL5, True)
 
                 vcPol = PolarPoint(pt5L0000, 2.35619449, 0.5657 * dbDebljina2)
 
@@ -440,6 +459,7 @@ Partial Public Module Module1
                 lnlL5.SetDatabaseDefaults(db)
                 lnlL5.ColorIndex = 50
                 recIdk.AppendEntity(lnlL5)
+                trans.AddNewlyCreatedDBObject(lnlL5, True)
 
                 vcPol = PolarPoint(pt2L0000, 3.14159265, 0.4 * dbDebljina2 * kf2)
 
@@ -455,6 +475,7 @@ Partial Public Module Module1
                 lnlL5.SetDatabaseDefaults(db)
                 lnlL5.ColorIndex = 50
                 recIdk.AppendEntity(lnlL5)
+                trans.AddNewlyCreatedDBObject(lnlL5, True)
 
                 vcPol = PolarPoint(pt7L0000, 4.71238898, 0.3 * dbDebljina2)
 
@@ -470,6 +491,7 @@ Partial Public Module Module1
                 lnlL5.SetDatabaseDefaults(db)
                 lnlL5.ColorIndex = 50
                 recIdk.AppendEntity(lnlL5)
+                trans.AddNewlyCreatedDBObject(lnlL5, True)
 
                 vcPol = PolarPoint(pt8L0000, 3.14159265, 2 * dbDebljina2 * kf2)
 
@@ -485,6 +507,7 @@ Partial Public Module Module1
                 lnlL5.SetDatabaseDefaults(db)
                 lnlL5.ColorIndex = 50
                 recIdk.AppendEntity(lnlL5)
+                trans.AddNewlyCreatedDBObject(lnlL5, True)
 
                 vcPol = PolarPoint(pt9L0000, 3.92699082, 0.5657 * dbDebljina2)
 
@@ -500,16 +523,19 @@ Partial Public Module Module1
                 lnlL5.SetDatabaseDefaults(db)
                 lnlL5.ColorIndex = 50
                 recIdk.AppendEntity(lnlL5)
+                trans.AddNewlyCreatedDBObject(lnlL5, True)
 
                 lnlL5 = New Line(pt5L0000, pt9L0000)
                 lnlL5.SetDatabaseDefaults(db)
                 lnlL5.ColorIndex = 50
                 recIdk.AppendEntity(lnlL5)
+                trans.AddNewlyCreatedDBObject(lnlL5, True)
 
                 lnlL5 = New Line(pt6L0000, pt10L0000)
                 lnlL5.SetDatabaseDefaults(db)
                 lnlL5.ColorIndex = 50
                 recIdk.AppendEntity(lnlL5)
+                trans.AddNewlyCreatedDBObject(lnlL5, True)
 
                 'Prvi gore Lijevo
                 vcPol = PolarPoint(ptlOriginal, 5.51524044, 2.3 * dbDebljina1)
@@ -527,6 +553,7 @@ Partial Public Module Module1
                 lnlL5 = New Line(pt6L0000, pt11L0000)
                 lnlL5.SetDatabaseDefaults(db)
                 recIdk.AppendEntity(lnlL5)
+                trans.AddNewlyCreatedDBObject(lnlL5, True)
 
                 'dole okomito/kruzne
                 vcPol = PolarPoint(ptlOriginal, 0.767944871, 2.3 * dbDebljina1)
@@ -542,6 +569,7 @@ Partial Public Module Module1
                 lnlL5 = New Line(pt10L0000, pt12L0000)
                 lnlL5.SetDatabaseDefaults(db)
                 recIdk.AppendEntity(lnlL5)
+                trans.AddNewlyCreatedDBObject(lnlL5, True)
 
                 Dim idcIdIscrtavanog As ObjectId = bt.Item(recIdk.Name)
                 Dim brfBlocRef As BlockReference = New BlockReference(ptlOriginal, idcIdIscrtavanog)

@@ -49,12 +49,14 @@ Partial Public Module Module1
                 acCirc1.Radius = 1.6 * R2
                 acCirc1.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acCirc1)
+                acTrans.AddNewlyCreatedDBObject(acCirc1, True)
                 Dim acCirc2 As Circle = New Circle()
                 acCirc2.SetDatabaseDefaults(acCurDb)
                 acCirc2.Center = acPoint3dStart
                 acCirc2.Radius = 2.3 * R2
                 acCirc2.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acCirc2)
+                acTrans.AddNewlyCreatedDBObject(acCirc2, True)
                 'centar branche
                 Dim oCentar As Point3d = PolarPoint(acPoint3dStart, 3.14159265, 4.4 * R1 * kf1 + 2.3 * R2 + 0.4 * R1)
                 Dim TO1Glavni As Point3d = PolarPoint(oCentar, 4.71238898, 1.6 * R1)
@@ -63,69 +65,81 @@ Partial Public Module Module1
                 acLineGlavni.SetDatabaseDefaults(acCurDb)
                 acLineGlavni.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
 
                 Dim TO5Glavni As Point3d = PolarPoint(TO1Glavni, 5.49778714, 0.5657 * R1)
                 acLineGlavni = New Line(TO1Glavni, TO5Glavni)
                 acLineGlavni.SetDatabaseDefaults(acCurDb)
                 acLineGlavni.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
 
                 Dim TO6Glavni As Point3d = PolarPoint(TO5Glavni, 0, 2 * R1 * kf1)
                 acLineGlavni = New Line(TO5Glavni, TO6Glavni)
                 acLineGlavni.SetDatabaseDefaults(acCurDb)
                 acLineGlavni.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
 
                 Dim TO7Glavni As Point3d = PolarPoint(TO6Glavni, 4.71238898, 0.3 * R1)
                 acLineGlavni = New Line(TO6Glavni, TO7Glavni)
                 acLineGlavni.SetDatabaseDefaults(acCurDb)
                 acLineGlavni.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
 
                 Dim TO8Glavni As Point3d = PolarPoint(TO7Glavni, 0, 0.4 * R1 * kf1)
                 acLineGlavni = New Line(TO7Glavni, TO8Glavni)
                 acLineGlavni.SetDatabaseDefaults(acCurDb)
                 acLineGlavni.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
 
                 Dim TO3Glavni As Point3d = PolarPoint(TO2Glavni, 0.78539816, 0.5657 * R1)
                 acLineGlavni = New Line(TO2Glavni, TO3Glavni)
                 acLineGlavni.SetDatabaseDefaults(acCurDb)
                 acLineGlavni.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
 
                 Dim TO4Glavni As Point3d = PolarPoint(TO3Glavni, 0, 2 * R1 * kf1)
                 acLineGlavni = New Line(TO3Glavni, TO4Glavni)
                 acLineGlavni.SetDatabaseDefaults(acCurDb)
                 acLineGlavni.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
 
                 Dim TO9Glavni As Point3d = PolarPoint(TO4Glavni, 1.57079633, 0.3 * R1)
                 acLineGlavni = New Line(TO4Glavni, TO9Glavni)
                 acLineGlavni.SetDatabaseDefaults(acCurDb)
                 acLineGlavni.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
 
                 Dim TO10Glavni As Point3d = PolarPoint(TO9Glavni, 0, 0.4 * R1 * kf1)
                 acLineGlavni = New Line(TO9Glavni, TO10Glavni)
                 acLineGlavni.SetDatabaseDefaults(acCurDb)
                 acLineGlavni.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
 
                 acLineGlavni = New Line(TO7Glavni, TO9Glavni)
                 acLineGlavni.SetDatabaseDefaults(acCurDb)
                 acLineGlavni.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
 
                 acLineGlavni = New Line(TO5Glavni, TO3Glavni)
                 acLineGlavni.SetDatabaseDefaults(acCurDb)
                 acLineGlavni.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
 
                 acLineGlavni = New Line(TO8Glavni, TO10Glavni)
                 acLineGlavni.SetDatabaseDefaults(acCurDb)
                 acLineGlavni.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
 
                 Dim TO11Glavni As Point3d = PolarPoint(TO10Glavni, 4.71238898, 0.7 * R1)
                 Dim TO12Glavni As Point3d = PolarPoint(TO8Glavni, 1.57079633, 0.7 * R1)
@@ -137,64 +151,75 @@ Partial Public Module Module1
                 acLineGlavni.SetDatabaseDefaults(acCurDb)
                 acLineGlavni.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
 
                 Dim TO11Prikljucak As Point3d = PolarPoint(TO9Prikljucak, 3.14159265, 0.4 * R1 * kf1)
                 acLineGlavni = New Line(TO9Prikljucak, TO11Prikljucak)
                 acLineGlavni.SetDatabaseDefaults(acCurDb)
                 acLineGlavni.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
 
                 Dim TO12Prikljucak As Point3d = PolarPoint(TO11Prikljucak, 1.57079633, 0.3 * R1)
                 acLineGlavni = New Line(TO11Prikljucak, TO12Prikljucak)
                 acLineGlavni.SetDatabaseDefaults(acCurDb)
                 acLineGlavni.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
 
                 Dim TO13Prikljucak As Point3d = PolarPoint(TO12Prikljucak, 3.14159265, 2 * R1 * kf1)
                 acLineGlavni = New Line(TO12Prikljucak, TO13Prikljucak)
                 acLineGlavni.SetDatabaseDefaults(acCurDb)
                 acLineGlavni.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
 
                 Dim TO14Prikljucak As Point3d = PolarPoint(TO13Prikljucak, 2.35619449, 0.5657 * R1)
                 acLineGlavni = New Line(TO13Prikljucak, TO14Prikljucak)
                 acLineGlavni.SetDatabaseDefaults(acCurDb)
                 acLineGlavni.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
 
                 Dim TO15Prikljucak As Point3d = PolarPoint(TO10Prikljucak, 3.14159265, 0.4 * R1 * kf1)
                 acLineGlavni = New Line(TO10Prikljucak, TO15Prikljucak)
                 acLineGlavni.SetDatabaseDefaults(acCurDb)
                 acLineGlavni.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
 
                 Dim TO16Prikljucak As Point3d = PolarPoint(TO15Prikljucak, 4.71238898, 0.3 * R1)
                 acLineGlavni = New Line(TO15Prikljucak, TO11Prikljucak)
                 acLineGlavni.SetDatabaseDefaults(acCurDb)
                 acLineGlavni.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
 
                 Dim TO17Prikljucak As Point3d = PolarPoint(TO16Prikljucak, 3.14159265, 2 * R1 * kf1)
                 acLineGlavni = New Line(TO16Prikljucak, TO17Prikljucak)
                 acLineGlavni.SetDatabaseDefaults(acCurDb)
                 acLineGlavni.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
 
                 Dim TO18Prikljucak As Point3d = PolarPoint(TO17Prikljucak, 3.92699082, 0.5657 * R1)
                 acLineGlavni = New Line(TO17Prikljucak, TO18Prikljucak)
                 acLineGlavni.SetDatabaseDefaults(acCurDb)
                 acLineGlavni.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
 
                 acLineGlavni = New Line(TO13Prikljucak, TO17Prikljucak)
                 acLineGlavni.SetDatabaseDefaults(acCurDb)
                 acLineGlavni.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
 
                 acLineGlavni = New Line(TO14Prikljucak, TO18Prikljucak)
                 acLineGlavni.SetDatabaseDefaults(acCurDb)
                 acLineGlavni.ColorIndex = 50
                 acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
 
                 ' All four points use the distance 2.3 * R2, the same value as acCirc2's radius.
                 Dim TO23Glavni As Point3d = PolarPoint(acPoint3dStart, 0.767944871, 2.3 * R2)
@@ -249,22 +274,28 @@ Partial Public Module Module1
                     acLineGlavni = New Line(TO11Glavni, TO18Prikljucak)
                     acLineGlavni.SetDatabaseDefaults(acCurDb)
                     acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                    acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
                     acLineGlavni = New Line(TO12Glavni, TO14Prikljucak)
                     acLineGlavni.SetDatabaseDefaults(acCurDb)
                     acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                    acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
                 Else
                     acLineGlavni = New Line(TO11Glavni, TO25Glavni)
                     acLineGlavni.SetDatabaseDefaults(acCurDb)
                     acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                    acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
                     acLineGlavni = New Line(TO12Glavni, TO26Glavni)
                     acLineGlavni.SetDatabaseDefaults(acCurDb)
                     acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                    acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
                     acLineGlavni = New Line(TO23Glavni, TO18Prikljucak)
                     acLineGlavni.SetDatabaseDefaults(acCurDb)
                     acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                    acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
                     acLineGlavni = New Line(TO24Glavni, TO14Prikljucak)
                     acLineGlavni.SetDatabaseDefaults(acCurDb)
                     acBlkTblRecBranche.AppendEntity(acLineGlavni)
+                    acTrans.AddNewlyCreatedDBObject(acLineGlavni, True)
                 End If
 
                 ' The reference is built from the definition just added, so the first placement

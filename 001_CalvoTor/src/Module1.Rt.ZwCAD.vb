@@ -334,6 +334,8 @@ Partial Public Module Module1
                     acTrans.Commit()
                     acTrans.Dispose()
 
+                Else
+                    imens.Dispose()
                 End If
             Else
                 ' Must match the name built when the definition was created.

@@ -278,6 +278,8 @@ Partial Public Module Module1
                     tr.Commit()
                     tr.Dispose()
 
+                Else
+                    blRef.Dispose()
                 End If
             Else
 
@@ -375,6 +377,8 @@ Partial Public Module Module1
                     regAppTable.Dispose()
                     tr.Commit()
                     tr.Dispose()
+                Else
+                    blRef.Dispose()
                 End If
             End If
         End Using

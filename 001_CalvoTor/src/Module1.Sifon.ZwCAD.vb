@@ -306,6 +306,8 @@ Partial Public Module Module1
                     tr.Commit()
                     tr.Dispose()
                     Exit Sub
+                Else
+                    br.Dispose()
                 End If
 
             Else
@@ -392,6 +394,8 @@ Partial Public Module Module1
                     acRegAppTbl.Dispose()
                     tr.Commit()
                     tr.Dispose()
+                Else
+                    br1.Dispose()
                 End If
 
             End If

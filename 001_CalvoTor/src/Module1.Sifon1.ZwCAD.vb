@@ -334,6 +334,8 @@ Partial Public Module Module1
                     t.Commit()
                     t.Dispose()
                     Exit Sub
+                Else
+                    br.Dispose()
                 End If
             Else
                 Dim blockNameDnIndex = "ISSOsif1_REAL" & imeLejera & decDNveci.ToString

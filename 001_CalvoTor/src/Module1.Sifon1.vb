@@ -403,6 +403,8 @@ Partial Public Module Module1
                     acTrans.Commit()
                     acTrans.Dispose()
 
+                Else
+                    acBlkRef.Dispose()
                 End If
 
             Else
@@ -481,6 +483,8 @@ Partial Public Module Module1
                     acRegAppTbl.Dispose()
                     acTrans.Commit()
                     acTrans.Dispose()
+                Else
+                    acBlkRef.Dispose()
                 End If
 
 

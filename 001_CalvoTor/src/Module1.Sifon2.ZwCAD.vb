@@ -76,61 +76,73 @@ Partial Public Module Module1
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 line1 = New Line(pc3, pc5)
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 line1 = New Line(pc4, pc10)
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 line1 = New Line(pc5, pc10)
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 line1 = New Line(pc6, pc7)
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 line1 = New Line(pc11, pc12)
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 line1 = New Line(pc7, pc8)
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 line1 = New Line(pc12, pc13)
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 line1 = New Line(pc7, pc12)
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 line1 = New Line(pc8, pc13)
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 ' This line and the one from pc13 to pc14 set no ColorIndex, so they take the
                 ' database default colour instead of 50.
                 line1 = New Line(pc8, pc9)
                 line1.SetDatabaseDefaults(db)
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 line1 = New Line(pc13, pc14)
                 line1.SetDatabaseDefaults(db)
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 cir = New Circle
                 cir.SetDatabaseDefaults(db)
@@ -138,6 +150,7 @@ Partial Public Module Module1
                 cir.Radius = 3 * dScl
                 cir.ColorIndex = 50
                 btr.AppendEntity(cir)
+                tr.AddNewlyCreatedDBObject(cir, True)
 
                 ' The square through pc16, pc17, pc19 and pc20 has side 8 × 1.5625 = 12.5 and is
                 ' centred on the insertion point, around the circle.
@@ -157,21 +170,25 @@ Partial Public Module Module1
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 line1 = New Line(pc19, pc20)
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 line1 = New Line(pc17, pc20)
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 line1 = New Line(pc16, pc19)
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 ' The second outline starts to the left of the square's left edge, at the same
                 ' height offset as pc1 to pc2 above.
@@ -186,6 +203,7 @@ Partial Public Module Module1
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 pc26 = PolarPoint(pc24, 5.49778714, 0.5657 * dbScl)
 
@@ -193,6 +211,7 @@ Partial Public Module Module1
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 pc27 = PolarPoint(pc26, 0, 2 * dbScl * kf1)
 
@@ -200,6 +219,7 @@ Partial Public Module Module1
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 pc28 = PolarPoint(pc27, 4.71238898, 0.3 * dbScl)
 
@@ -207,6 +227,7 @@ Partial Public Module Module1
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 Dim pc29 As Point3d
                 pc29 = PolarPoint(pc28, 0, 0.4 * dbScl * kf1)
@@ -215,6 +236,7 @@ Partial Public Module Module1
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 Dim pc30 As Point3d
                 pc30 = PolarPoint(pc25, 0.78539816, 0.5657 * dbScl)
@@ -222,6 +244,7 @@ Partial Public Module Module1
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 Dim pc31 As Point3d
                 pc31 = PolarPoint(pc30, 0, 2 * dbScl * kf1)
@@ -230,6 +253,7 @@ Partial Public Module Module1
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 Dim pc32 As Point3d
                 pc32 = PolarPoint(pc31, 1.57079633, 0.3 * dbScl)
@@ -238,6 +262,7 @@ Partial Public Module Module1
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 Dim pc33 As Point3d
                 pc33 = PolarPoint(pc32, 0, 0.4 * dbScl * kf1)
@@ -246,21 +271,25 @@ Partial Public Module Module1
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 line1 = New Line(pc28, pc32)
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 line1 = New Line(pc26, pc30)
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 line1 = New Line(pc29, pc33)
                 line1.SetDatabaseDefaults(db)
                 line1.ColorIndex = 50
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 Dim pc34 As Point3d
                 pc34 = PolarPoint(pc33, 4.71238898, 0.7 * dbScl)
@@ -273,10 +302,12 @@ Partial Public Module Module1
                 line1 = New Line(pc34, pc21)
                 line1.SetDatabaseDefaults(db)
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 line1 = New Line(pc35, pc22)
                 line1.SetDatabaseDefaults(db)
                 btr.AppendEntity(line1)
+                tr.AddNewlyCreatedDBObject(line1, True)
 
                 Dim acId1 As ObjectId = bt(btr.Name)
                 Dim acBlkRef As BlockReference
@@ -473,6 +504,8 @@ Partial Public Module Module1
                     rgTable.Dispose()
                     tr.Commit()
                     tr.Dispose()
+                Else
+                    acBlkRef.Dispose()
                 End If
             End If
 

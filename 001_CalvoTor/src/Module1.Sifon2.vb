@@ -330,6 +330,8 @@ Partial Public Module Module1
                     tr.Commit()
                     tr.Dispose()
 
+                Else
+                    br.Dispose()
                 End If
 
             Else
@@ -393,6 +395,8 @@ Partial Public Module Module1
                     tr.Commit()
                     tr.Dispose()
 
+                Else
+                    br.Dispose()
                 End If
 
 

@@ -68,48 +68,60 @@ Partial Module Module1
                 Line1.SetDatabaseDefaults(db)
                 Line1.ColorIndex = 50
                 blkTblRec.AppendEntity(Line1)
+                tr.AddNewlyCreatedDBObject(Line1, True)
                 Dim Line2 As Line = New Line(pt0, Point2)
                 Line2.SetDatabaseDefaults(db)
                 Line2.ColorIndex = 50
                 blkTblRec.AppendEntity(Line2)
+                tr.AddNewlyCreatedDBObject(Line2, True)
                 Dim Line3 As Line = New Line(Point1, Point6)
                 Line3.SetDatabaseDefaults(db)
                 Line3.ColorIndex = 50
                 blkTblRec.AppendEntity(Line3)
+                tr.AddNewlyCreatedDBObject(Line3, True)
                 Dim Line4 As Line = New Line(Point2, Point6)
                 Line4.SetDatabaseDefaults(db)
                 Line4.ColorIndex = 50
                 blkTblRec.AppendEntity(Line4)
+                tr.AddNewlyCreatedDBObject(Line4, True)
                 Dim Line5 As Line = New Line(Point2A, Point3)
                 Line5.SetDatabaseDefaults(db)
                 Line5.ColorIndex = 50
                 blkTblRec.AppendEntity(Line5)
+                tr.AddNewlyCreatedDBObject(Line5, True)
                 Dim Line6 As Line = New Line(Point7, Point8)
                 Line6.SetDatabaseDefaults(db)
                 Line6.ColorIndex = 50
                 blkTblRec.AppendEntity(Line6)
+                tr.AddNewlyCreatedDBObject(Line6, True)
                 Dim Line7 As Line = New Line(Point3, Point4)
                 Line7.SetDatabaseDefaults(db)
                 Line7.ColorIndex = 50
                 blkTblRec.AppendEntity(Line7)
+                tr.AddNewlyCreatedDBObject(Line7, True)
                 Dim Line8 As Line = New Line(Point8, Point9)
                 Line8.SetDatabaseDefaults(db)
                 Line8.ColorIndex = 50
                 blkTblRec.AppendEntity(Line8)
+                tr.AddNewlyCreatedDBObject(Line8, True)
                 Dim Line9 As Line = New Line(Point3, Point8)
                 Line9.SetDatabaseDefaults(db)
                 Line9.ColorIndex = 50
                 blkTblRec.AppendEntity(Line9)
+                tr.AddNewlyCreatedDBObject(Line9, True)
                 Dim Line10 As Line = New Line(Point4, Point9)
                 Line10.SetDatabaseDefaults(db)
                 Line10.ColorIndex = 50
                 blkTblRec.AppendEntity(Line10)
+                tr.AddNewlyCreatedDBObject(Line10, True)
                 Dim Line11 As Line = New Line(Point4, Point5)
                 Line11.SetDatabaseDefaults(db)
                 blkTblRec.AppendEntity(Line11)
+                tr.AddNewlyCreatedDBObject(Line11, True)
                 Dim Line12 As Line = New Line(Point9, Point10)
                 Line12.SetDatabaseDefaults(db)
                 blkTblRec.AppendEntity(Line12)
+                tr.AddNewlyCreatedDBObject(Line12, True)
                 Dim Circle1 As Circle = New Circle
                 Circle1.SetDatabaseDefaults(db)
                 Circle1.Center = pZero
@@ -118,6 +130,7 @@ Partial Module Module1
                 Circle1.Radius = 3 * mp
                 Circle1.ColorIndex = 50
                 blkTblRec.AppendEntity(Circle1)
+                tr.AddNewlyCreatedDBObject(Circle1, True)
                 ' Square corners sit at ±4*prec = ±6.25 around the origin. Point01_1 is the
                 ' midpoint of its left edge.
                 Dim Point01_1 As Point3d = PolarPoint(Point0, 3.14159265, 4 * prec)
@@ -134,18 +147,22 @@ Partial Module Module1
                 Line1_1.SetDatabaseDefaults(db)
                 Line1_1.ColorIndex = 50
                 blkTblRec.AppendEntity(Line1_1)
+                tr.AddNewlyCreatedDBObject(Line1_1, True)
                 Dim Line1_2 As Line = New Line(Point1_3, Point1_4)
                 Line1_2.SetDatabaseDefaults(db)
                 Line1_2.ColorIndex = 50
                 blkTblRec.AppendEntity(Line1_2)
+                tr.AddNewlyCreatedDBObject(Line1_2, True)
                 Dim Line1_3 As Line = New Line(Point1_1, Point1_4)
                 Line1_3.SetDatabaseDefaults(db)
                 Line1_3.ColorIndex = 50
                 blkTblRec.AppendEntity(Line1_3)
+                tr.AddNewlyCreatedDBObject(Line1_3, True)
                 Dim Line1_4 As Line = New Line(Point01_2, Point1_3)
                 Line1_4.SetDatabaseDefaults(db)
                 Line1_4.ColorIndex = 50
                 blkTblRec.AppendEntity(Line1_4)
+                tr.AddNewlyCreatedDBObject(Line1_4, True)
                 ' This left offset equals decDX stored in XData. With kf1 = 1 it is 4.4*1.5625 +
                 ' 0.4*1.5625 = 7.5.
                 Dim Point4_1 As Point3d = PolarPoint(Point01_1, 3.14159265, 4.4 * prec * kf1 + 0.4 * prec)
@@ -155,67 +172,81 @@ Partial Module Module1
                 Line2_1.SetDatabaseDefaults(db)
                 Line2_1.ColorIndex = 50
                 blkTblRec.AppendEntity(Line2_1)
+                tr.AddNewlyCreatedDBObject(Line2_1, True)
                 Dim Point4_4 As Point3d = PolarPoint(Point4_2, 5.49778714, 0.5657 * prec)
                 Dim Line2_3 As Line = New Line(Point4_2, Point4_4)
                 Line2_3.SetDatabaseDefaults(db)
                 Line2_3.ColorIndex = 50
                 blkTblRec.AppendEntity(Line2_3)
+                tr.AddNewlyCreatedDBObject(Line2_3, True)
                 Dim Point4_6 As Point3d = PolarPoint(Point4_4, 0, 2 * prec * kf1)
                 Dim Line2_4 As Line = New Line(Point4_4, Point4_6)
                 Line2_4.SetDatabaseDefaults(db)
                 Line2_4.ColorIndex = 50
                 blkTblRec.AppendEntity(Line2_4)
+                tr.AddNewlyCreatedDBObject(Line2_4, True)
                 Dim Point4_7 As Point3d = PolarPoint(Point4_6, 4.71238898, 0.3 * prec)
                 Dim Line2_5 As Line = New Line(Point4_6, Point4_7)
                 Line2_5.SetDatabaseDefaults(db)
                 Line2_5.ColorIndex = 50
                 blkTblRec.AppendEntity(Line2_5)
+                tr.AddNewlyCreatedDBObject(Line2_5, True)
                 Dim Point4_8 As Point3d = PolarPoint(Point4_7, 0, 0.4 * prec * kf1)
                 Dim Line2_6 As Line = New Line(Point4_7, Point4_8)
                 Line2_6.SetDatabaseDefaults(db)
                 Line2_6.ColorIndex = 50
                 blkTblRec.AppendEntity(Line2_6)
+                tr.AddNewlyCreatedDBObject(Line2_6, True)
                 Dim Point4_9 As Point3d = PolarPoint(Point4_3, 0.78539816, 0.5657 * prec)
                 Dim Line2_7 As Line = New Line(Point4_3, Point4_9)
                 Line2_7.SetDatabaseDefaults(db)
                 Line2_7.ColorIndex = 50
                 blkTblRec.AppendEntity(Line2_7)
+                tr.AddNewlyCreatedDBObject(Line2_7, True)
                 Dim Point4_10 As Point3d = PolarPoint(Point4_9, 0, 2 * prec * kf1)
                 Dim Line2_8 As Line = New Line(Point4_9, Point4_10)
                 Line2_8.SetDatabaseDefaults(db)
                 Line2_8.ColorIndex = 50
                 blkTblRec.AppendEntity(Line2_8)
+                tr.AddNewlyCreatedDBObject(Line2_8, True)
                 Dim Point4_11 As Point3d = PolarPoint(Point4_10, 1.57079633, 0.3 * prec)
                 Dim Line2_9 As Line = New Line(Point4_10, Point4_11)
                 Line2_9.SetDatabaseDefaults(db)
                 Line2_9.ColorIndex = 50
                 blkTblRec.AppendEntity(Line2_9)
+                tr.AddNewlyCreatedDBObject(Line2_9, True)
                 Dim Point4_12 As Point3d = PolarPoint(Point4_11, 0, 0.4 * prec * kf1)
                 Dim Line2_10 As Line = New Line(Point4_11, Point4_12)
                 Line2_10.SetDatabaseDefaults(db)
                 Line2_10.ColorIndex = 50
                 blkTblRec.AppendEntity(Line2_10)
+                tr.AddNewlyCreatedDBObject(Line2_10, True)
                 Dim Line2_11 As Line = New Line(Point4_7, Point4_11)
                 Line2_11.SetDatabaseDefaults(db)
                 Line2_11.ColorIndex = 50
                 blkTblRec.AppendEntity(Line2_11)
+                tr.AddNewlyCreatedDBObject(Line2_11, True)
                 Dim Line2_2 As Line = New Line(Point4_4, Point4_9)
                 Line2_2.SetDatabaseDefaults(db)
                 Line2_2.ColorIndex = 50
                 blkTblRec.AppendEntity(Line2_2)
+                tr.AddNewlyCreatedDBObject(Line2_2, True)
                 Dim Line2_12 As Line = New Line(Point4_8, Point4_12)
                 Line2_12.SetDatabaseDefaults(db)
                 Line2_12.ColorIndex = 50
                 blkTblRec.AppendEntity(Line2_12)
+                tr.AddNewlyCreatedDBObject(Line2_12, True)
                 Dim Point4_13 As Point3d = PolarPoint(Point4_12, 4.71238898, 0.7 * prec)
                 Dim Point4_14 As Point3d = PolarPoint(Point4_8, 1.57079633, 0.7 * prec)
                 ' These two connectors keep the color from SetDatabaseDefaults rather than 50.
                 Dim Line2_13 As Line = New Line(Point4_13, Point2_1)
                 Line2_13.SetDatabaseDefaults(db)
                 blkTblRec.AppendEntity(Line2_13)
+                tr.AddNewlyCreatedDBObject(Line2_13, True)
                 Dim Line2_14 As Line = New Line(Point4_14, Point3_1)
                 Line2_14.SetDatabaseDefaults(db)
                 blkTblRec.AppendEntity(Line2_14)
+                tr.AddNewlyCreatedDBObject(Line2_14, True)
 
                 Dim blockId As ObjectId = blkTbl(blkTblRec.Name)
                 Dim blockref As BlockReference = New BlockReference(pZero, blockId)
@@ -232,6 +263,7 @@ Partial Module Module1
                 ' Leaving here skips Commit, so disposing the transaction rolls back the block
                 ' definition created above along with everything else.
                 If identifikator <> 1 Then
+                    blockref.Dispose()
                     Exit Sub
                 End If
 
@@ -307,6 +339,7 @@ Partial Module Module1
                 ' A rejected drag leaves without Commit, and the transaction is rolled back on
                 ' disposal.
                 If identifikator <> 1 Then
+                    blockref.Dispose()
                     Exit Sub
                 End If
 

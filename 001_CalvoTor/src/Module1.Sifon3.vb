@@ -308,6 +308,8 @@ Partial Public Module Module1
                     rat.Dispose()
                     tr.Commit()
                     tr.Dispose()
+                Else
+                    br.Dispose()
                 End If
             Else
                 Dim blockName As String
@@ -370,6 +372,8 @@ Partial Public Module Module1
                     rat.Dispose()
                     tr.Commit()
                     tr.Dispose()
+                Else
+                    br.Dispose()
                 End If
             End If
 

@@ -484,6 +484,8 @@ Partial Public Module Module1
                     ' reference are kept only when the placement was accepted.
                     acTrans.Commit()
                     acTrans.Dispose()
+                Else
+                    acBlkRef.Dispose()
                 End If
 
             Else
@@ -568,6 +570,8 @@ Partial Public Module Module1
                     regTbl.Dispose()
                     acTrans.Commit()
                     acTrans.Dispose()
+                Else
+                    acBlkRef.Dispose()
                 End If
             End If
 

@@ -65,21 +65,25 @@ Partial Public Module Module1
                 acEntl.SetDatabaseDefaults(acCurDb)
                 acEntl.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acEntl)
+                acTrans.AddNewlyCreatedDBObject(acEntl, True)
                 p4 = PolarPoint(p2, 3.14159265, 0.4 * decRazlika * kf)
                 acEntl = New Line(p2, p4)
                 acEntl.SetDatabaseDefaults(acCurDb)
                 acEntl.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acEntl)
+                acTrans.AddNewlyCreatedDBObject(acEntl, True)
                 p5 = PolarPoint(p4, 1.57079633, 0.3 * sirinaDN)
                 acEntl = New Line(p4, p5)
                 acEntl.SetDatabaseDefaults(acCurDb)
                 acEntl.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acEntl)
+                acTrans.AddNewlyCreatedDBObject(acEntl, True)
                 p6 = PolarPoint(p5, 3.14159265, 2 * decRazlika * kf)
                 acEntl = New Line(p5, p6)
                 acEntl.SetDatabaseDefaults(acCurDb)
                 acEntl.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acEntl)
+                acTrans.AddNewlyCreatedDBObject(acEntl, True)
 
                 ' 0.5657 is 0.4·√2, so this 135° diagonal shifts 0.4·sirinaDN left and
                 ' 0.4·sirinaDN up. p11 mirrors it below at 225°.
@@ -88,12 +92,14 @@ Partial Public Module Module1
                 acEntl.SetDatabaseDefaults(acCurDb)
                 acEntl.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acEntl)
+                acTrans.AddNewlyCreatedDBObject(acEntl, True)
 
                 p8 = PolarPoint(p3, 3.14159265, 0.4 * decRazlika * kf)
                 acEntl = New Line(p3, p8)
                 acEntl.SetDatabaseDefaults(acCurDb)
                 acEntl.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acEntl)
+                acTrans.AddNewlyCreatedDBObject(acEntl, True)
 
                 p9 = PolarPoint(p8, 4.71238898, 0.3 * sirinaDN)
 
@@ -101,6 +107,7 @@ Partial Public Module Module1
                 acEntl.SetDatabaseDefaults(acCurDb)
                 acEntl.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acEntl)
+                acTrans.AddNewlyCreatedDBObject(acEntl, True)
 
                 p10 = PolarPoint(p9, 3.14159265, 2 * decRazlika * kf)
 
@@ -108,6 +115,7 @@ Partial Public Module Module1
                 acEntl.SetDatabaseDefaults(acCurDb)
                 acEntl.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acEntl)
+                acTrans.AddNewlyCreatedDBObject(acEntl, True)
 
                 p11 = PolarPoint(p10, 3.92699082, 0.5657 * sirinaDN)
 
@@ -115,17 +123,20 @@ Partial Public Module Module1
                 acEntl.SetDatabaseDefaults(acCurDb)
                 acEntl.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acEntl)
+                acTrans.AddNewlyCreatedDBObject(acEntl, True)
 
 
                 acEntl = New Line(p6, p10)
                 acEntl.SetDatabaseDefaults(acCurDb)
                 acEntl.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acEntl)
+                acTrans.AddNewlyCreatedDBObject(acEntl, True)
 
                 acEntl = New Line(p7, p11)
                 acEntl.SetDatabaseDefaults(acCurDb)
                 acEntl.ColorIndex = 50
                 acBlkTblRec.AppendEntity(acEntl)
+                acTrans.AddNewlyCreatedDBObject(acEntl, True)
 
                 p12 = PolarPoint(ptCenter, 4.71238898, 1.6 * sirinaDN)
 
@@ -134,6 +145,7 @@ Partial Public Module Module1
                 acEntl = New Line(p7, p12)
                 acEntl.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(acEntl)
+                acTrans.AddNewlyCreatedDBObject(acEntl, True)
 
                 Dim p13 As Point3d
                 p13 = PolarPoint(ptCenter, 1.57079633, 1.6 * sirinaDN)
@@ -141,16 +153,19 @@ Partial Public Module Module1
                 acEntl = New Line(p11, p13)
                 acEntl.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(acEntl)
+                acTrans.AddNewlyCreatedDBObject(acEntl, True)
 
                 a1 = New Arc(ptCenter, 1.6 * sirinaDN, 1.57079633, 4.71238898)
                 a1.SetDatabaseDefaults(acCurDb)
                 acBlkTblRec.AppendEntity(a1)
+                acTrans.AddNewlyCreatedDBObject(a1, True)
                 ' 0.767944871 and 5.51524044 are 44° and 316°, so this arc runs counterclockwise
                 ' through the left side and leaves a gap facing p1.
                 a2 = New Arc(ptCenter, 2.3 * sirinaDN, 0.767944871, 5.51524044)
                 a2.SetDatabaseDefaults(acCurDb)
                 a2.ColorIndex = 50
                 acBlkTblRec.AppendEntity(a2)
+                acTrans.AddNewlyCreatedDBObject(a2, True)
 
                 Dim acWipeoutId As ObjectId
                 acWipeoutId = acBlkTbl(acBlkTblRec.Name)
@@ -268,6 +283,8 @@ Partial Public Module Module1
 
                     acTrans.Commit()
                     acTrans.Dispose()
+                Else
+                    acBlkRef.Dispose()
                 End If
             Else
                 Dim bLok As String
@@ -368,6 +385,8 @@ Partial Public Module Module1
 
                     acTrans.Commit()
                     acTrans.Dispose()
+                Else
+                    acBlkRef.Dispose()
                 End If
             End If
         End Using
