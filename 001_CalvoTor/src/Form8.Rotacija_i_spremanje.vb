@@ -45,6 +45,7 @@ Partial Public Class Form8
         Dim oldImage As Image = PictureBox1.Image
         PictureBox1.Image = RotateImageByA(image16, 0)
         If oldImage IsNot Nothing Then oldImage.Dispose()
+        image16.Dispose()
 
     End Sub
 
@@ -57,6 +58,7 @@ Partial Public Class Form8
         Dim oldImage As Image = PictureBox1.Image
         PictureBox1.Image = RotateImageByA(image16, 270)
         If oldImage IsNot Nothing Then oldImage.Dispose()
+        image16.Dispose()
 
     End Sub
 
@@ -66,6 +68,7 @@ Partial Public Class Form8
         Dim oldImage As Image = PictureBox1.Image
         PictureBox1.Image = RotateImageByA(image16, 0)
         If oldImage IsNot Nothing Then oldImage.Dispose()
+        image16.Dispose()
 
     End Sub
 

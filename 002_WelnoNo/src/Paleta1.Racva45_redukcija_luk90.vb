@@ -141,6 +141,7 @@ Partial Public Class Paleta1
 
 
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), kut_3D - mypalleteWD.NumericUpDown4.Value)
+            bmp1.Dispose()
 
             If kut_3D > 360 Then
                 kut_3D = kut_3D - 360
@@ -316,6 +317,7 @@ Partial Public Class Paleta1
 
 
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), kut_3D - mypalleteWD.NumericUpDown4.Value)
+            bmp1.Dispose()
 
             If kut_3D > 360 Then
                 kut_3D = kut_3D - 360
@@ -421,6 +423,7 @@ Partial Public Class Paleta1
 
 
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), kut_3D - mypalleteWD.NumericUpDown4.Value)
+            bmp1.Dispose()
         End If
 
         ' The profile list is filled by fitting family, not block name: Racva_451 lists under
@@ -456,6 +459,7 @@ Partial Public Class Paleta1
 
 
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), kut_3D - mypalleteWD.NumericUpDown4.Value)
+            bmp1.Dispose()
 
 
         End If
@@ -537,6 +541,7 @@ Partial Public Class Paleta1
             mypalleteWD.PictureBox2.Image = mypalleteWD.ImageList2.Images(0)
 
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), kut_3D - mypalleteWD.NumericUpDown4.Value)
+            bmp1.Dispose()
         End If
 
 
@@ -564,6 +569,7 @@ Partial Public Class Paleta1
             mypalleteWD.PictureBox2.Image = mypalleteWD.ImageList2.Images(0)
 
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), kut_3D - mypalleteWD.NumericUpDown4.Value)
+            bmp1.Dispose()
 
 
         End If
@@ -647,6 +653,7 @@ Partial Public Class Paleta1
 
 
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), kut_3D - mypalleteWD.NumericUpDown4.Value)
+            bmp1.Dispose()
         End If
 
 
@@ -672,6 +679,7 @@ Partial Public Class Paleta1
             End If
             mypalleteWD.PictureBox2.Image = mypalleteWD.ImageList2.Images(0)
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), kut_3D - mypalleteWD.NumericUpDown4.Value)
+            bmp1.Dispose()
 
         End If
 

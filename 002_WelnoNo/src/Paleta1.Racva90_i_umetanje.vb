@@ -227,6 +227,7 @@ Partial Public Class Paleta1
 
             mypalleteWD.PictureBox2.Image = mypalleteWD.ImageList2.Images(0)
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), kut_3D - mypalleteWD.NumericUpDown4.Value)
+            img.Dispose()
 
         End If
 
@@ -252,6 +253,7 @@ Partial Public Class Paleta1
 
             mypalleteWD.PictureBox2.Image = mypalleteWD.ImageList2.Images(0)
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), kut_3D - mypalleteWD.NumericUpDown4.Value)
+            img.Dispose()
 
         End If
 
@@ -333,6 +335,7 @@ Partial Public Class Paleta1
 
             mypalleteWD.PictureBox2.Image = mypalleteWD.ImageList2.Images(0)
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), kut_3D - mypalleteWD.NumericUpDown4.Value)
+            img.Dispose()
 
         End If
 
@@ -358,6 +361,7 @@ Partial Public Class Paleta1
 
             mypalleteWD.PictureBox2.Image = mypalleteWD.ImageList2.Images(0)
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), kut_3D - mypalleteWD.NumericUpDown4.Value)
+            img.Dispose()
 
         End If
 
@@ -438,6 +442,7 @@ Partial Public Class Paleta1
 
             mypalleteWD.PictureBox2.Image = mypalleteWD.ImageList2.Images(0)
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), kut_3D - mypalleteWD.NumericUpDown4.Value)
+            img.Dispose()
 
         End If
 
@@ -463,6 +468,7 @@ Partial Public Class Paleta1
 
             mypalleteWD.PictureBox2.Image = mypalleteWD.ImageList2.Images(0)
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), kut_3D - mypalleteWD.NumericUpDown4.Value)
+            img.Dispose()
 
         End If
 
@@ -543,6 +549,7 @@ Partial Public Class Paleta1
 
             mypalleteWD.PictureBox2.Image = mypalleteWD.ImageList2.Images(0)
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), kut_3D - mypalleteWD.NumericUpDown4.Value)
+            img.Dispose()
 
         End If
 
@@ -570,6 +577,7 @@ Partial Public Class Paleta1
 
             mypalleteWD.PictureBox2.Image = mypalleteWD.ImageList2.Images(0)
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), kut_3D - mypalleteWD.NumericUpDown4.Value)
+            img.Dispose()
 
         End If
 

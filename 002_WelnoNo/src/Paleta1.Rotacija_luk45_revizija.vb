@@ -142,6 +142,7 @@ Partial Public Class Paleta1
                 End If
                 mypalleteWD.PictureBox2.Image = mypalleteWD.ImageList2.Images(0)
                 rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), CInt(kut_3D - mypalleteWD.NumericUpDown4.Value))
+                image13.Dispose()
 
                 Exit Sub
             End If
@@ -180,6 +181,7 @@ Partial Public Class Paleta1
                 End If
                 mypalleteWD.PictureBox2.Image = mypalleteWD.ImageList2.Images(0)
                 rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), CInt(kut_3D - mypalleteWD.NumericUpDown4.Value))
+                image13.Dispose()
             End If
 
             ' When CheckBox2 is checked, the V1_ name toggles instead. The plan name and its fixed
@@ -207,6 +209,7 @@ Partial Public Class Paleta1
                 End If
                 mypalleteWD.PictureBox2.Image = mypalleteWD.ImageList2.Images(0)
                 rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), CInt(kut_3D - mypalleteWD.NumericUpDown4.Value))
+                image13.Dispose()
 
 
                 ' This is a fixed preview angle for PictureBox1, independent of kut_3D. V1 variant
@@ -358,6 +361,7 @@ Partial Public Class Paleta1
             End If
             mypalleteWD.PictureBox2.Image = mypalleteWD.ImageList2.Images(0)
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), CInt(kut_3D - mypalleteWD.NumericUpDown4.Value))
+            image13.Dispose()
         End If
         ISPUNI_LISTVIEW_SA_PROFILIMA("LUK")
 
@@ -384,6 +388,7 @@ Partial Public Class Paleta1
             End If
             mypalleteWD.PictureBox2.Image = mypalleteWD.ImageList2.Images(0)
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), CInt(kut_3D - mypalleteWD.NumericUpDown4.Value))
+            image13.Dispose()
 
         End If
 
@@ -458,6 +463,7 @@ Partial Public Class Paleta1
             End If
             mypalleteWD.PictureBox2.Image = mypalleteWD.ImageList2.Images(0)
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), CInt(kut_3D - mypalleteWD.NumericUpDown4.Value))
+            image13.Dispose()
         End If
         ISPUNI_LISTVIEW_SA_PROFILIMA("LUK")
 
@@ -479,6 +485,7 @@ Partial Public Class Paleta1
             End If
             mypalleteWD.PictureBox2.Image = mypalleteWD.ImageList2.Images(0)
             rotacija_PICTUREBOX2(mypalleteWD.ImageList2.Images(0), CInt(kut_3D - mypalleteWD.NumericUpDown4.Value))
+            image13.Dispose()
         End If
 
         Utils.SetFocusToDwgView()
