@@ -352,9 +352,9 @@ Partial Public Class Form1
                 ' gives a negative offset.
                 Dim top As Integer = ekran.WorkingArea.Height / 2 - Me.Height / 2
                 Dim left As Integer = ekran.WorkingArea.Width / 2 - Me.Width / 2
-                ' The offsets are added to the screen's Bounds origin, which places the form on
+                ' The offsets are added to the screen's working area origin, which places the form on
                 ' that monitor in virtual-desktop coordinates.
-                Location = ekran.Bounds.Location +
+                Location = ekran.WorkingArea.Location +
                     New Point(left, top)
                 Exit For
             End If

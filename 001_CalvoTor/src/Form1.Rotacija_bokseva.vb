@@ -144,7 +144,7 @@ Line:
                 ' 320.
                 Dim ht As Integer = displ.WorkingArea.Height / 2 - Me.Height / 2
                 Dim wd As Integer = displ.WorkingArea.Width / 2 - Me.Width / 2
-                Me.Location = displ.Bounds.Location + New Point(wd, ht)
+                Me.Location = displ.WorkingArea.Location + New Point(wd, ht)
                 Exit For
             End If
         Next displ

@@ -594,9 +594,9 @@ Public Class Form10_b
                 ' "/" divides as Double and the result is rounded to Integer on assignment, with
                 ' halves going to the even number. For example, a working area 1920 wide and a
                 ' form 1135 wide give 960 - 567.5 = 392.5, stored as 392. Both offsets are added
-                ' to Bounds.Location, the screen's top-left corner.
+                ' to WorkingArea.Location, the working area's top-left corner.
                 Dim FormLeft As Integer = (monitor.WorkingArea.Width / 2) - (Me.Width / 2)
-                Me.Location = monitor.Bounds.Location + New Point(FormLeft, FormTop)
+                Me.Location = monitor.WorkingArea.Location + New Point(FormLeft, FormTop)
                 Exit For
             End If
 

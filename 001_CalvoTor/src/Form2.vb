@@ -726,9 +726,9 @@ Public Class Form2
                 ' 1920-wide working area and a 620-wide form give vw = 960 - 310 = 650.
                 Dim vh As Integer = (ekran.WorkingArea.Height / 2) - (Me.Height / 2)
                 Dim vw As Integer = (ekran.WorkingArea.Width / 2) - (Me.Width / 2)
-                ' The offset is added to the screen's Bounds origin, so it is measured from the
-                ' screen's top-left corner in virtual-desktop coordinates.
-                Me.Location = ekran.Bounds.Location + New Point(vw, vh)
+                ' The offset is added to the screen's working area origin, so it is measured from the
+                ' working area's top-left corner in virtual-desktop coordinates.
+                Me.Location = ekran.WorkingArea.Location + New Point(vw, vh)
 
                 Exit Sub
 

@@ -1864,9 +1864,9 @@ Public Class Form3
                 ' 453 = 507 and h = 520 - 197.5 = 322.5. Half-to-even rounding stores h as 322.
                 Dim h As Integer = scr.WorkingArea.Height / 2 - Me.Height / 2
                 Dim w As Integer = scr.WorkingArea.Width / 2 - Me.Width / 2
-                ' The offset is computed from the working-area size but added to the screen's
-                ' full-bounds origin.
-                Me.Location = scr.Bounds.Location + New Size(w, h)
+                ' The offset is computed from the working-area size and added to the working
+                ' area's origin.
+                Me.Location = scr.WorkingArea.Location + New Size(w, h)
                 Exit For
             End If
         Next

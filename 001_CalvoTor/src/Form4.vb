@@ -315,12 +315,12 @@ Public Class Form4
         For Each Screen In screens
             If Screen.DeviceName.ToString = Screen_Name Then
                 Me.StartPosition = FormStartPosition.Manual
-                ' The centre comes from WorkingArea size but is offset by Bounds.Location.
+                ' The centre comes from WorkingArea size and is offset by WorkingArea.Location.
                 ' Example: a 1920x1040 working area and a 400x300 form give 760, 370 from the
-                ' screen's corner.
+                ' working area's corner.
                 Dim screenCenterHeight As Integer = CInt(Screen.WorkingArea.Height / 2 - Me.Height / 2)
                 Dim screenCenterWidth As Integer = CInt(Screen.WorkingArea.Width / 2 - Me.Width / 2)
-                Me.Location = Screen.Bounds.Location + CType(New Point(screenCenterWidth, screenCenterHeight), Size)
+                Me.Location = Screen.WorkingArea.Location + CType(New Point(screenCenterWidth, screenCenterHeight), Size)
                 Exit For
             End If
 

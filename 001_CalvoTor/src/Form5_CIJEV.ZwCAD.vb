@@ -1010,7 +1010,7 @@ Public Class Form5_CIJEV
                 Dim l As Integer = (scr.WorkingArea.Height / 2) - (Me.Height / 2)  'top coordinate 
                 Dim t As Integer = (scr.WorkingArea.Width / 2) - (Me.Width / 2) 'left coordinate
 
-                Me.Location = scr.Bounds.Location + New Point(t, l)
+                Me.Location = scr.WorkingArea.Location + New Point(t, l)
                 Exit For
             End If
 

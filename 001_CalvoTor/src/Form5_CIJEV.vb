@@ -1061,7 +1061,7 @@ Public Class Form5_CIJEV
         Dim S As System.Windows.Forms.Screen
         Dim strMon As String = "0"
         ' The registry value holds a screen DeviceName. When a screen matches, the form is centred
-        ' on that screen's working area, offset from its Bounds origin. Example: a 1920×1040
+        ' on that screen's working area, offset from its origin. Example: a 1920×1040
         ' working area and a 720×550 form give x = 600 and y = 245. If the value is missing or no
         ' screen matches, the form is not moved.
         If Not Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\ESSmonitor", "ESSmonitor", Nothing) Is Nothing Then
@@ -1077,7 +1077,7 @@ Public Class Form5_CIJEV
                 Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
                 Dim y = CInt(S.WorkingArea.Height / 2 - Me.Height / 2)
                 Dim x = CInt(S.WorkingArea.Width / 2 - Me.Width / 2)
-                Me.Location = S.Bounds.Location + New Point(x, y)
+                Me.Location = S.WorkingArea.Location + New Point(x, y)
                 Exit For
             End If
         Next

@@ -190,10 +190,10 @@ Public Class Form6_g1
                 Me.StartPosition = FormStartPosition.Manual
                 Dim y, x As Integer
                 ' For example, a 1920×1040 working area and a 500×500 form give x = 710 and y =
-                ' 270 from the screen's top-left corner.
+                ' 270 from the working area's top-left corner.
                 y = (sMonitor.WorkingArea.Height / 2) - (Me.Height / 2)
                 x = (sMonitor.WorkingArea.Width / 2) - (Me.Width / 2)
-                Me.Location = sMonitor.Bounds.Location + New Point(x, y)
+                Me.Location = sMonitor.WorkingArea.Location + New Point(x, y)
                 Exit Sub
             End If
         Next

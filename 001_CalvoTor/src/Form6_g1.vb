@@ -139,7 +139,7 @@ Public Class Form6_g1
                 ' Center on screen
                 Dim y As Integer = CInt(scrn.WorkingArea.Height / 2 - Height / 2)
                 Dim x As Integer = CInt(scrn.WorkingArea.Width / 2 - Width / 2)
-                Location = scrn.Bounds.Location + New Point(x, y)
+                Location = scrn.WorkingArea.Location + New Point(x, y)
                 Exit For
             End If
         Next scrn

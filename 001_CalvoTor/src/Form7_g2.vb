@@ -865,12 +865,12 @@ Public Class Form7_g2
         For Each myScreen In System.Windows.Forms.Screen.AllScreens
             If myScreen.DeviceName.ToString = pozicija_glavni Then
                 Me.StartPosition = FormStartPosition.Manual
-                ' This centres the form in the working area, offset from the screen's bounds
+                ' This centres the form in the working area, offset from the working area's
                 ' origin. Example: a 1920×1040 working area and a 1160×590 form give (380, 225)
-                ' from the screen's top left.
+                ' from the working area's top left.
                 Dim y_forme As Integer = myScreen.WorkingArea.Height / 2 - Me.Height / 2
                 Dim x_forme As Integer = myScreen.WorkingArea.Width / 2 - Me.Width / 2
-                Me.Location = myScreen.Bounds.Location + New Point(x_forme, y_forme)
+                Me.Location = myScreen.WorkingArea.Location + New Point(x_forme, y_forme)
                 Exit For
             End If
         Next

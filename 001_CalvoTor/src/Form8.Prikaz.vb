@@ -33,7 +33,7 @@ Partial Public Class Form8
                 Dim yPos = CInt((DesiredScreen.WorkingArea.Height / 2) - (Me.Height / 2))
                 Dim xPos = CInt((DesiredScreen.WorkingArea.Width / 2) - (Me.Width / 2))
                 ' For example, a working height of 1040 and a form height of 300 give yPos = 370.
-                Me.Location = DesiredScreen.Bounds.Location + New Point(xPos, yPos)
+                Me.Location = DesiredScreen.WorkingArea.Location + New Point(xPos, yPos)
                 Exit For
 
             End If

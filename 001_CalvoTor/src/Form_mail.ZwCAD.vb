@@ -146,7 +146,7 @@ Public Class Form_mail
                 Me.StartPosition = FormStartPosition.Manual
                 Dim sh As Integer = (scr.WorkingArea.Height / 2) - (Me.Height / 2)
                 Dim ss As Integer = (scr.WorkingArea.Width / 2) - (Me.Width / 2)
-                Me.Location = scr.Bounds.Location + New Point(ss, sh)
+                Me.Location = scr.WorkingArea.Location + New Point(ss, sh)
                 Exit For
             End If
         Next

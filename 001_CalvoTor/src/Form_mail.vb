@@ -145,7 +145,7 @@ povratak:
                 StartPosition = System.Windows.Forms.FormStartPosition.Manual
                 Dim visina_forme = (Screen_pom.WorkingArea.Height / 2 - Me.Height / 2)
                 Dim sirina_forme = (Screen_pom.WorkingArea.Width / 2 - Me.Width / 2)
-                Me.Location = Screen_pom.Bounds.Location + New Point(sirina_forme, visina_forme)
+                Me.Location = Screen_pom.WorkingArea.Location + New Point(sirina_forme, visina_forme)
                 Exit For
             End If
         Next

@@ -775,14 +775,14 @@ Public Class Form_din
                 ' The position is set through Location below, so StartPosition is switched to
                 ' Manual rather than left at the designer's CenterParent.
                 Me.StartPosition = FormStartPosition.Manual
-                ' The offset comes from the WorkingArea size but is added to Bounds.Location. For
+                ' The offset comes from the WorkingArea size and is added to WorkingArea.Location. For
                 ' example, a 1920 x 1040 working area and a 700 x 650 form give (610, 195). On a
-                ' monitor whose bounds start at (1920, 0), that places the form at (2530, 195).
+                ' monitor whose working area starts at (1920, 0), that places the form at (2530, 195).
                 ' "/" yields a Double, so a half-pixel result is rounded when stored in the
                 ' Integer.
                 Dim Center_Height As Integer = (loScreen.WorkingArea.Height / 2) - (Me.Height / 2)
                 Dim Center_Width As Integer = (loScreen.WorkingArea.Width / 2) - (Me.Width / 2)
-                Me.Location = loScreen.Bounds.Location + New Point(Center_Width, Center_Height)
+                Me.Location = loScreen.WorkingArea.Location + New Point(Center_Width, Center_Height)
                 Exit For
             End If
         Next

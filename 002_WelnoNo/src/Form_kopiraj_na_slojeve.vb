@@ -217,7 +217,7 @@ nastavak:
                 Dim _Y As Integer = (mDesktop.WorkingArea.Height / 2) - (Me.Height / 2)
                 Dim _X As Integer = (mDesktop.WorkingArea.Width / 2) - (Me.Width / 2)
 
-                Me.Location = mDesktop.Bounds.Location + New Drawing.Point(_X, _Y)
+                Me.Location = mDesktop.WorkingArea.Location + New Drawing.Point(_X, _Y)
 
                 Exit For
             End If

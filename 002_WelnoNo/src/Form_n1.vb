@@ -889,13 +889,13 @@ greska_potvrde:
         For Each s In System.Windows.Forms.Screen.AllScreens
             If s.ToString = exact_screen.ToString Then
                 Me.StartPosition = FormStartPosition.Manual
-                ' Offsets are taken inside WorkingArea and added to Bounds.Location. On a
+                ' Offsets are taken inside WorkingArea and added to WorkingArea.Location. On a
                 ' 1920×1040 work area with a 962×511 form, x = 479 and y = 264. Converting the
                 ' Double to Integer rounds half values to even.
                 Dim y_middle As Integer = (s.WorkingArea.Height / 2) - (Me.Height / 2)
                 Dim x_middle As Integer = (s.WorkingArea.Width / 2) - (Me.Width / 2)
 
-                Me.Location = (s.Bounds.Location + New Point(x_middle, y_middle))
+                Me.Location = (s.WorkingArea.Location + New Point(x_middle, y_middle))
                 Exit For
             End If
         Next
