@@ -62,10 +62,10 @@ Line:
                         ' about 0.785 rad. For example, a line at 100° gives 1.745 rad, falls in
                         ' the 90–135 band, and leaves 0.1745 rad, which is 10°.
                         If kut > 0 And kut < 0.78539816 Then kut_zaokreta = kut
-                        If kut > 0.78539816 And kut < 1.57079633 Then kut_zaokreta = kut - 0.78539816
+                        If kut > 0.78539816 And kut < Math.PI / 2 Then kut_zaokreta = kut - 0.78539816
                         If kut > 1.57079633 And kut < 2.35619449 Then kut_zaokreta = kut - 1.57079633
                         If kut > 2.35619449 And kut < 3.14159265 Then kut_zaokreta = kut - 2.35619449
-                        If kut > 3.14159265 And kut < 3.92699082 Then kut_zaokreta = kut - 3.14159265
+                        If kut > 3.14159265 And kut < 5 * Math.PI / 4 Then kut_zaokreta = kut - 3.14159265
                         If kut > 3.92699082 And kut < 4.71238898 Then kut_zaokreta = kut - 3.92699082
                         If kut > 4.71238898 And kut < 5.49778714 Then kut_zaokreta = kut - 4.71238898
                         If kut > 5.49778714 Then kut_zaokreta = kut - 5.49778714

@@ -307,7 +307,7 @@ Partial Public Class Paleta1
                     If kutlini > 0 And kutlini < 0.78539816 Then
                         kut_zaokreta = kutlini
                     End If
-                    If kutlini > 0.78539816 And kutlini < 1.57079633 Then
+                    If kutlini > 0.78539816 And kutlini < Math.PI / 2 Then
                         kut_zaokreta = kutlini - 0.78539816
                     End If
                     If kutlini > 1.57079633 And kutlini < 2.35619449 Then
@@ -316,7 +316,7 @@ Partial Public Class Paleta1
                     If kutlini > 2.35619449 And kutlini < 3.14159265 Then
                         kut_zaokreta = kutlini - 2.35619449
                     End If
-                    If kutlini > 3.14159265 And kutlini < 3.92699082 Then
+                    If kutlini > 3.14159265 And kutlini < 5 * Math.PI / 4 Then
                         kut_zaokreta = kutlini - 3.14159265
                     End If
                     If kutlini > 3.92699082 And kutlini < 4.71238898 Then
