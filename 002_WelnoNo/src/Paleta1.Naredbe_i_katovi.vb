@@ -288,6 +288,7 @@ Partial Public Class Paleta1
     Private Sub Button19_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button19.Click, Button20.Click, Button21.Click, Button22.Click, Button23.Click, Button24.Click
         Utils.SetFocusToDwgView()
         Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
+        If Doc Is Nothing Then Exit Sub
 
         Doc.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
         If sender Is Button19 Then Doc.SendStringToExecute("ISSCADCOM14 ", True, False, False)

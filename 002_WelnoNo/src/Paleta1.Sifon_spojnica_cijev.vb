@@ -260,6 +260,7 @@ Partial Public Class Paleta1
         Utils.SetFocusToDwgView()
 
         Dim docCAD = Core.Application.DocumentManager.MdiActiveDocument
+        If docCAD Is Nothing Then Exit Sub
         ' Two Escape characters cancel any command still running before the next command is
         ' queued; the trailing space in the command string acts as Enter.
         docCAD.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
@@ -272,6 +273,7 @@ Partial Public Class Paleta1
         Utils.SetFocusToDwgView()
 
         Dim docCAD = Core.Application.DocumentManager.MdiActiveDocument
+        If docCAD Is Nothing Then Exit Sub
         Dim dbCAD = docCAD.Database
         Dim ed As Editor = docCAD.Editor
         Dim EntOpts As PromptEntityOptions = New PromptEntityOptions(vbLf & "Oznacite liniju:")
@@ -437,6 +439,7 @@ Partial Public Class Paleta1
         SetFocus(Core.Application.MainWindow.Handle)
 
         Dim docCAD = Core.Application.DocumentManager.MdiActiveDocument
+        If docCAD Is Nothing Then Exit Sub
         ' Two Escape characters cancel any command still running before the next command is
         ' queued; the trailing space in the command string acts as Enter.
         docCAD.SendStringToExecute(Chr(27) & Chr(27), True, False, False)
