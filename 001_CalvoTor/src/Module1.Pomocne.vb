@@ -31,7 +31,7 @@ Partial Public Module Module1
         Dim tmp As Point3d = result.Value
         ' Z is dropped so the line always lies in the XY plane.
         Dim T1 As New Point3d(tmp.X, tmp.Y, 0)
-        If result.Status = PromptStatus.Cancel Then Exit Sub
+        If result.Status <> PromptStatus.OK Then Exit Sub
         opt.Message = vbLf & "Oznaci drugu tocku: "
         ' The base point draws a rubber band from the first point while the second is picked.
         opt.UseBasePoint = True
@@ -39,7 +39,7 @@ Partial Public Module Module1
         Dim result2 As PromptPointResult = dok.Editor.GetPoint(opt)
         tmp = result2.Value
         Dim T2 As New Point3d(tmp.X, tmp.Y, 0)
-        If result2.Status = PromptStatus.Cancel Then Exit Sub
+        If result2.Status <> PromptStatus.OK Then Exit Sub
 
         Using transakcija As Transaction = baza.TransactionManager.StartTransaction()
 
