@@ -86,8 +86,8 @@ Partial Public Module Module1
 
                 Dim IdList As ObjectId
 
-                ' The fields declared above persist across iterations and are never reset per
-                ' entity.
+                ' The fields declared above persist across iterations and are set back to "0"
+                ' before each entity is read.
                 For Each entId1 In olist1
                     IdList = entId1
 
@@ -117,6 +117,7 @@ Partial Public Module Module1
                         End If
 
                         Dim cnt1 As Integer = 0
+                        factN = "0" : profil = "0" : prfl2 = "0" : prfl3 = "0" : prfl5 = "0" : prfl6 = "0" : prfl4 = "0" : zklp = "0" : prmj = "0" : opis = "0" : nazFit = "0" : sif = "0" : brJed2 = "0" : tipNas = "0" : nastavci = "0"
 
                         Dim resBuf As ResultBuffer
 
@@ -128,8 +129,7 @@ Partial Public Module Module1
 
                         ' The xdata layout is positional. Slot 0 is the application name,
                         ' slots 1 to 15 map to the fields, and any later slots are ignored. A
-                        ' shorter buffer leaves the remaining fields holding the value read
-                        ' for the previous entity, or "0" for the first entity.
+                        ' shorter buffer leaves the remaining fields at "0".
                         For Each rb As TypedValue In resBuf
                             If cnt1 = 1 Then factN = rb.Value.ToString
                             If cnt1 = 2 Then profil = rb.Value.ToString

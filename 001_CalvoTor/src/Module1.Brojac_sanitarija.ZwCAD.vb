@@ -87,9 +87,11 @@ Partial Public Module Module1
 
 
                     ' Element 0 is never read. Elements 1 to 15 fill blok_1_1 to blok_1_15, and
-                    ' later ones are ignored. The values are not reset per block, so a block with
-                    ' fewer values keeps the rest from the previous block.
+                    ' later ones are ignored. The values are reset per block, so a block with
+                    ' fewer values gets "0" for the rest.
                     em1 = 0
+                    blok_1_1 = "0" : blok_1_2 = "0" : blok_1_3 = "0" : blok_1_4 = "0" : blok_1_5 = "0" : blok_1_6 = "0" : blok_1_7 = "0" : blok_1_8 = "0" : blok_1_9 = "0" : blok_1_10 = "0"
+                    blok_1_11 = "0" : blok_1_12 = "0" : blok_1_13 = "0" : blok_1_14 = "0" : blok_1_15 = "0"
                     For Each tv In blok_insert.GetXDataForApplication("ISSObjekt")
 
                         If em1 = 1 Then blok_1_1 = tv.Value.ToString()

@@ -6,9 +6,8 @@ Imports Autodesk.AutoCAD.Geometry
 Partial Public Module Module1
     Public Sub Prastara_shema()
         Dim Cenx, Cdn, Ctde, Cpr, Cs, Cgr, [Cobj], Cnp, Crf, Cmark, Csifon, Ctip, Cnap1, Cnap2, Cnap3 As String
-        ' These hold the XData fields of the block currently being read. They are not reset
-        ' between blocks. A block whose XData has fewer entries keeps the trailing values of the
-        ' block read before it, and "0" is only what the first block gets in that case.
+        ' These hold the XData fields of the block currently being read. They are reset to "0"
+        ' before each block, so a block whose XData has fewer entries gets "0" for the rest.
         Cenx = "0" : Cdn = "0" : Ctde = "0" : Cpr = "0" : Cs = "0" : Cgr = "0" : [Cobj] = "0" : Cnp = "0" : Crf = "0" : Cmark = "0" : Csifon = "0" : Ctip = "0" : Cnap1 = "0" : Cnap2 = "0" : Cnap3 = "0"
         Dim doc As Document = Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
@@ -123,6 +122,7 @@ Partial Public Module Module1
                             If TypeOf (ent1) Is BlockReference Then
                                 Dim Blockreferenca As BlockReference = ent1
                                 w = 0
+                                Cenx = "0" : Cdn = "0" : Ctde = "0" : Cpr = "0" : Cs = "0" : Cgr = "0" : [Cobj] = "0" : Cnp = "0" : Crf = "0" : Cmark = "0" : Csifon = "0" : Ctip = "0" : Cnap1 = "0" : Cnap2 = "0" : Cnap3 = "0"
                                 ' The first TypedValue returned for an application is the
                                 ' registered application name, so w = 0 is skipped and the fields
                                 ' start at w = 1. Entries after the fifteenth are ignored.

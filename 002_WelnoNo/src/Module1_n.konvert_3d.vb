@@ -7,9 +7,8 @@ Imports Acad = Autodesk.AutoCAD.ApplicationServices.Core.Application
 Partial Module Module1_n
 
     Sub konvert_3d()
-        ' Declared once for the whole run and never reset per insert. A field missing from an
-        ' insert's data keeps the value read from the previous insert, and only the first insert
-        ' falls back to "0". An ISSNaziv still at "0" matches no branch below.
+        ' Declared once for the whole run and reset to "0" before each insert is read, so a field
+        ' missing from an insert's data is "0". An ISSNaziv still at "0" matches no branch below.
         Dim Red_sifon_voda As String = "0"
         Dim Line_layer As String = "0"
         Dim Red_sifon_otpad As String = "0"
@@ -88,6 +87,7 @@ Partial Module Module1_n
                         End If
 
                         Dim i As Integer = 0
+                        Red_sifon_voda = "0" : Line_layer = "0" : Red_sifon_otpad = "0" : Tocka = "0" : KotaVrha = "0" : KotaDna = "0" : ISSProfil = "0" : Smjer = "0" : Pad = "0" : ISSRefStajaliste = "0" : BBGNaziv = "0" : ISSNaziv = "0" : BBGProfil = "0" : NAZIVss = "0" : PROFILss = "0"
                         ' GetXDataForApplication returns the application-name entry first, so
                         ' position 0 is skipped and the data fields start at position 1. Positions
                         ' past 15 are read but ignored.
