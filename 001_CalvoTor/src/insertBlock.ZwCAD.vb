@@ -287,9 +287,9 @@ Public Class insertBlock
             Dim selobjtacka1r As Point3d = selobjtacka1
             selobjtacka2 = PolarPoint(ptOrigin, 3.14159265 + rotacija, (1.6 * kDNmanji) + (4.4 - kfb1) * kDNveci * kf1 + (0.4 * kDNveci))
             Dim selobjtacka2r As Point3d = selobjtacka2
-            ' On the branch leg, the roles of kDNveci and kDNmanji are swapped and kfb2/kf2
-            ' replace kfb1/kf1.
-            selobjtacka3 = PolarPoint(ptOrigin, 1.57079633 + rotacija, (1.6 * kDNveci) + (4.4 - kfb2) * kDNmanji * kf2 + (0.4 * kDNmanji))
+            ' On the branch leg, the roles of kDNveci and kDNmanji are swapped and kf2 replaces
+            ' kf1, with no kfb term, as in the drawn branch and its XData.
+            selobjtacka3 = PolarPoint(ptOrigin, 1.57079633 + rotacija, (1.6 * kDNveci) + (4.4 * kDNmanji * kf2) + (0.4 * kDNmanji))
             Dim selobjtacka3r As Point3d = selobjtacka3
             If strTocka = "M" Then
                 MousePoint = selobjtacka1r
@@ -307,7 +307,7 @@ Public Class insertBlock
             Dim selobjtacka1r As Point3d = selobjtacka1
             selobjtacka2 = PolarPoint(ptOrigin, 3.14159265 + rotacija, (1.6 * kDNmanji) + (4.4 - kfb1) * kDNveci * kf1 + (0.4 * kDNveci))
             Dim selobjtacka2r As Point3d = selobjtacka2
-            selobjtacka3 = PolarPoint(ptOrigin, 4.71238898 + rotacija, (1.6 * kDNveci) + (4.4 - kfb2) * kDNmanji * kf2 + (0.4 * kDNmanji))
+            selobjtacka3 = PolarPoint(ptOrigin, 4.71238898 + rotacija, (1.6 * kDNveci) + (4.4 * kDNmanji * kf2) + (0.4 * kDNmanji))
             Dim selobjtacka3r As Point3d = selobjtacka3
             If strTocka = "M" Then
                 MousePoint = selobjtacka1r

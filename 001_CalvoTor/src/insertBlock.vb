@@ -245,7 +245,7 @@ Public Class insertBlock
         If strObjekat = "branche90" Then
             Dim P2 As Point3d = PolarPoint(P1, 0 + rotacija, 1.6 * kDNmanji + (4.4 - kfb1) * kDNveci * kf1 + 0.4 * kDNveci)
             Dim P3 As Point3d = PolarPoint(P1, 3.14159265 + rotacija, 1.6 * kDNmanji + (4.4 - kfb1) * kDNveci * kf1 + 0.4 * kDNveci)
-            Dim P4 As Point3d = PolarPoint(P1, 1.57079633 + rotacija, 1.6 * kDNveci + (4.4 - kfb2) * kDNmanji * kf2 + 0.4 * kDNmanji)
+            Dim P4 As Point3d = PolarPoint(P1, 1.57079633 + rotacija, 1.6 * kDNveci + 4.4 * kDNmanji * kf2 + 0.4 * kDNmanji)
             If strTocka = "M" Then
                 loadPnt = P2
             End If
@@ -260,7 +260,7 @@ Public Class insertBlock
         If strObjekat = "rbranche90" Then
             Dim P2 As Point3d = PolarPoint(P1, 0 + rotacija, 1.6 * kDNmanji + (4.4 - kfb1) * kDNveci * kf1 + 0.4 * kDNveci)
             Dim P3 As Point3d = PolarPoint(P1, 3.14159265 + rotacija, 1.6 * kDNmanji + (4.4 - kfb1) * kDNveci * kf1 + 0.4 * kDNveci)
-            Dim P4 As Point3d = PolarPoint(P1, 4.71238898 + rotacija, 1.6 * kDNveci + (4.4 - kfb2) * kDNmanji * kf2 + 0.4 * kDNmanji)
+            Dim P4 As Point3d = PolarPoint(P1, 4.71238898 + rotacija, 1.6 * kDNveci + 4.4 * kDNmanji * kf2 + 0.4 * kDNmanji)
             If strTocka = "M" Then
                 loadPnt = P2
             End If
