@@ -728,6 +728,7 @@ Partial Module Module1_n
                                                     ' The segment was first added to model space in this
                                                     ' transaction.
                                                     solid_sibanje.BooleanOperation(BooleanOperationType.BoolUnite, solid_sibanje_tekuci)
+                                                    solid_sibanje_tekuci.Erase()
 
                                                     acTrans_cijev_sweep_tekuci.Commit()
                                                 Catch ex As Exception
