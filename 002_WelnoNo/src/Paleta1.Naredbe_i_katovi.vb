@@ -225,6 +225,7 @@ Partial Public Class Paleta1
             MsgBox("Označite etazu u izborniku prije pritiska na alat!", , Naziv_aplikacije)
             Exit Sub
         End If
+        On Error GoTo 0
 
         Dim docum As Document = Application.DocumentManager.MdiActiveDocument
         Using docum.LockDocument()
@@ -347,7 +348,9 @@ Partial Public Class Paleta1
 
     Private Sub Button31_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button31.Click
         Utils.SetFocusToDwgView()
-        Application.ShowModalDialog(New Form1_KOEFICJENTI)
+        Using frm As New Form1_KOEFICJENTI
+            Application.ShowModalDialog(frm)
+        End Using
     End Sub
 
     Private Sub Button26_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button26.Click
@@ -366,7 +369,9 @@ Partial Public Class Paleta1
         ' away.
         tip_proracuna_1 = 0
 
-        Application.ShowModalDialog(New Form_din)
+        Using frm As New Form_din
+            Application.ShowModalDialog(frm)
+        End Using
     End Sub
 
     Private Sub Button27_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button27.Click
@@ -776,7 +781,9 @@ Partial Public Class Paleta1
         Utils.SetFocusToDwgView()
         tip_proracuna_1 = 1
 
-        Application.ShowModalDialog(New Form_din)
+        Using frm As New Form_din
+            Application.ShowModalDialog(frm)
+        End Using
     End Sub
 
     Private Sub Button32_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Button32.MouseMove
