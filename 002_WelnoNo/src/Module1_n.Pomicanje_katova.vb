@@ -38,9 +38,9 @@ Partial Module Module1_n
         If mypalleteWD.Visible Then
 
 
-            ' Until the selection has been read, a runtime error does not stop the command; execution
-            ' goes on with the next statement. The selection check below depends on this, since it reads Err.Number
-            ' instead of catching an exception.
+            ' Until the selection has been read, a runtime error does not stop the command;
+            ' execution goes on with the next statement. The selection check below depends on this,
+            ' since it reads Err.Number instead of catching an exception.
             On Error Resume Next
             PROVJERI_POSTAVKE()
             KREIRAJ_POTREBNE_LEJERE()
