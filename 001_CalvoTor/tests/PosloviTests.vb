@@ -32,6 +32,13 @@ Public Class PosloviTests
         Application.ShowModalDialog(frm)
         Assert.Matches("BlockReference .* rotation=1.5708 .*block=ISSOe45_REAL0_50 xdata=ISSObjekt\|.*\|DN 50\|.*\|L45\|", Host.Listing())
         Assert.DoesNotContain("position=(10,20,0)", Host.Listing())
+        ' The turn read from a vertical line is a whole step, so the elbow keeps its 90° direction.
+        Host.Input("0,0", "0,10")
+        linija()
+        Host.Input("!Button1", "!Button28", "0,5", "", "!RadioButton2", "!PictureBox3", "!Button2", "10,-20")
+        Application.ShowModalDialog(frm)
+        Assert.Equal("Kut zaokreta: 0", frm.GroupBox2.Text)
+        Assert.DoesNotContain("rotation=2.3562", Host.Listing())
     End Sub
 
     <Fact>
@@ -74,6 +81,11 @@ Public Class PosloviTests
         Host.Input("10,10", "!ListView1=0", "!ListView1", "!Button3", "!ListView2=8", "!ListView2", "!Button3", "!Button1")
         grupa2()
         Assert.Contains("|ISSOdiz_|0|IssObjekt|Luk 90;DN 110; ;Redukcija;DN 40/32; ", Host.Listing())
+        ' A reduction with the end cap on top but without the required fitting is refused.
+        Objekt("Button10", "Button4", "100,100")
+        Host.Input("100,100", "!ListView2=8", "!ListView2", "!Button3", "!ListView2=25", "!ListView2", "!Button3", "!Button1")
+        grupa2()
+        Assert.DoesNotContain("Z_kapa", Host.Listing())
     End Sub
 
     <Fact>
@@ -99,6 +111,11 @@ Public Class PosloviTests
         brojac()
         Assert.Contains("text=""MATERIJAL""", Host.Listing())
         Assert.Contains("text=""DN 110""", Host.Listing())
+        ' A row typed into the grid by hand keeps Nothing in the cells left empty.
+        frm10_b.DataGridView1.Rows.Add("Cep", "DN 110")
+        Host.Input("!Button2", "500,-500")
+        Application.ShowModalDialog(frm10_b)
+        Assert.Contains("text=""Cep""", Host.Listing())
     End Sub
 
     <Fact>
@@ -125,6 +142,10 @@ Public Class PosloviTests
         Host.Input("0,0", "10,5")
         linija()
         Assert.Contains("Line layer=0 color=256 start=(0,0,0) end=(10,5,0)", Host.Listing())
+        ' Enter at the second point ends the command; no line goes to the origin.
+        Host.Input("20,5", "")
+        linija()
+        Assert.DoesNotContain("start=(20,5,0)", Host.Listing())
     End Sub
 
     <Fact>

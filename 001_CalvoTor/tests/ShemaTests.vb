@@ -44,6 +44,15 @@ Public Class ShemaTests
         Shema("200,200", "ALL", "", "500,500")
         Assert.Matches("BlockReference layer=ISS_SHEMA .* position=\(600,500,0\) .*block=sISSOe90_REAL0_110 ", Host.Listing())
         Assert.Matches("BlockReference layer=ISS_SHEMA .*block=sISSOe90_REAL270_110 ", Host.Listing())
+        ' Two drops in a line; the second holds Spustanje over a DN 110/75 reduction and a DN 110
+        ' revision. Below the reduction the stack goes on by its DN 110 side.
+        Host.NewDrawing()
+        Objekt("Button9", "PictureBox3", "Button4", "200,200")
+        Objekt("Button9", "PictureBox3", "Button4", "200,300")
+        Host.Input("200,300", "!ListView2=20", "!ListView2", "!Button3", "!ListView2=12", "!ListView2", "!Button3", "!ListView1=0", "!ListView1", "!Button3", "!Button1")
+        grupa2()
+        Shema("200,200", "ALL", "", "500,500")
+        Assert.Contains("position=(586.6025,507.3625,0) rotation=0 scale=(1,1,1) block=sISSvRevizijaDN 110 ", Host.Listing())
     End Sub
 
     <Fact>

@@ -49,6 +49,10 @@ Public Class PaletaTests
         Assert.Equal("Kat1;Kat2", Etaze())
         Assert.Contains("xdata=ISScad_INFO|Kat1;Kat2|", Host.Listing())
         Assert.Contains("|0;0|0;0|100;100|80;80|50;60|40;40|", Host.Listing())
+        ' A new drawing has its own storeys: the one added there is stored in it.
+        Host.NewDrawing()
+        DodajEtazu("Kat3", "0,0", "100,80", "50,40")
+        Assert.Contains("xdata=ISScad_INFO|Kat3|", Host.Listing())
     End Sub
 
     <Fact>
