@@ -538,12 +538,12 @@ Friend NotInheritable Class ThumbnailReader
                     ' Bitmap image
                     If imageType = 2 Then
                         ' These header fields are read from the start of the image data at the
-                        ' data address. Only bitCount and clrUsed are kept.
+                        ' data address. Only bitCount and imageSize are kept.
                         stm.Seek(address, SeekOrigin.Begin)
                         br.ReadBytes(14)
                         Dim bitCount As UShort = br.ReadUInt16
                         br.ReadBytes(4)
-                        Dim clrUsed As UInteger = br.ReadUInt32
+                        Dim imageSize As UInteger = br.ReadUInt32
                         stm.Seek(address, SeekOrigin.Begin)
 
                         Dim bytes As Byte() = br.ReadBytes(size)
@@ -557,7 +557,7 @@ Friend NotInheritable Class ThumbnailReader
                                 ' image bytes. The stored data has none of its own, and Bitmap
                                 ' cannot load without one.
                                 bw.Write(CUShort(19778))
-                                bw.Write(54UI + maxPaletteSize + clrUsed)
+                                bw.Write(54UI + maxPaletteSize + imageSize)
                                 bw.Write(CUShort(0))
                                 bw.Write(CUShort(0))
                                 ' Offset of the pixel data, made of the 14-byte file header, the
