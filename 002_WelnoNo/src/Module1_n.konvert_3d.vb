@@ -283,7 +283,7 @@ Partial Module Module1_n
                             ' it.
                             Dim acTrans_cijev_sweep As Transaction = db_model.TransactionManager.StartTransaction
                             Using acTrans_cijev_sweep
-                                ' The Catch is empty. Any exception in here ends the sweep
+                                ' Any exception in here writes a message and ends the sweep
                                 ' transaction without Commit, so the pipe solid and its data are
                                 ' rolled back. The command then carries on: it erases the helper
                                 ' circle and line, and later the 2D symbol itself.
@@ -732,6 +732,7 @@ Partial Module Module1_n
 
                                                     acTrans_cijev_sweep_tekuci.Commit()
                                                 Catch ex As Exception
+                                                    Ed.WriteMessage(vbLf & "A segment was not added to the pipe: " & ex.Message)
                                                 End Try
 
                                             End Using
@@ -758,6 +759,7 @@ Partial Module Module1_n
                                     ' still depends on acTrans committing at the end.
                                     acTrans_cijev_sweep.Commit()
                                 Catch ex As Exception
+                                    Ed.WriteMessage(vbLf & "The pipe could not be created: " & ex.Message)
                                 End Try
 
                             End Using
