@@ -60,7 +60,8 @@ Partial Module Module1_n
 
                 For Each id As ObjectId In ss
 
-                    ' Opened for write: its position is changed and it is erased at the end.
+                    ' Opened for write: its position is changed and, once replaced, it is erased at
+                    ' the end.
                     Dim ent As Entity = acTrans.GetObject(id, OpenMode.ForWrite)
 
                     If TypeOf ent Is BlockReference Then
@@ -87,6 +88,8 @@ Partial Module Module1_n
                         End If
 
                         Dim i As Integer = 0
+                        ' Set once this insert's 3D replacement is in the drawing.
+                        Dim zamijenjen As Boolean = False
                         Red_sifon_voda = "0" : Line_layer = "0" : Red_sifon_otpad = "0" : Tocka = "0" : KotaVrha = "0" : KotaDna = "0" : ISSProfil = "0" : Smjer = "0" : Pad = "0" : ISSRefStajaliste = "0" : BBGNaziv = "0" : ISSNaziv = "0" : BBGProfil = "0" : NAZIVss = "0" : PROFILss = "0"
                         ' GetXDataForApplication returns the application-name entry first, so
                         ' position 0 is skipped and the data fields start at position 1. Positions
@@ -758,6 +761,7 @@ Partial Module Module1_n
                                     ' Reached only when every step above succeeded. The commit
                                     ' still depends on acTrans committing at the end.
                                     acTrans_cijev_sweep.Commit()
+                                    zamijenjen = True
                                 Catch ex As Exception
                                     Ed.WriteMessage(vbLf & "The pipe could not be created: " & ex.Message)
                                 End Try
@@ -806,7 +810,7 @@ Partial Module Module1_n
                                 ' Inserted at the flattened position, on the symbol's layer and
                                 ' with its rotation, passing the same fields as the pipe. NAZIVss
                                 ' and PROFILss are again replaced by "IssObjekt".
-                                Insert_blok_konverzija(putanja_bloka_ISSOe45_ & "_" & Profil_luk & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
+                                zamijenjen = Insert_blok_konverzija(putanja_bloka_ISSOe45_ & "_" & Profil_luk & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                             End If
@@ -814,7 +818,7 @@ Partial Module Module1_n
                                 Dim gl As String = "Horizontalni_objekti"
                                 Dim ime_bloka3d As String = "Luk_452"
                                 Dim putanja_bloka_ISSOe45_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                                Insert_blok_konverzija(putanja_bloka_ISSOe45_ & "_" & Profil_luk & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
+                                zamijenjen = Insert_blok_konverzija(putanja_bloka_ISSOe45_ & "_" & Profil_luk & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                             End If
@@ -872,7 +876,7 @@ Partial Module Module1_n
                             Dim putanja_bloka_ISSOred_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
                             ' The first size comes before the second in the file name, e.g.
                             ' "50/110" gives Redukcija_50_110.dwg.
-                            Insert_blok_konverzija(putanja_bloka_ISSOred_ & "_" & Profil_manji_reduk & "_" & Profil_veci_reduk & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
+                            zamijenjen = Insert_blok_konverzija(putanja_bloka_ISSOred_ & "_" & Profil_manji_reduk & "_" & Profil_veci_reduk & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                         End If
@@ -899,7 +903,7 @@ Partial Module Module1_n
                                 Dim gl As String = "Horizontalni_objekti"
                                 Dim ime_bloka3d As String = "Luk_901"
                                 Dim putanja_bloka_ISSOe90_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                                Insert_blok_konverzija(putanja_bloka_ISSOe90_ & "_" & Profil_luk902 & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
+                                zamijenjen = Insert_blok_konverzija(putanja_bloka_ISSOe90_ & "_" & Profil_luk902 & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                             End If
@@ -907,7 +911,7 @@ Partial Module Module1_n
                                 Dim gl As String = "Horizontalni_objekti"
                                 Dim ime_bloka3d As String = "Luk_902"
                                 Dim putanja_bloka_ISSOe901_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                                Insert_blok_konverzija(putanja_bloka_ISSOe901_ & "_" & Profil_luk902 & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
+                                zamijenjen = Insert_blok_konverzija(putanja_bloka_ISSOe901_ & "_" & Profil_luk902 & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                             End If
@@ -955,7 +959,7 @@ Partial Module Module1_n
                                 Dim gl As String = "Horizontalni_objekti"
                                 Dim ime_bloka3d As String = "Racva_451"
                                 Dim putanja_bloka_ISSOb45_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                                Insert_blok_konverzija(putanja_bloka_ISSOb45_ & "_" & Profil_manji_racva & "_" & Profil_veci_racva & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
+                                zamijenjen = Insert_blok_konverzija(putanja_bloka_ISSOb45_ & "_" & Profil_manji_racva & "_" & Profil_veci_racva & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                             End If
@@ -963,7 +967,7 @@ Partial Module Module1_n
                                 Dim gl As String = "Horizontalni_objekti"
                                 Dim ime_bloka3d As String = "Racva_452"
                                 Dim putanja_bloka_ISSOb451_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                                Insert_blok_konverzija(putanja_bloka_ISSOb451_ & "_" & Profil_manji_racva & "_" & Profil_veci_racva & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
+                                zamijenjen = Insert_blok_konverzija(putanja_bloka_ISSOb451_ & "_" & Profil_manji_racva & "_" & Profil_veci_racva & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                             End If
@@ -1010,7 +1014,7 @@ Partial Module Module1_n
                                 Dim gl As String = "Horizontalni_objekti"
                                 Dim ime_bloka3d As String = "Racva_901"
                                 Dim putanja_bloka_ISSOb90_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                                Insert_blok_konverzija(putanja_bloka_ISSOb90_ & "_" & Profil_manji_racva901902 & "_" & Profil_veci_racva901902 & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
+                                zamijenjen = Insert_blok_konverzija(putanja_bloka_ISSOb90_ & "_" & Profil_manji_racva901902 & "_" & Profil_veci_racva901902 & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                             End If
@@ -1018,7 +1022,7 @@ Partial Module Module1_n
                                 Dim gl As String = "Horizontalni_objekti"
                                 Dim ime_bloka3d As String = "Racva_902"
                                 Dim putanja_bloka_ISSOb901_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                                Insert_blok_konverzija(putanja_bloka_ISSOb901_ & "_" & Profil_manji_racva901902 & "_" & Profil_veci_racva901902 & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
+                                zamijenjen = Insert_blok_konverzija(putanja_bloka_ISSOb901_ & "_" & Profil_manji_racva901902 & "_" & Profil_veci_racva901902 & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                             End If
@@ -1064,7 +1068,7 @@ Partial Module Module1_n
                             Dim gl As String = "Horizontalni_objekti"
                             Dim ime_bloka3d As String = "DRacva_90"
                             Dim putanja_bloka_ISSOdb90_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                            Insert_blok_konverzija(putanja_bloka_ISSOdb90_ & "_" & Profil_manji_dvostruke_racve & "_" & Profil_veci_dvostruke_racve & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
+                            zamijenjen = Insert_blok_konverzija(putanja_bloka_ISSOdb90_ & "_" & Profil_manji_dvostruke_racve & "_" & Profil_veci_dvostruke_racve & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                         End If
@@ -1107,7 +1111,7 @@ Partial Module Module1_n
                             Dim gl As String = "Horizontalni_objekti"
                             Dim ime_bloka3d As String = "DRacva_45"
                             Dim putanja_bloka_ISSOdb45_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                            Insert_blok_konverzija(putanja_bloka_ISSOdb45_ & "_" & Profil_manji_db85 & "_" & Profil_veci_db85 & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
+                            zamijenjen = Insert_blok_konverzija(putanja_bloka_ISSOdb45_ & "_" & Profil_manji_db85 & "_" & Profil_veci_db85 & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                         End If
@@ -1118,7 +1122,7 @@ Partial Module Module1_n
                             Dim gl As String = "Horizontalni_objekti"
                             Dim ime_bloka3d As String = "Sifon_1"
                             Dim putanja_bloka_ISSOsif_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                            Insert_blok_konverzija(putanja_bloka_ISSOsif_ & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
+                            zamijenjen = Insert_blok_konverzija(putanja_bloka_ISSOsif_ & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                         End If
@@ -1128,7 +1132,7 @@ Partial Module Module1_n
                             Dim gl As String = "Horizontalni_objekti"
                             Dim ime_bloka3d As String = "Sifon_2"
                             Dim putanja_bloka_ISSOsif1_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                            Insert_blok_konverzija(putanja_bloka_ISSOsif1_ & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
+                            zamijenjen = Insert_blok_konverzija(putanja_bloka_ISSOsif1_ & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                         End If
@@ -1143,7 +1147,7 @@ Partial Module Module1_n
 
                                 Dim ime_bloka3d As String = "Sifon_4"
                                 Dim putanja_bloka_ISSOsif2_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                                Insert_blok_konverzija(putanja_bloka_ISSOsif2_ & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
+                                zamijenjen = Insert_blok_konverzija(putanja_bloka_ISSOsif2_ & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                             End If
@@ -1151,7 +1155,7 @@ Partial Module Module1_n
                                 Dim gl As String = "Horizontalni_objekti"
                                 Dim ime_bloka3d As String = "Sifon_3"
                                 Dim putanja_bloka_ISSOsif3_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                                Insert_blok_konverzija(putanja_bloka_ISSOsif3_ & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
+                                zamijenjen = Insert_blok_konverzija(putanja_bloka_ISSOsif3_ & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                             End If
@@ -1162,7 +1166,7 @@ Partial Module Module1_n
                             Dim gl As String = "Horizontalni_objekti"
                             Dim ime_bloka3d As String = "Sifon_5"
                             Dim putanja_bloka_ISSOsif_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                            Insert_blok_konverzija(putanja_bloka_ISSOsif_ & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
+                            zamijenjen = Insert_blok_konverzija(putanja_bloka_ISSOsif_ & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                         End If
@@ -1189,7 +1193,7 @@ Partial Module Module1_n
                             Dim gl As String = "Vertikalni_objekti"
                             Dim ime_bloka3d As String = "V1_Luk_902"
                             Dim putanja_bloka_ISSOdiz_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                            Insert_blok_konverzija(putanja_bloka_ISSOdiz_ & "_" & Profil_objekt & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
+                            zamijenjen = Insert_blok_konverzija(putanja_bloka_ISSOdiz_ & "_" & Profil_objekt & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                         End If
@@ -1216,7 +1220,7 @@ Partial Module Module1_n
                             Dim gl As String = "Horizontalni_objekti"
                             Dim ime_bloka3d As String = "Revizija"
                             Dim putanja_bloka_ISSOrev_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                            Insert_blok_konverzija(putanja_bloka_ISSOrev_ & "_" & Profil_revizija & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
+                            zamijenjen = Insert_blok_konverzija(putanja_bloka_ISSOrev_ & "_" & Profil_revizija & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                         End If
@@ -1243,7 +1247,7 @@ Partial Module Module1_n
                             Dim gl As String = "Vertikalni_objekti"
                             Dim ime_bloka3d As String = "V1_Luk_901"
                             Dim putanja_bloka_ISSOrc1_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                            Insert_blok_konverzija(putanja_bloka_ISSOrc1_ & "_" & Profil_revizija & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
+                            zamijenjen = Insert_blok_konverzija(putanja_bloka_ISSOrc1_ & "_" & Profil_revizija & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
 
@@ -1288,7 +1292,7 @@ Partial Module Module1_n
                             Dim gl As String = "Vertikalni_objekti"
                             Dim ime_bloka3d As String = "V1_Racva_901"
                             Dim putanja_bloka_ISSOrt_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                            Insert_blok_konverzija(putanja_bloka_ISSOrt_ & "_" & Profil_manji_dvostruke_racve_2 & "_" & Profil_veci_dvostruke_racve_2 & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
+                            zamijenjen = Insert_blok_konverzija(putanja_bloka_ISSOrt_ & "_" & Profil_manji_dvostruke_racve_2 & "_" & Profil_veci_dvostruke_racve_2 & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                         End If
@@ -1332,7 +1336,7 @@ Partial Module Module1_n
                             Dim gl As String = "Vertikalni_objekti"
                             Dim ime_bloka3d As String = "V1_R_Luk_451"
                             Dim putanja_bloka_ISSOrg_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                            Insert_blok_konverzija(putanja_bloka_ISSOrg_ & "_" & Profil_manji_dvostruke_racve_3 & "_" & Profil_veci_dvostruke_racve_3 & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
+                            zamijenjen = Insert_blok_konverzija(putanja_bloka_ISSOrg_ & "_" & Profil_manji_dvostruke_racve_3 & "_" & Profil_veci_dvostruke_racve_3 & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                         End If
@@ -1376,15 +1380,15 @@ Partial Module Module1_n
                             Dim gl As String = "Vertikalni_objekti"
                             Dim ime_bloka3d As String = "V1_Racva_902"
                             Dim putanja_bloka_ISSOrg_ As String = Putanja_Glavnog_Foldera & "3D_Blokovi\Blokovi\" & gl & "\" & ime_bloka3d
-                            Insert_blok_konverzija(putanja_bloka_ISSOrg_ & "_" & Profil_manji_dvostruke_racve_4 & "_" & Profil_veci_dvostruke_racve_4 & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
+                            zamijenjen = Insert_blok_konverzija(putanja_bloka_ISSOrg_ & "_" & Profil_manji_dvostruke_racve_4 & "_" & Profil_veci_dvostruke_racve_4 & ".dwg", simbol_2d.Position, simbol_2d.Layer, simbol_2d.Rotation,
                                                                 Red_sifon_voda, Line_layer, Red_sifon_otpad, Tocka, KotaVrha, KotaDna, ISSProfil, Smjer, Pad, ISSRefStajaliste, BBGNaziv, ISSNaziv, BBGProfil,
                                                                 "IssObjekt", "IssObjekt")
                         End If
 
-                        ' Runs for every selected insert, whichever branch ran. An insert whose
-                        ' type matched no branch is removed with nothing put in its place. It is
-                        ' erased only after its position and data were used above.
-                        simbol_2d.Erase()
+                        ' Erased only when its 3D replacement was made, and only after its
+                        ' position and data were used above. An insert whose type matched no
+                        ' branch, or whose 3D object failed, stays as it was.
+                        If zamijenjen Then simbol_2d.Erase()
 
                     End If
                 Next

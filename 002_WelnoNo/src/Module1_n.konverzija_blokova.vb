@@ -9,10 +9,10 @@ Imports Newtonsoft.Json
 
 Partial Module Module1_n
 
-    Public Sub Insert_blok_konverzija(ByVal ime_bloka As String, ByVal insertna_tocka As Point3d, ByVal postavljeni_lejer As String, ByVal rotacija As Double,
+    Public Function Insert_blok_konverzija(ByVal ime_bloka As String, ByVal insertna_tocka As Point3d, ByVal postavljeni_lejer As String, ByVal rotacija As Double,
                              ByVal podatak1 As String, ByVal podatak2 As String, ByVal podatak3 As String, ByVal podatak4 As String, ByVal podatak5 As String, ByVal podatak6 As String,
                              ByVal podatak7 As String, ByVal podatak8 As String, ByVal podatak9 As String, ByVal podatak10 As String, ByVal podatak11 As String,
-                             ByVal podatak12 As String, ByVal podatak13 As String, ByVal podatak14 As String, ByVal podatak15 As String)
+                             ByVal podatak12 As String, ByVal podatak13 As String, ByVal podatak14 As String, ByVal podatak15 As String) As Boolean
 
         ' With On Error Resume Next, a failing step goes on to the next line, so the INSUNITS
         ' restore at the end is still reached.
@@ -36,7 +36,7 @@ Partial Module Module1_n
                 acPDB.ReadDwgFile(ime_bloka, IO.FileShare.Read, True, vbNullString)
                 If Err.Number <> 0 Then
                     Application.SetSystemVariable("INSUNITS", proslo_insunits) 'vracamo jedinice crtanja kakve su bile
-                    Exit Sub
+                    Exit Function
                 End If
 
                 Using acTrans As Transaction = acDoc.TransactionManager.StartTransaction()
@@ -59,7 +59,7 @@ Partial Module Module1_n
                     ' be put back here as well.
                     If objBtr_ID.IsNull Then
                         Application.SetSystemVariable("INSUNITS", proslo_insunits) 'vracamo jedinice crtanja kakve su bile
-                        Exit Sub
+                        Exit Function
                     End If
 
                     Dim acBlkTblRec As BlockTableRecord
@@ -86,13 +86,15 @@ Partial Module Module1_n
                               podatak7, podatak8, podatak9, podatak10, podatak11, podatak12, podatak13, "IssObjekt", "IssObjekt")
 
                     acTrans.Commit()
+                    ' The caller removes the 2D symbol only when the 3D block was put in.
+                    Insert_blok_konverzija = True
                 End Using
             End Using
         End Using
         'vracamo unite crtanja kakve su bile
         Application.SetSystemVariable("INSUNITS", proslo_insunits) 'vracamo jedinice crtanja kakve su bile
 
-    End Sub
+    End Function
 
     Public Function XDATA_upisi_u_objekt_konverzija(ByVal ID_objekta As ObjectId, ByVal podatak0 As String, podatak1 As String, ByVal podatak2 As String, ByVal podatak3 As String,
                     ByVal podatak4 As String, ByVal podatak5 As String, ByVal podatak6 As String,
