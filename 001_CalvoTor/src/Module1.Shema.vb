@@ -1553,7 +1553,7 @@ Partial Public Module Module1
                                                         acArc287.SetDatabaseDefaults(db)
                                                         acArc287.ColorIndex = 50
                                                         btr268_.AppendEntity(acArc287)
-                                                        Dim acArc288 As New Arc(pointSw269ABase1, Dn1_2, 1.57079633, 4.71238898)
+                                                        Dim acArc288 As New Arc(pointSw269ABase1, Dn1_2, razmatrani_kut2 + 1.57079633, razmatrani_kut2 - 1.57079633)
                                                         acArc288.SetDatabaseDefaults(db)
                                                         acArc288.ColorIndex = 50
                                                         btr268_.AppendEntity(acArc288)

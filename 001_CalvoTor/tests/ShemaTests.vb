@@ -1,6 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports AcadStandIn
 Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.DatabaseServices
 
 ''' <summary>
 ''' ISS_O_PROVODNICI behind its licence preamble: the fittings and pipes are drawn with the
@@ -53,6 +54,20 @@ Public Class ShemaTests
         grupa2()
         Shema("200,200", "ALL", "", "500,500")
         Assert.Contains("position=(586.6025,507.3625,0) rotation=0 scale=(1,1,1) block=sISSvRevizijaDN 110 ", Host.Listing())
+        ' Two 90° branches in a line, drawn at 30° in the schematic: the cap on the forward leg
+        ' turns with that leg, so each cap ends as far from the branch point on either side.
+        Host.NewDrawing()
+        Objekt("Button25", "PictureBox3", "Button4", "200,200")
+        Objekt("Button25", "PictureBox3", "Button4", "200,300")
+        Shema("200,200", "ALL", "", "500,500")
+        Dim db As Database = Application.DocumentManager.MdiActiveDocument.Database
+        Using tr = db.TransactionManager.StartTransaction()
+            Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
+            For Each id As ObjectId In CType(tr.GetObject(bt("sISSOb902_REAL90_110110"), OpenMode.ForRead), BlockTableRecord)
+                Dim kapa = TryCast(tr.GetObject(id, OpenMode.ForRead), Arc)
+                If kapa IsNot Nothing Then Assert.Equal(Math.Sqrt(kapa.StartPoint.X ^ 2 + kapa.StartPoint.Y ^ 2), Math.Sqrt(kapa.EndPoint.X ^ 2 + kapa.EndPoint.Y ^ 2), 4)
+            Next
+        End Using
     End Sub
 
     <Fact>
